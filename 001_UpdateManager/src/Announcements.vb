@@ -30,6 +30,11 @@ No announcements at this time<br>
 </div>"
     End Sub
 
+    Private Sub Announcements_Load(sender As Object, e As EventArgs)
+        ' Until a page is navigated to, the pane says there are no announcements.
+        If Url = "" Then axBrowser_NavigateError(Nothing, Nothing, Nothing, Nothing, False)
+    End Sub
+
     Private Sub GbxAnnouncements_Click(sender As Object, e As EventArgs) Handles GbxAnnouncements.Click
         UpdateAnnouncements(HoldFileOrUrl, ProgInfo.Id.ToString, ModInfo.Orgcode)
 

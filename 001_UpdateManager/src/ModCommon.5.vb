@@ -232,7 +232,7 @@ Partial Public Module ModCommon
         End Select
         Return returnvalue
     End Function
-    Public Function OrgcodexIn(OrgCodexs() As EnumOrgcodex) As Boolean
+    Public Function OrgcodexIn(ParamArray OrgCodexs() As EnumOrgcodex) As Boolean
         ' A Nothing array returns False here and in OrgcodexNotIn, so NotIn is not the negation of
         ' In for Nothing.
         If Not OrgCodexs Is Nothing Then OrgcodexIn = Array.IndexOf(OrgCodexs, ModInfo.Orgcodex) >= 0
@@ -240,7 +240,7 @@ Partial Public Module ModCommon
     Public Function OrgcodexIn(ByVal Arg As EnumOrgcodex) As Boolean
         Return OrgcodexIn(New EnumOrgcodex() {Arg})
     End Function
-    Public Function OrgcodexNotIn(ByVal Arg() As EnumOrgcodex) As Boolean
+    Public Function OrgcodexNotIn(ByVal ParamArray Arg() As EnumOrgcodex) As Boolean
         If Not Arg Is Nothing Then OrgcodexNotIn = Array.IndexOf(Arg, ModInfo.Orgcodex) = -1
     End Function
     Public Function OrgcodexNotIn(ByVal Arg As EnumOrgcodex) As Boolean
@@ -390,7 +390,7 @@ Partial Public Module ModCommon
                             ' The result stays Nothing when the file is missing or the section has
                             ' no lines.
                             ReDim Preserve IniRead(Counter)
-                            IniRead(Counter) = line
+                            IniRead.SetValue(line, Counter)
                             Counter += 1
                         End If
                 End Select

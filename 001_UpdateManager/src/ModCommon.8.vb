@@ -53,6 +53,8 @@ Partial Public Module ModCommon
     CMA
     CMA_CMD
     CMA_WCD
+    UPCJR_Senior
+    UPCSR_Invitational
   End Enum
 
   Public Enum EnumExt
@@ -139,6 +141,23 @@ Partial Public Module ModCommon
     JBQ = 92
     NBB = 93
     ZZ = 99
+    NFBBI
+    AHBBO
+    NABI
+    ABC
+    UPC
+    SBW
+    SBWJR
+    EducationalConnections
+    LibraryConnection
+    USQS
+    WMC
+    N
+    KNOWN
+    EVLEDEX
+    PRILANEX
+    TORLENOR
+    FENVAZO
   End Enum
 
   Public Enum EnumProgId

@@ -11,10 +11,6 @@ Partial Module ModCommon
   ''' Set only in development mode, to the letter of the drive labelled "MY BOOK".
   ''' </summary>
   Public NetworkHardDrive As String = String.Empty
-  Public Const UserCodeKEITHER = "USERA"
-  Public Const UserCodeJGORMAN = "USERB"
-  Public Const UserCodeRSMITH = "USERC"
-  Public Const UserCodeJSMITH = "USERD"
   Public Const PrinterPDF = "PrimoPDF"
   Public Const DuplicationCmaQuestionWriters = "©Northwind Software. FOR QUESTION WRITER USE ONLY. Please do not duplicate or distribute."
   Public Const DuplicationProhibited = "Please do not copy or scan. Thank you for your cooperation and integrity!"
@@ -86,10 +82,8 @@ Partial Module ModCommon
   Public Const CharJump As String = ChrW(47)
   Public Const CharJumpNotValid As String = ChrW(449)
   Public Const CharLetterSeparator As String = ChrW(183)
-  Public Const DashTwo As String = ChrW(45) & ChrW(45)
   Public Const DashBig As String = ChrW(8212)
   Public Const DashMed As String = ChrW(8211)
-  Public Const FileElipsesBase As String = "..." & ChrW(92)
   Public Const DateBlank As String = "#1/1/1900#"
   Public DateTimeNull As Date = "#1/1/0001 12:00:00 AM#"
   Public TimeNull As String = "Mon 12:00 AM"

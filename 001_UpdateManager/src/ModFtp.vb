@@ -4,7 +4,7 @@ Imports System.Net.Http
 Imports System.Windows.Forms
 Imports System.Xml
 
-Module ModFtp
+Public Module ModFtp
 
   Public Const UpdateManagerExe As String = "UpdateManager.exe"
 
@@ -1062,6 +1062,7 @@ Module ModFtp
     BrideRexComEmail
     BrideRexNetEmail
     AlteViaOrgEmail
+    App
   End Enum
 
   Public Enum EnumFtpResult

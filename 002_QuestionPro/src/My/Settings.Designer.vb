@@ -100,9 +100,9 @@ Namespace My
     Friend Module MySettingsProperty
         
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
-        Friend ReadOnly Property Settings() As Global.QuestionPro.My.MySettings
+        Friend ReadOnly Property Settings() As MySettings
             Get
-                Return Global.QuestionPro.My.MySettings.Default
+                Return MySettings.Default
             End Get
         End Property
     End Module

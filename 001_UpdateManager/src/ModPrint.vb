@@ -1,0 +1,64 @@
+Imports System.Drawing.Printing
+
+''' <summary>
+''' Starts print runs: page size, margins, and the preview or printer dialog.
+''' </summary>
+Public Module ModPrint
+
+    Public Enum EnumPaperSize
+        Letter
+        Bantam
+    End Enum
+
+    Public Structure StructXY
+        Dim X As Integer
+        Dim Y As Integer
+        Dim Height As Integer
+    End Structure
+
+    ''' <summary>
+    ''' Letter is 8.5 x 11 inches, Bantam 5.5 x 8.5 (hundredths of an inch).
+    ''' </summary>
+    Private Function PaperSizeGet(ByVal PaperSize As EnumPaperSize) As PaperSize
+        If PaperSize = EnumPaperSize.Bantam Then Return New PaperSize(PaperSize.ToString, 550, 850)
+        Return New PaperSize(PaperSize.ToString, 850, 1100)
+    End Function
+
+    ''' <summary>
+    ''' Previews Pdoc, or prints it after the printer dialog when ShowDialog is set.
+    ''' </summary>
+    Public Sub PdocStart(ByVal Pdoc As PrintDocument, ByVal PaperSize As EnumPaperSize, ByVal PrintAction As PrintAction, ByVal ShowDialog As Boolean)
+        Pdoc.DefaultPageSettings.PaperSize = PaperSizeGet(PaperSize)
+        If PrintAction = PrintAction.PrintToPreview Then
+            Using Ppd As New PrintPreviewDialog
+                Ppd.Document = Pdoc
+                Ppd.ShowDialog()
+            End Using
+        ElseIf ShowDialog Then
+            Using Pd As New PrintDialog
+                Pd.Document = Pdoc
+                If Pd.ShowDialog = DialogResult.OK Then Pdoc.Print()
+            End Using
+        Else
+            Pdoc.Print()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Sets the page of the run that sender starts. A margin of 0 keeps the default; Pdf sends
+    ''' the run to the PDF printer.
+    ''' </summary>
+    Public Sub PdocBeginPrint(ByVal sender As Object, ByVal PrintAction As PrintAction, Optional ByVal PaperSize As EnumPaperSize = EnumPaperSize.Letter, Optional ByVal Landscape As Boolean = False, Optional ByVal MarginLeft As Integer = 0, Optional ByVal MarginTop As Integer = 0, Optional ByVal MarginRight As Integer = 0, Optional ByVal MarginBottom As Integer = 0, Optional ByVal Pdf As Boolean = False)
+        Dim Pdoc As PrintDocument = sender
+        With Pdoc.DefaultPageSettings
+            .PaperSize = PaperSizeGet(PaperSize)
+            .Landscape = Landscape
+            If MarginLeft > 0 Then .Margins.Left = MarginLeft
+            If MarginTop > 0 Then .Margins.Top = MarginTop
+            If MarginRight > 0 Then .Margins.Right = MarginRight
+            If MarginBottom > 0 Then .Margins.Bottom = MarginBottom
+        End With
+        If Pdf Then Pdoc.PrinterSettings.PrinterName = PrinterPDF
+    End Sub
+
+End Module

@@ -1,0 +1,12 @@
+#!/bin/bash
+# Builds both programs through their test projects and runs every test under Mono and Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")"
+runner=${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
+status=0
+for proj in */*.Tests.vbproj; do
+  dotnet build -nologo -v q "$proj"
+  dll=$(dirname "$proj")/bin/Debug/net48/$(basename "$proj" .vbproj).dll
+  MONO_IOMAP=all xvfb-run -a mono "$runner" "$dll" || status=1
+done
+exit $status
