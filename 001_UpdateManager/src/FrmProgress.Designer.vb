@@ -20,7 +20,7 @@ Partial Class FrmProgress
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         Me.LabMessage = New System.Windows.Forms.Label()
-        Me.ButExCancel = New UpdateManager.ButtonEx()
+        Me.ButExCancel = New ButtonEx()
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
         Me.SuspendLayout()
         '

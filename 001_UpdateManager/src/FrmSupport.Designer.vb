@@ -29,10 +29,10 @@ Partial Class FrmSupport
         Me.LabFiles = New System.Windows.Forms.Label()
         Me.GbxPeriod = New System.Windows.Forms.GroupBox()
         Me.LabPeriod = New System.Windows.Forms.Label()
-        Me.Announcements1 = New UpdateManager.Announcements()
-        Me.LsvExFiles = New UpdateManager.ListViewEx()
-        Me.ButExTroubleReport = New UpdateManager.ButtonEx()
-        Me.ButExClose = New UpdateManager.ButtonEx()
+        Me.Announcements1 = New Announcements()
+        Me.LsvExFiles = New ListViewEx()
+        Me.ButExTroubleReport = New ButtonEx()
+        Me.ButExClose = New ButtonEx()
         Me.PanBottom.SuspendLayout()
         Me.TableLayoutPanel1.SuspendLayout()
         Me.GbxFiles.SuspendLayout()
@@ -130,7 +130,7 @@ Partial Class FrmSupport
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.LsvExFiles.CheckboxFromSelected = False
-        Me.LsvExFiles.CheckboxStyle = UpdateManager.ListViewEx.EnumCheckboxStyle.None
+        Me.LsvExFiles.CheckboxStyle = ListViewEx.EnumCheckboxStyle.None
         Me.LsvExFiles.FullRowSelect = True
         Me.LsvExFiles.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
         Me.LsvExFiles.HideSelection = False

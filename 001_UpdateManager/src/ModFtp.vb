@@ -1063,6 +1063,8 @@ Public Module ModFtp
     BrideRexNetEmail
     AlteViaOrgEmail
     App
+    QuestionPro
+    Reports
   End Enum
 
   Public Enum EnumFtpResult
