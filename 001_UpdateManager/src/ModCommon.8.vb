@@ -19,6 +19,7 @@ Partial Public Module ModCommon
     Enumeration
     Indent
     Column
+    Near
   End Enum
 
   Public Enum EnumCase
@@ -55,6 +56,10 @@ Partial Public Module ModCommon
     CMA_WCD
     UPCJR_Senior
     UPCSR_Invitational
+    Entry
+    INT2
+    INT3
+    RtrvlEntry
   End Enum
 
   Public Enum EnumExt
@@ -114,6 +119,8 @@ Partial Public Module ModCommon
     Loading
     Validating
     Syncing
+    Clear
+    ReFormatting
   End Enum
 
   ''' <summary>
@@ -158,6 +165,74 @@ Partial Public Module ModCommon
     PRILANEX
     TORLENOR
     FENVAZO
+    ABB
+    AddendaLG
+    AG_BBT
+    AGPRN
+    AM
+    ASV
+    BBL
+    BBQX
+    BBTU
+    BBY
+    BC
+    Bee
+    BELTETRA
+    Bowl
+    BQ
+    BTCGA
+    CMB
+    Donjey
+    DRARIVIO
+    DSF
+    ELDEREL
+    EnglishNonNum
+    EnglishNum
+    EnglishWordsNonNum
+    EnglishWordsNum
+    ESV
+    ETY
+    EXW
+    Fenvavo
+    FenvavoTest
+    FUL
+    Jos21
+    KJV
+    KJVA
+    LIS
+    Lordevan
+    MHC
+    MILEDEX
+    MOEP
+    Nas
+    NasIso
+    NET
+    NIV
+    NIVUK
+    ODBNEXT
+    ODBXP
+    PJST
+    Pririlor
+    PririlorTrans
+    QZS
+    RAP
+    SBC
+    SLG
+    STR
+    SYSAFEN
+    Syvavex
+    SyvavexTrans
+    TD
+    Thor
+    TNP
+    VGL
+    VGM
+    VGT
+    VGT_1
+    W
+    WB
+    Wescott21
+    WEY
   End Enum
 
   Public Enum EnumProgId
@@ -179,6 +254,7 @@ Partial Public Module ModCommon
     UpdateManager
     Android
     Apple
+    Pririlor
   End Enum
 
   Public Enum EnumSortOrder
@@ -223,6 +299,8 @@ Partial Public Module ModCommon
     Belvabex
     Talsalio
     MomOrDad
+    AdminX
+    Primary
   End Enum
 
   Public Enum EnumVerbiage

@@ -10,6 +10,8 @@ Public Module ModSettingsFile
         Str
         Int
         Bool
+        Font
+        Color
     End Enum
 
     Public Structure StructSettings
@@ -18,6 +20,8 @@ Public Module ModSettingsFile
         Dim Int As Integer
         Dim Str As String
         Dim Bool As Boolean
+        Dim Font As Font
+        Dim Color As Color
     End Structure
 
     ''' <summary>
@@ -27,9 +31,14 @@ Public Module ModSettingsFile
         With Settings(Index, Convert.ToInt32(Field))
             .Key = Field.ToString
             .Type = Type
-            .Str = CStr(Value)
-            If Type <> EnumSettingsType.Str Then .Int = CInt(Value)
-            If Type = EnumSettingsType.Bool Then .Bool = CBool(Value)
+            Select Case Type
+                Case EnumSettingsType.Font : .Font = Value
+                Case EnumSettingsType.Color : .Color = Value
+                Case Else
+                    .Str = CStr(Value)
+                    If Type <> EnumSettingsType.Str Then .Int = CInt(Value)
+                    If Type = EnumSettingsType.Bool Then .Bool = CBool(Value)
+            End Select
         End With
     End Sub
 
@@ -57,6 +66,8 @@ Public Module ModSettingsFile
                     Select Case .Type
                         Case EnumSettingsType.Int : .Int = CInt(Val(.Str))
                         Case EnumSettingsType.Bool : .Bool = (.Str = True.ToString)
+                        Case EnumSettingsType.Font : .Font = New FontConverter().ConvertFromInvariantString(.Str)
+                        Case EnumSettingsType.Color : .Color = ColorTranslator.FromHtml(.Str)
                     End Select
                 End If
             End With
@@ -74,6 +85,8 @@ Public Module ModSettingsFile
                     Select Case .Type
                         Case EnumSettingsType.Int : Values(.Key) = .Int.ToString
                         Case EnumSettingsType.Bool : Values(.Key) = .Bool.ToString
+                        Case EnumSettingsType.Font : Values(.Key) = New FontConverter().ConvertToInvariantString(.Font)
+                        Case EnumSettingsType.Color : Values(.Key) = ColorTranslator.ToHtml(.Color)
                         Case Else : Values(.Key) = .Str
                     End Select
                 End If

@@ -237,7 +237,7 @@ Partial Class FrmSelect
         Me.RangeMain.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
         Me.RangeMain.Location = New System.Drawing.Point(3, 13)
         Me.RangeMain.Name = "RangeMain"
-        Me.RangeMain.RangeFilter = QuestionPro.Range.EnumRangeFilter.None
+        Me.RangeMain.RangeFilter = QuestionPro.ModSt.EnumRangeFilter.None
         Me.RangeMain.ShowBreakdown = True
         Me.RangeMain.ShowBreakdownChapters = False
         Me.RangeMain.ShowBreakdownFromTo = True
@@ -375,7 +375,7 @@ Partial Class FrmSelect
         Me.RangeReview.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
         Me.RangeReview.Location = New System.Drawing.Point(3, 95)
         Me.RangeReview.Name = "RangeReview"
-        Me.RangeReview.RangeFilter = QuestionPro.Range.EnumRangeFilter.None
+        Me.RangeReview.RangeFilter = QuestionPro.ModSt.EnumRangeFilter.None
         Me.RangeReview.ShowBreakdown = False
         Me.RangeReview.ShowBreakdownChapters = False
         Me.RangeReview.ShowBreakdownFromTo = False
@@ -401,7 +401,7 @@ Partial Class FrmSelect
         Me.RangeReviewXP5.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
         Me.RangeReviewXP5.Location = New System.Drawing.Point(3, 126)
         Me.RangeReviewXP5.Name = "RangeReviewXP5"
-        Me.RangeReviewXP5.RangeFilter = QuestionPro.Range.EnumRangeFilter.None
+        Me.RangeReviewXP5.RangeFilter = QuestionPro.ModSt.EnumRangeFilter.None
         Me.RangeReviewXP5.ShowBreakdown = False
         Me.RangeReviewXP5.ShowBreakdownChapters = False
         Me.RangeReviewXP5.ShowBreakdownFromTo = False

@@ -86,7 +86,7 @@ Partial Class FrmSelectJeopardy
 		Me.RangeMain.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
 		Me.RangeMain.Location = New System.Drawing.Point(3, 16)
 		Me.RangeMain.Name = "RangeMain"
-		Me.RangeMain.RangeFilter = QuestionPro.Range.EnumRangeFilter.None
+		Me.RangeMain.RangeFilter = QuestionPro.ModSt.EnumRangeFilter.None
 		Me.RangeMain.ShowBreakdown = True
 		Me.RangeMain.ShowBreakdownChapters = False
 		Me.RangeMain.ShowBreakdownFromTo = True

@@ -50,8 +50,28 @@ Module ModMain
 
     '....import
     ImportFile
+    PathFileIn = ImportFile
+
+    SelectSetQuesPerText
 
   End Enum
+
+  ''' <summary>
+  ''' Older names of SettingsLocal columns.
+  ''' </summary>
+  Public Enum EnumSettings
+    QuizChkAnswer = EnumSettingsLocal.QuizShowAnswerFlag
+    QuizChkKeyword = EnumSettingsLocal.QuizShowKeywordFlag
+    iSetAutorefSetQuesPerText = EnumSettingsLocal.SelectSetQuesPerText
+  End Enum
+  Public Const iSetQuesOutputMode As Integer = EnumSettingsLocal.SelectOuputMode
+  Public Const iSetQuesSortOutOfStock As Integer = EnumSettingsLocal.SelectNewOnlyFlag
+  Public Const iSetSelectRefsNoDup As Integer = EnumSettingsLocal.SelectUniqueRefsFlag
+  Public Const iSetQuesMax As Integer = EnumSettingsLocal.SelectQuesMax
+  Public Const iSetSelectSetNbr As Integer = EnumSettingsLocal.SelectSetMax
+  Public Const iSetQuesSelectDistributionType As Integer = EnumSettingsLocal.SelectDistributionType
+  Public Const iSetQuesRandom As Integer = EnumSettingsLocal.SelectRandomFlag
+  Public Const iSetAutorefSetQuesPerText As Integer = EnumSettingsLocal.SelectSetQuesPerText
 
   ''' <summary>
   ''' Sets the type and default value of each local setting, and the path of the file that holds
@@ -116,6 +136,7 @@ Module ModMain
 
     '....import
     SettingsField(0, SettingsLocal, EnumSettingsLocal.ImportFile, ModSettingsFile.EnumSettingsType.Str, "")
+    SettingsField(0, SettingsLocal, EnumSettingsLocal.SelectSetQuesPerText, ModSettingsFile.EnumSettingsType.Str, "")
 
 
     Return

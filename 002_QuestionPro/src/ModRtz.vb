@@ -1011,6 +1011,7 @@ Module ModRtz
       TargetWord
       KeywordsUsingOccurs
       Uniques
+      Factsheet
    End Enum
    Public Enum EnumHiliteStyle
       None

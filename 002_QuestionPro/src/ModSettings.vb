@@ -8,6 +8,17 @@ Module ModSettings
   Public SettingsGlobalFile As String
   Public SettingsFontsFile As String
   Public SettingsColorsFile As String
+  Public SettingsQuesFile As String
+
+  'Study-data tables: each name is the table's and the prefix of its columns
+  Public Const SettingsFileprefixWordx As String = "Wordx"
+  Public Const SettingsFileprefixConcord As String = "Concord"
+  Public Const SettingsFileprefixTwoword As String = "Twoword"
+  Public Const SettingsFileprefixCommentary As String = "Commentary"
+  Public Const SettingsFileprefixDiscussion As String = "Discussion"
+  Public Const SettingsFileprefixSq As String = "Sq"
+  Public Const SettingsFileWposLabel As String = "Wpos"
+  Public Const SettingsFileKeyLabel As String = "Key"
 
   Public MyVersesFile As String
   Public MyStuffFile As String
@@ -43,6 +54,7 @@ Module ModSettings
     SpeechFlag
     SpeechVoice
     SpeechRate
+    option_people_places = PeoplePlacesFlag
   End Enum
   Public Enum EnumSettingsFonts
     Standard
@@ -65,6 +77,9 @@ Module ModSettings
     Wingdings3
     GoffikOutline
     Hussar
+    Fontx10ScriptText
+    Fontx11TranslationHebrew
+    Fontx12TranslationGreek
   End Enum
   Public Enum EnumSettingsColors
     Used0
@@ -115,6 +130,12 @@ Module ModSettings
     'UPCJR colors
     UPCJR_Junior
     UPCJR_Beginner
+    FENVAVO_People = UPCI_People
+    FENVAVO_Places = UPCI_Places
+    FENVAVO_BodyParts = UPCI_BodyParts
+    FENVAVO_Animals = UPCI_Animals
+    FENVAVO_RefProGold = UPCI_RefProGold
+    Highlight5_Green_Orange
   End Enum
 
   'Settings arrays
@@ -304,6 +325,18 @@ Module ModSettings
     SettingsGlobal(0, EnumSettingsGlobal.WavsPraise1).Str = "Praise1" & ExtWithDot(EnumExt.wav)
     SettingsGlobal(0, EnumSettingsGlobal.WavsPraise2).Str = "Praise2" & ExtWithDot(EnumExt.wav)
     SettingsGlobal(0, EnumSettingsGlobal.WavsPraise3).Str = "Praise3" & ExtWithDot(EnumExt.wav)
+  End Sub
+
+  ''' <summary>
+  ''' The question print options, all off, and the format indent, in Ques.txt.
+  ''' </summary>
+  Public Sub SettingsQuesInit()
+    SettingsQuesFile = PathAppDataSettings & "\Ques" & ExtWithDot(EnumExt.txt)
+    ReDim SettingsQues(0, [Enum].GetNames(GetType(EnumSettingsQues)).Length - 1)
+    For Each Field As EnumSettingsQues In [Enum].GetValues(GetType(EnumSettingsQues))
+      SettingsField(0, SettingsQues, Field, EnumSettingsType.Bool, False)
+    Next
+    SettingsField(0, SettingsQues, EnumSettingsQues.FormatIndent, EnumSettingsType.Int, 0)
   End Sub
 
   Public Sub SettingsStart()

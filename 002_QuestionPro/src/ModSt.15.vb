@@ -64,7 +64,7 @@ Partial Module ModSt
             Dim KeywordxEntryEntrx As Integer
             ' Locations(i) is kept in step with Keywords(i) and copied into the entry once reading
             ' ends.
-            Dim Locations(Rows - 1) As Generic.List(Of StructLocation)
+            Dim Locations(Rows - 1) As List(Of StructLocation)
 
             While SQLiteDr.Read
 
@@ -86,9 +86,9 @@ Partial Module ModSt
                             .Text = TextData.Wordxs(.WordxKey).Word
                             .Occurs = SqlGetValueInt(SQLiteDr, S.SettingsFileprefixWordx & "Keyword")
                             .Listid = TextData.Wordxs(Wordx).Keyword
-                            .Refxs = New Generic.List(Of Integer)
+                            .Refxs = New List(Of Integer)
                         End With
-                        Locations(KeywordxEntryEntrx) = New Generic.List(Of StructLocation)
+                        Locations(KeywordxEntryEntrx) = New List(Of StructLocation)
                         KeywordxEntryEntrx += 1
                     End If
                     Dim LocationX As New StructLocation
@@ -145,8 +145,8 @@ Partial Module ModSt
 
         Dim ConcordEntries() As StructConcord = ConcordDbread(Nothing, EnumSearchBy.WordxKey, WordxKey)
         If ConcordEntries IsNot Nothing Then
-            Dim Locs As New Generic.List(Of StructLocation)
-            Dim Refxs As New Generic.List(Of Integer)
+            Dim Locs As New List(Of StructLocation)
+            Dim Refxs As New List(Of Integer)
             For Each ConcordEntry As StructConcord In ConcordEntries
                 ' The given Refx is always excluded. With UniqueOnly, only the first location of
                 ' each other Refx is kept.
@@ -352,7 +352,7 @@ Partial Module ModSt
             Dim Rows As Integer = -1
             Dim SQLiteDr As SQLiteDataReader = X.SQLiteDr(SQLiteConn, Sql, Rows)
             If SQLiteDr.HasRows Then
-                Dim SqGlist As New Generic.List(Of StructSq)
+                Dim SqGlist As New List(Of StructSq)
                 While SQLiteDr.Read
                     Dim Refx As Integer = SqlGetValueInt(SQLiteDr, S.SettingsFileprefixSq & "Refx")
                     If RangeFilterSelectValid(Range.FilterSelect, Refx, True) Then
@@ -399,7 +399,7 @@ Partial Module ModSt
         ' and ModSql aliases. CInt(True) is -1, so the bold argument is -1 or 0. The prefix is
         ' appended again after each bullet and indent so that font and colour are restored.
         Dim S As String = RtzFontx(Fontx, Fontsize, CInt(BoldAnswerFlag)) & "├cf" & Colorx & "┤"
-        Dim SqNbrs As New Generic.List(Of String)
+        Dim SqNbrs As New List(Of String)
         For I As Integer = 1 To 8
             SqNbrs.Add(I.ToString & ".")
             SqNbrs.Add(I.ToString & "-")
@@ -657,7 +657,7 @@ Partial Module ModSt
 
     End Function
 
-    Public Function EnglishTextToValue(Arg As String, HeaderFlag As Boolean, ByRef Messages As Generic.List(Of String)) As Single
+    Public Function EnglishTextToValue(Arg As String, HeaderFlag As Boolean, ByRef Messages As List(Of String)) As Single
 
         Dim Entries() As StructEntry = EnglishValue(Arg, HeaderFlag, Messages)
 

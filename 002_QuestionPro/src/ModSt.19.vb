@@ -28,6 +28,8 @@ Partial Module ModSt
         ReverseAlphabetical
         ReverseChronological
         ReverseAlphabeticalByChapter
+        Jump
+        Reverse
     End Enum
 
     ''' <summary>
@@ -124,6 +126,27 @@ Partial Module ModSt
         ''' Concordance stands apart from the rest at 502.
         ''' </summary>
         Concordance = 502
+        BibleNameFirstName
+        BibleNameHumanPlural
+        BibleNamePlace
+        BuildA
+        BuildAWordLadder
+        Catg
+        Conjunctions
+        DatesString
+        DivineTitles
+        FamilyName
+        Intervals
+        Keyword
+        Lists1
+        Lists5
+        Manual
+        Names
+        Pref
+        Synonym
+        Values
+        Words
+        WordStudy
     End Enum
 
     Public Enum EnumOutlineElement
@@ -199,6 +222,8 @@ Partial Module ModSt
         TwoWord
         PutTogether
         Mystery
+        Acrostic
+        BlankerBloc
     End Enum
 
     Public Enum EnumRefStyle
@@ -223,6 +248,7 @@ Partial Module ModSt
         ConsecContinue
         ConsecEnd
         Proportional
+        FilterNothing = None
     End Enum
 
     Public Enum EnumRangeFilterSelect

@@ -201,7 +201,7 @@ Partial Module ModSt
         ReDim RangeChaptersSplit(ChaptersList.GetUpperBound(0))
         For CntChapters = 0 To ChaptersList.GetUpperBound(0)
             ' Val gives 0 for a piece that is not numeric.
-            RangeChaptersSplit(CntChapters) = CInt(Val(ChaptersList(CntChapters)))
+            RangeChaptersSplit.SetValue(CInt(Val(ChaptersList(CntChapters))), CntChapters)
         Next
     End Function
 

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports QuestionPro.NamespaceMain.ModCommon.EnumOrgcodex
+Imports QuestionPro.ModCommon.EnumOrgcodex
 
 Namespace NamespaceMain
 Public Class FrmMain
