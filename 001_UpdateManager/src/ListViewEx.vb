@@ -119,6 +119,32 @@ Public Class ListViewEx
         MyBase.OnItemSelectionChanged(e)
     End Sub
 
+    ''' <summary>
+    ''' Prints the list through ModListViewExReport.ReportPrint, on a report heading with the date,
+    ''' the page number and the list's Tag as title.
+    ''' </summary>
+    Public Sub Print(ByRef PdocSave As System.Drawing.Printing.PrintDocument, ByVal PrintAction As System.Drawing.Printing.PrintAction, ByVal HorizontalGridlines As Boolean, ByVal VerticalGridlines As Boolean)
+        Dim Report As New ModListViewExReport.StructReport With {
+            .Layout = ModListViewExReport.EnumReportHeading.Report,
+            .HorizontalGridlines = HorizontalGridlines,
+            .VerticalGridlines = VerticalGridlines}
+        ModListViewExReport.ReportPrint(Me, PdocSave, PrintAction, Report)
+    End Sub
+
+    ''' <summary>
+    ''' Reorders Groups by each group's Tag text, or its Header where it has no Tag. The items stay
+    ''' in their groups.
+    ''' </summary>
+    Public Sub SortGroups(ByVal Order As SortOrder)
+        If Order = SortOrder.None Then Exit Sub
+        Dim Sorted As ListViewGroup() = Groups.Cast(Of ListViewGroup).OrderBy(Function(G) If(G.Tag Is Nothing, G.Header, G.Tag.ToString), StringComparer.Ordinal).ToArray
+        If Order = SortOrder.Descending Then Array.Reverse(Sorted)
+        BeginUpdate()
+        Groups.Clear()
+        Groups.AddRange(Sorted)
+        EndUpdate()
+    End Sub
+
 End Class
 
 ''' <summary>

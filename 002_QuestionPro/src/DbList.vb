@@ -166,6 +166,21 @@ Friend Class DbList
     End Sub
 
     ''' <summary>
+    ''' Rebuilds the list from disk with cj, then checks again the files that were checked before
+    ''' and are still listed, matched on their full path.
+    ''' </summary>
+    Public Sub RefreshList()
+        Dim CheckedFullnames As New List(Of String)
+        For Each Item As ListViewItem In LsvExDb.CheckedItems
+            CheckedFullnames.Add(Item.SubItems("Fullname").Text)
+        Next
+        cj()
+        For Each Item As ListViewItem In LsvExDb.Items
+            If CheckedFullnames.Contains(Item.SubItems("Fullname").Text) Then Item.Checked = True
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Column names are the keys used by every SubItems("...") lookup in this class. Renaming one
     ''' breaks those lookups. Fullname and Message start at width 0.
     ''' </summary>

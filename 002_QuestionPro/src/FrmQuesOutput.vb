@@ -4,7 +4,6 @@ Option Explicit On
 Imports System.Drawing.Printing
 Imports System.Globalization
 Imports System.IO
-Imports DevComponents.DotNetBar
 Imports QuestionPro.ModListViewExReport
 Imports QuestionPro.ModQues
 Imports QuestionPro.ModQuesRegulation

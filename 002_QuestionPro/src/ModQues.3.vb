@@ -5,8 +5,6 @@ Imports QuestionPro.ModVb
 Imports QuestionPro.ModCommon
 Imports QuestionPro.ModStJudge
 Imports System.Drawing
-Imports DevComponents.DotNetBar
-Imports DevComponents.Editors.DateTimeAdv
 
 Partial Module ModQues
     Public Const ColNameQuesCategory As String = "Category"

@@ -1,4 +1,3 @@
-Imports DevComponents.DotNetBar
 Imports System.Drawing.Imaging
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement
 

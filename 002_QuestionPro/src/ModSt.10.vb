@@ -2,7 +2,6 @@ Imports System.Collections.Generic
 Imports System.Data.SQLite
 Imports System.Diagnostics
 Imports System.Windows.Forms
-Imports DevComponents.DotNetBar
 Imports QuestionPro.ModCommon
 Imports QuestionPro.ModDb
 Imports QuestionPro.ModRtz

@@ -1,4 +1,3 @@
-Imports DevComponents.DotNetBar.Controls
 
 Partial Module ModSt
 

@@ -1,4 +1,3 @@
-Imports DevComponents.DotNetBar
 Imports System.Data.SQLite
 Imports System.Security.Cryptography
 Imports VB = Microsoft.VisualBasic
