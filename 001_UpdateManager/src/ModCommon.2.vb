@@ -101,11 +101,15 @@ Partial Public Module ModCommon
                 LnkWeb.Text = "www.studypointstore.example"
         End Select
     End Sub
+    Public Sub FrmInit(ByRef Frm As Form, ImgTemp As Image, TextTemp As String, ByRef PanBar As Panel, But As Object, ParamArray MoreButs() As Object)
+        FrmInit(Frm, ImgTemp, TextTemp, PanBar, {But}.Concat(MoreButs).ToArray)
+    End Sub
     Public Sub FrmInit(ByRef Frm As Form,
                             ImgTemp As Image,
-                            TextTemp As String,
-                            ByRef PanBar As Panel,
-                            ByRef Buts As Object())
+                            Optional TextTemp As String = "",
+                            Optional ByRef PanBar As Panel = Nothing,
+                            Optional Buttons As Object() = Nothing)
+        Dim Buts As Object() = Buttons
         If ImgTemp IsNot Nothing Then Frm.Icon = BmpIcon(ImgTemp)
         If TextTemp <> "" Then
             ' Menu-style text such as "&Settings..." becomes "Settings".
@@ -367,16 +371,16 @@ Partial Public Module ModCommon
         Return Ret
     End Function
     Public Sub LsvColAdd(ByRef Lsv As ListView,
-                         NameTemp As String,
-                         TextTemp As String,
-                         WidthTemp As Integer,
-                         TextalignTemp As HorizontalAlignment,
-                         Imagekey As String,
-                         ImageFlag As Boolean)
+                         Optional NameTemp As String = "",
+                         Optional TextTemp As String = "",
+                         Optional WidthTemp As Integer = 60,
+                         Optional TextalignTemp As HorizontalAlignment = HorizontalAlignment.Left,
+                         Optional Imagekey As String = "",
+                         Optional ImageFlag As Boolean = False)
         Dim LsvCol As ColumnHeader = Lsv.Columns.Add(NameTemp, TextTemp, WidthTemp, TextalignTemp, Imagekey)
         LsvCol.Tag = Val(ImageFlag)
     End Sub
-    Public Sub LsvColWidth(ByRef Lsv As ListView, IndexKey As String, ScrollBarsFlag As Boolean)
+    Public Sub LsvColWidth(ByRef Lsv As ListView, IndexKey As String, Optional ScrollBarsFlag As Boolean = False)
         Dim ColX As Integer
         Dim Width As Integer
         If Lsv.Columns.Count > 0 Then

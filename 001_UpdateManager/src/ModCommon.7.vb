@@ -362,7 +362,7 @@ Partial Module ModCommon
 
   End Sub
 
-  Public Function HtmlStyle(Args() As String) As String
+  Public Function HtmlStyle(ParamArray Args() As String) As String
     Dim S As String = String.Empty
     ' Args alternate name and value, so an odd count throws. {"color","red","width","10px"} gives
     ' "color:red; width:10px;".
@@ -375,7 +375,7 @@ Partial Module ModCommon
     Return S
   End Function
 
-  Public Function HtmlTag(Tag As String, Args() As String) As String
+  Public Function HtmlTag(Tag As String, ParamArray Args() As String) As String
     Dim S As String = "<" & Tag & " "
     ' Same pairing as HtmlStyle. An empty Args gives "<" & Tag & " >".
     For ctr = 0 To Args.Length - 1 Step 2

@@ -59,7 +59,7 @@ Partial Public Module ModCommon
     ''' Takes the first Brackets pair (such as "&lt;&gt;") found from Start out of Arg and returns the
     ''' rest; Tag gets the bracketed text, brackets included. Length -1 searches to the end.
     ''' </summary>
-    Public Function BracketsDelete(ByVal Brackets As String, ByVal Arg As String, ByRef Tag As String, ByVal Start As Integer, ByVal Length As Integer, ByVal Trim As Boolean) As String
+    Public Function BracketsDelete(ByVal Brackets As String, ByVal Arg As String, Optional ByRef Tag As String = "", Optional ByVal Start As Integer = 0, Optional ByVal Length As Integer = -1, Optional ByVal Trim As Boolean = False) As String
         If Length < 0 Then Length = Arg.Length - Start
         Dim Open As Integer = Arg.IndexOf(Brackets.Substring(0, 1), Start, Length)
         Dim Close As Integer = If(Open < 0, -1, Arg.IndexOf(Brackets.Substring(1, 1), Open))
@@ -142,6 +142,16 @@ Partial Public Module ModCommon
         If Free.Count = 0 Then Return -1
         RandomGetUsed = Free(RandomX.Next(Free.Count))
         Used(RandomGetUsed) = True
+    End Function
+
+    ''' <summary>
+    ''' The same, with the used indexes kept in a list, to which the index drawn is added.
+    ''' </summary>
+    Public Function RandomGetUsed(ByVal Low As Integer, ByVal High As Integer, ByVal Used As List(Of Integer), ByVal Exclude As Integer) As Integer
+        Dim Free As List(Of Integer) = Enumerable.Range(Low, Math.Max(0, High - Low + 1)).Where(Function(Ix) Not Used.Contains(Ix) And Ix <> Exclude).ToList
+        If Free.Count = 0 Then Return -1
+        RandomGetUsed = Free(RandomX.Next(Free.Count))
+        Used.Add(RandomGetUsed)
     End Function
 #End Region
 End Module

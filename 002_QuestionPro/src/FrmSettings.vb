@@ -809,6 +809,31 @@ RedoProc:
   '
   'Populate fonts tab
   '****
+  Private Sub LoadColors()
+    LsvExColors.Initialized = False
+    LsvColAdd(LsvExColors, "Checkbox", "", 20, HorizontalAlignment.Left, "", False)
+    LsvColAdd(LsvExColors, "Color", "", 40, HorizontalAlignment.Left, "", False)
+    LsvColAdd(LsvExColors, "ColDescrip", "", 0, HorizontalAlignment.Left, "", False)
+    LsvColWidth(LsvExColors, "ColDescrip", True)
+    LsvExColors.Items.Clear()
+    ' One row per colour slot; older names of a slot share its row.
+    For Each Color As EnumSettingsColors In System.Enum.GetValues(GetType(EnumSettingsColors)).Cast(Of EnumSettingsColors).Distinct
+      Dim lvi As ListViewItem = LsvItemAdd(LsvExColors, False, "")
+      lvi.UseItemStyleForSubItems = False
+      LsvSubitem(lvi, "Color", "", -1)
+      lvi.SubItems("Color").BackColor = SettingsColors(0, Color).Color
+      LsvSubitem(lvi, "ColDescrip", Color.ToString.Replace("_", " "), -1)
+      lvi.Tag = CInt(Color).ToString
+    Next
+    ChkColorsBypassKeywordHiliting.Checked = SettingsGlobal(0, 1).Bool
+    ChkColorsPeoplePlaces.Checked = SettingsGlobal(0, 2).Bool
+    ChkColorsUnderlineTips.Checked = SettingsGlobal(0, 3).Bool
+    RadColorsHiliteBox.Checked = SettingsGlobal(0, 4).Int = 8
+    RadColorsHiliteInv.Checked = SettingsGlobal(0, 4).Int = 4
+    LsvExColors.Initialized = True
+    LsvExColors.Items(0).Checked = True
+  End Sub
+
   Private Sub LoadFonts()
 
     'Initialize

@@ -4,8 +4,9 @@ Public Module ModListViewEx
     ''' A numeric IndexKey is taken as a column index, and anything else as a column name. The item
     ''' must already belong to a ListView and hold a subitem at that index.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub LsvSubitem(ByRef Item As ListViewItem, ByVal IndexKey As String, _
-                          ByVal Text As String, ByVal ImageIndexKey As String)
+                          ByVal Text As String, Optional ByVal ImageIndexKey As String = "")
         Dim Index As Integer
         If IsNumeric(IndexKey) Then
             Index = CInt(IndexKey)

@@ -331,6 +331,10 @@ Partial Module ModSt
 
         End Select
     End Function
+    Function UpciLocatorGet(Refx As Integer, Optional AsSuffixFlag As Boolean = False) As String
+        Dim Locator As String = TextData.Verses(Refx)._Locator.ToString & "-" & TextData.Verses(Refx)._SectionId
+        Return If(AsSuffixFlag, $"{ChrW(160)}({Locator})", Locator)
+    End Function
     Function FenvavoLocatorGet(Refx As Integer, Optional AsSuffixFlag As Boolean = False) As String
         Dim Locator As String = String.Empty
         If ForceBreakdownMode Then

@@ -612,7 +612,7 @@ Partial Module ModSt
    End Function
 
    Function WposToPosiFromRefx(Refx As Integer, Wpos As Integer) As Integer
-      Dim Ver As StructVerse = TextData.Verses(Refx)
+      Dim Ver As StructTextData.StructVerse = TextData.Verses(Refx)
       With Ver
          ' The verse is reparsed on every call.
          Dim Parses As StructParse() = ParseText(.Text, False, 0, False)
@@ -621,7 +621,7 @@ Partial Module ModSt
    End Function
 
    Function PosiToWposFromRefx(Refx As Integer, Posi As Integer) As Integer
-      Dim Ver As StructVerse = TextData.Verses(Refx)
+      Dim Ver As StructTextData.StructVerse = TextData.Verses(Refx)
       With Ver
          Dim Parses As StructParse() = ParseText(.Text, False, 0, False)
          PosiToWposFromRefx = PosiToWpos(Parses, Posi)
