@@ -4,6 +4,10 @@ set -euo pipefail
 cd "$(dirname "$0")"
 runner=${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 status=0
+# UpdateManager's job tests talk to the local servers: start them when one does not answer.
+for port in 443 21 587; do
+  (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null || { bash servers/start-servers.sh; break; }
+done
 for proj in */*.Tests.vbproj; do
   dotnet build -nologo -v q "$proj"
   dll=$(dirname "$proj")/bin/Debug/net48/$(basename "$proj" .vbproj).dll

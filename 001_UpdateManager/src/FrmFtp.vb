@@ -111,7 +111,7 @@ Friend Class FrmFtp
         '---Messages---
         Dim Msg As String = String.Empty
         Select Case FtpResult
-            Case ModFtp.EnumFtpResult.NotConnected, ModFtp.EnumFtpResult.InternetError, ModFtp.EnumFtpResult.FolderDoesNotExist
+            Case ModFtp.EnumFtpResult.NotConnected, ModFtp.EnumFtpResult.InternetError, ModFtp.EnumFtpResult.FolderDoesNotExist, ModFtp.EnumFtpResult.NoManifest
                 'Units and folder missing messaged within
                 ModFtp.FtpVersionCheckResultDescrip(PublicGetQuestions)
             Case ModFtp.EnumFtpResult.UpToDate
@@ -150,7 +150,6 @@ Friend Class FrmFtp
 
             For r = 0 To ListFtpFilesToDownload.Count - 1
                 If ListFtpFilesToDownload(r).LocalFi.Name.ToLower = "UpdateManager.exe".ToLower Then
-                    PublicUpdateManagerFlag = True
                     'Endure the current UpdateManager.Exe (rename from UpdateManager.exe) is renamed and download if something better is available
                     Dim Updated As ModFtp.StructFtpFile = ListFtpFilesToDownload(r)
                     Updated.LocalFi = New FileInfo(ListFtpFilesToDownload(r).LocalFi.FullName.Replace("UpdateManager.exe", "XUpdateManager.exe"))
@@ -161,12 +160,13 @@ Friend Class FrmFtp
                 End If
             Next r
             ModFtp.FtpDownload(ListFtpFilesToDownload, "File(s)")
+            PublicUpdateManagerFlag = ListFtpFilesToDownload.Exists(Function(F) F.Success AndAlso F.LocalFi.Name = "XUpdateManager.exe")
             If ProgInfo.Id = EnumProgId.UpdateManager Then
-                If PathAppDataDatabases <> "" Then
+                If PublicPathToUpdateables <> "" Then
                     'Sometimes non-updateable files are passed and filtered out above
                     If FileinfoUpdateables.Count > 0 Then
                         For Each FileInfoUpdateable As FileInfo In FileinfoUpdateables
-                            Dim DbInfoTemp As New FileInfo(PathAppDataDatabases & "\" & FileInfoUpdateable.Name)
+                            Dim DbInfoTemp As New FileInfo(PublicPathToUpdateables & "\" & FileInfoUpdateable.Name)
                             FileInfoUpdateable.CopyTo(DbInfoTemp.FullName, True)
                         Next FileInfoUpdateable
                     End If
@@ -182,6 +182,7 @@ Friend Class FrmFtp
                         Dim AllSettings(0, 0) As ModSettingsFile.StructSettings
                         With AllSettings(0, 0)
                             .Key = Filename
+                            .Type = ModSettingsFile.EnumSettingsType.Int
                             .Int = Ftp.RemoteVersion
                         End With
                         ModSettingsFile.SettingsSave(0, SettingsFileInfo.FullName, AllSettings)

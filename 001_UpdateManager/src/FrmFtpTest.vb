@@ -21,7 +21,7 @@ Public Class FrmFtpTest
     ' Repaints now so the new row appears before the blocking call below.
     LsvExTest.Refresh()
     Dim FtpFiles = FtpDirFiles(EnumFtpConnectTo.BrideRexCom, "/UpdateManager/" & ModInfo.SeasonAndSub, "", True, False, False)
-    If FtpFiles IsNot Nothing Then
+    If FtpFiles.Count > 0 Then
       LsvSubitem(lviSub, ColnameResult, "", "ActionSuccess")
     Else
       LsvSubitem(lviSub, ColnameResult, "", "ActionFailure")
@@ -41,8 +41,8 @@ Public Class FrmFtpTest
       .RemoteRoute = "/UpdateManager/" & ModInfo.SeasonAndSub
       .RemoteFilename = "Manifest.xml"
     End With
-    Dim result = FtpDownload(MyRemoteFile, "")
-    If result = True Then
+    FtpDownload(MyRemoteFile, "")
+    If MyRemoteFile.Success Then
       LsvSubitem(lviSub, ColnameResult, "", "ActionSuccess")
       MyRemoteFile.LocalFi.Delete()
     Else

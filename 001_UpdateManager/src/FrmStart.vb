@@ -38,6 +38,10 @@ Public Class FrmStart
                 ThisDirInfo.Delete(True)
             End If
         Next
+        ' The jobs write into these folders, so they are made again as CommonStart makes them.
+        For Each ThisPath In {PathAppDataDatabases, PathAppDataDownloads, PathAppDataLogs, PathAppDataSettings, PathAppDataTemp, PathAppDataUndo}
+            IO.Directory.CreateDirectory(ThisPath)
+        Next
 
         MessageBox.Show("Done.", ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub

@@ -774,6 +774,7 @@ Public Module ModFtp
     Dim SFtpFilesReturn As New List(Of StructFtpFile)
     Dim TargetOrgcodes As New List(Of String)
 
+    FtpResult = EnumFtpResult.Connecting
     If Not Drivers Is Nothing AndAlso Drivers.Count > 0 Then
       TargetOrgcodes.AddRange(Drivers)
     Else
@@ -826,7 +827,9 @@ Public Module ModFtp
       Next
     End If
 
-    If SFtpFilesReturn.Count = 0 Then
+    If FtpResult <> EnumFtpResult.Connecting Then
+      'Keeps NoManifest or InternetError
+    ElseIf SFtpFilesReturn.Count = 0 Then
       FtpResult = EnumFtpResult.UpToDate
     Else
       FtpResult = EnumFtpResult.NeedsUpdating
@@ -983,7 +986,7 @@ Public Module ModFtp
         Msg = "Connecting To the internet To see If any files need To be updated."
       Case EnumFtpResult.NotConnected
         Msg = "This computer Is Not connected To the internet, Or access Is being blocked."
-      Case EnumFtpResult.InternetError
+      Case EnumFtpResult.InternetError, EnumFtpResult.NoManifest
         Msg = "Error connecting To the internet To check file status."
       Case EnumFtpResult.FolderDoesNotExist
         Msg = "Update information Not found. This product's support period might have expired."

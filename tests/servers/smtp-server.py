@@ -15,6 +15,9 @@ def drop_dsn(arg):
 
 
 class Server(SMTP):
+    # Mono's SmtpClient sends an HTML body as one line; a real server (postfix) takes long lines.
+    line_length_limit = 1 << 20
+
     async def smtp_MAIL(self, arg):
         await super().smtp_MAIL(drop_dsn(arg))
 

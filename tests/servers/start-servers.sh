@@ -62,8 +62,10 @@ fi
 
 # 4. Served tree and sample data (FTP and HTTPS see the same folders)
 UPD=$ROOT/files/UpdateManager/$SEASON_AND_SUB
-mkdir -p "$UPD" "$ROOT/files/announcements" "$ROOT/files/Users"
+SELF=$ROOT/files/UpdateManager/selfupdate      # a newer UpdateManager.exe, for the self-update test
+mkdir -p "$UPD" "$SELF" "$ROOT/files/announcements" "$ROOT/files/Users"
 cp "$HERE/data/Manifest.xml" "$HERE"/data/Sample.* "$UPD/"
+cp "$HERE/data/Manifest.xml" "$HERE"/data/UpdateManager.exe.* "$SELF/"
 cp "$HERE/data/updatemanager.html" "$ROOT/files/announcements/"
 
 # 5. FTP user with write access under /files
