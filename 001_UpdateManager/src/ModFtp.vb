@@ -872,7 +872,7 @@ Public Module ModFtp
     Return Filename.Trim("."c, " "c).Length > 0
   End Function
 
-  Public Function FtpUpload(ConnectTo As EnumFtpConnectTo, LocalFi As FileInfo, RemoteRoute As String, RemoteFilename As String, DeleteAfterUpload As Boolean, Subject As String, ByRef ErrorMessage As String) As Boolean
+  Public Function FtpUpload(ConnectTo As EnumFtpConnectTo, LocalFi As FileInfo, RemoteRoute As String, RemoteFilename As String, DeleteAfterUpload As Boolean, Optional Subject As String = "", Optional ByRef ErrorMessage As String = "") As Boolean
     Dim SFtpFiles As New List(Of StructFtpFile)
     Dim SFtpFile As StructFtpFile
     Dim Success As Boolean

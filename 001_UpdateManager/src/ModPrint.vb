@@ -45,6 +45,17 @@ Public Module ModPrint
     End Sub
 
     ''' <summary>
+    ''' The same, starting from the printer chosen last time (kept in PdocSave) and keeping the
+    ''' one chosen now.
+    ''' </summary>
+    Public Sub PdocStart(ByRef PdocSave As PrintDocument, ByVal Pdoc As PrintDocument, ByVal PaperSize As EnumPaperSize, ByVal PrintAction As PrintAction, ByVal ShowDialog As Boolean)
+        If PdocSave IsNot Nothing Then Pdoc.PrinterSettings = PdocSave.PrinterSettings
+        PdocStart(Pdoc, PaperSize, PrintAction, ShowDialog)
+        If PdocSave Is Nothing Then PdocSave = New PrintDocument
+        PdocSave.PrinterSettings = Pdoc.PrinterSettings
+    End Sub
+
+    ''' <summary>
     ''' Sets the page of the run that sender starts. A margin of 0 keeps the default; Pdf sends
     ''' the run to the PDF printer.
     ''' </summary>
@@ -59,6 +70,13 @@ Public Module ModPrint
             If MarginBottom > 0 Then .Margins.Bottom = MarginBottom
         End With
         If Pdf Then Pdoc.PrinterSettings.PrinterName = PrinterPDF
+    End Sub
+
+    ''' <summary>
+    ''' Sets the page of a question set's run, as PdocBeginPrint does.
+    ''' </summary>
+    Public Sub PdocBeginPrintSet(ByVal sender As Object, ByVal PrintAction As PrintAction, ByVal PaperSize As EnumPaperSize, ByVal Landscape As Boolean, ByVal MarginLeft As Integer, ByVal MarginTop As Integer, ByVal MarginRight As Integer, ByVal MarginBottom As Integer, ByVal Pdf As Boolean)
+        PdocBeginPrint(sender, PrintAction, PaperSize, Landscape, MarginLeft, MarginTop, MarginRight, MarginBottom, Pdf)
     End Sub
 
 End Module

@@ -23,6 +23,13 @@ Public Module ModSql
         Return If(String.IsNullOrWhiteSpace(Sql), "", " WHERE " & Sql)
     End Function
 
+    ''' <summary>
+    ''' A WHERE clause joining the conditions with AND.
+    ''' </summary>
+    Public Function SqlWhere(Sqls As List(Of String)) As String
+        Return SqlWhere(String.Join(" AND ", Sqls.Where(Function(S) S <> "")))
+    End Function
+
     Public Function SqlAnd(Sql As String, Add As String) As String
         Return SqlJoin(Sql, Add, " AND ")
     End Function
