@@ -1486,7 +1486,7 @@ Module ModRtz
    ''' size keeps the current size at print time. Math.Abs turns a VB True (-1) into 1, which the
    ''' print side reads as on.
    ''' </summary>
-   Public Function RtzFontx(ByVal Fontx As ModSettings.EnumSettingsFonts, ByVal Fontsize As Single, ByVal BoldFlag As Integer, ByVal ItalicFlag As Integer, ByVal UnderlineFlag As Integer) As String
+   Public Function RtzFontx(ByVal Fontx As ModSettings.EnumSettingsFonts, ByVal Fontsize As Single, Optional ByVal BoldFlag As Integer = 0, Optional ByVal ItalicFlag As Integer = 0, Optional ByVal UnderlineFlag As Integer = 0) As String
       If Fontsize > 0 Then PrintFont = ModCommon.FontSet(ModSettings.SettingsFonts(0, Fontx).Font.Name, Fontsize, Math.Abs(BoldFlag) <> 0, Math.Abs(ItalicFlag) <> 0, Math.Abs(UnderlineFlag) <> 0)
       Return RtzFont & RtfF & Fontx & RtfFs & CInt(Fontsize * 2).ToString & RtfB & Math.Abs(BoldFlag).ToString & RtfI & Math.Abs(ItalicFlag).ToString & RtfUl & Math.Abs(UnderlineFlag).ToString & "┤"
    End Function
@@ -1714,7 +1714,7 @@ Module ModRtz
    ''' \tx200\tx400. StudyText sets both indents to 0, Ref and RefWithCodes set a hanging indent,
    ''' and Concordance and Commentary leave the caller's values as they are.
    ''' </summary>
-   Public Function RtfTabTable(ByVal TabTable As EnumTabTable, ByVal Fontsize As Single, ByRef Hangingindent As Long, ByRef Indent As Long) As String
+   Public Function RtfTabTable(ByVal TabTable As EnumTabTable, ByVal Fontsize As Single, Optional ByRef Hangingindent As Long = 0, Optional ByRef Indent As Long = 0) As String
       Dim CondenseFloat = (Fontsize * 0.75)
       Dim CellTabs() As Integer = Nothing
       Select Case TabTable

@@ -665,8 +665,8 @@ Partial Module ModSt
     Public Function ConcordDbread(Range As StructRange,
                                       SearchBy As EnumSearchBy,
                                       I As Integer,
-                                      Pattern As String,
-                                      ShowProgressFlag As Boolean) As StructConcord()
+                                      Optional Pattern As String = "",
+                                      Optional ShowProgressFlag As Boolean = False) As StructConcord()
         Return ConcordDbread(Range, SearchBy, New Integer() {I}, I, Pattern, ShowProgressFlag)
 
     End Function

@@ -129,23 +129,23 @@ Partial Module ModSt
         BibleNameFirstName
         BibleNameHumanPlural
         BibleNamePlace
+        FamilyName
+        Words
+        Conjunctions
+        Lists1
+        Lists5
         BuildA
         BuildAWordLadder
         Catg
-        Conjunctions
         DatesString
         DivineTitles
-        FamilyName
         Intervals
         Keyword
-        Lists1
-        Lists5
         Manual
         Names
         Pref
         Synonym
         Values
-        Words
         WordStudy
     End Enum
 

@@ -2,7 +2,7 @@ Option Explicit On
 Imports System.Data.SQLite
 Partial Module ModSt
 
-    Public Function FileSt(NormalFlag As Boolean) As String
+    Public Function FileSt(Optional NormalFlag As Boolean = False) As String
         'used for St.datadb and Orown.datadb
         Dim FileNameBase As String = String.Empty
         ' The Georg file is chosen only for the Georg program when NormalFlag is False.
@@ -205,7 +205,7 @@ Partial Module ModSt
         Next
     End Function
 
-    Public Function RangeSql(Range As StructRange, Field As String, LowHighFlag As Boolean, ChapterFlag As Boolean, QuesFlag As Boolean) As String
+    Public Function RangeSql(Range As StructRange, Field As String, Optional LowHighFlag As Boolean = False, Optional ChapterFlag As Boolean = False, Optional QuesFlag As Boolean = False) As String
         RangeSql = String.Empty
 
         ' Outside JBQ, question keys are used only in ForceBreakdownMode.

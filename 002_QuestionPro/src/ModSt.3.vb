@@ -278,7 +278,7 @@ Partial Module ModSt
 
 #Region "Filter"
 
-    Public Function RangeFilterSelectValid(ByVal RangeFilterSelect As EnumRangeFilterSelect, ByVal Refx As Integer, ByVal ConsecAll As Boolean) As Boolean
+    Public Function RangeFilterSelectValid(ByVal RangeFilterSelect As EnumRangeFilterSelect, ByVal Refx As Integer, Optional ByVal ConsecAll As Boolean = False) As Boolean
         '   version 2018.11.29
 
         Dim Valid As Boolean

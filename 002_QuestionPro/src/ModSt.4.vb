@@ -634,7 +634,7 @@ Alldone:
       ReDim RefxsInit(RefxHigh - RefxLow)
       Dim uRef As Integer = RefxsInit.GetUpperBound(0)
       For ix = 0 To uRef
-         RefxsInit(ix) = RefxLow + ix
+         RefxsInit.SetValue(RefxLow + ix, ix)
       Next
    End Function
 

@@ -548,6 +548,40 @@ Partial Module ModSt
    End Function
 
    ''' <summary>
+   ''' The verse parse of the jump builders (JumpCalc, JumpToEntry): ParseText's words without the
+   ''' lookup, where a "/" jump marker standing alone in Text is no word. JumpBegAddDelim keeps that
+   ''' marker at the end of the Aft of the word before it; otherwise it is left out. JumpEndTextPos
+   ''' above 0 is the 1-based position in Text where the jump end starts, and the first word there
+   ''' gets the "\" marker ahead of its Bef. With ToggleCarryOver, DelayParsePassage (text held back
+   ''' from the verse before) is parsed ahead of Text, so its words come first.
+   ''' </summary>
+   Public Function ParseText(Text As String, DelayParsePassage As String, JumpBegAddDelim As Boolean, JumpEndTextPos As Integer, ToggleCarryOver As Boolean) As StructParse()
+      Dim Lead As String = If(ToggleCarryOver AndAlso DelayParsePassage <> "", DelayParsePassage.Trim & " ", "")
+      Dim Parses As New List(Of StructParse)(ParseText(Lead & Text, False, 0, False))
+      For W = Parses.Count - 1 To 1 Step -1
+         If Parses(W).Word = "/" Then
+            If JumpBegAddDelim Then
+               Dim Prev As StructParse = Parses(W - 1)
+               Prev.Aft &= Parses(W).Full
+               Prev.Full &= Parses(W).Full
+               Parses(W - 1) = Prev
+            End If
+            Parses.RemoveAt(W)
+         End If
+      Next
+      If JumpEndTextPos > 0 Then
+         Dim E As Integer = Parses.FindIndex(1, Function(X) X.Posi - Lead.Length + 1 >= JumpEndTextPos)
+         If E > 0 Then
+            Dim P As StructParse = Parses(E)
+            P.Bef = "\" & P.Bef
+            P.Full = "\" & P.Full
+            Parses(E) = P
+         End If
+      End If
+      Return Parses.ToArray
+   End Function
+
+   ''' <summary>
    ''' Extract substring from parsed text
    ''' </summary>
    ''' <param name="Arg"></param>

@@ -10,7 +10,7 @@ Partial Module ModSt
     ''' HiliteMode.Refxs(0) must be set whenever jumps, manlists, cross references or chapter or
     ''' verse keyword modes are on.
     ''' </summary>
-    Public Function HiliteFormat(ByVal Arg As String, ByVal HiliteMode As StructHiliteMode, ByRef Hilites() As StructHilite, ByVal HtagFlag As Boolean, ByRef Htags() As StructHtag, ByRef HtagSelstart As Long, ByVal Fontx As Integer, ByVal Fontsize As Single, ByVal InsertBeforeAft As String) As String
+    Public Function HiliteFormat(ByVal Arg As String, ByVal HiliteMode As StructHiliteMode, Optional ByRef Hilites() As StructHilite = Nothing, Optional ByVal HtagFlag As Boolean = False, Optional ByRef Htags() As StructHtag = Nothing, Optional ByRef HtagSelstart As Long = 0, Optional ByVal Fontx As Integer = EnumSettingsFonts.Standard, Optional ByVal Fontsize As Single = 0, Optional ByVal InsertBeforeAft As String = "") As String
 
         ' ============================================================================================
         ' given unformatted text arg, format it according to hilitestyle, htags, and hilites
