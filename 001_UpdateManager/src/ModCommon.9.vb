@@ -56,18 +56,21 @@ Partial Public Module ModCommon
     End Function
 
     ''' <summary>
-    ''' Takes the first Brackets pair (such as "&lt;&gt;") found from Start out of Arg and returns the
-    ''' rest; Tag gets the bracketed text, brackets included. Length -1 searches to the end.
+    ''' Takes every Brackets pair (such as "&lt;&gt;") that opens from Start out of Arg and returns
+    ''' the rest; Tag gets the first bracketed text, brackets included. Length -1 searches to the end.
     ''' </summary>
     Public Function BracketsDelete(ByVal Brackets As String, ByVal Arg As String, Optional ByRef Tag As String = "", Optional ByVal Start As Integer = 0, Optional ByVal Length As Integer = -1, Optional ByVal Trim As Boolean = False) As String
-        If Length < 0 Then Length = Arg.Length - Start
-        Dim Open As Integer = Arg.IndexOf(Brackets.Substring(0, 1), Start, Length)
-        Dim Close As Integer = If(Open < 0, -1, Arg.IndexOf(Brackets.Substring(1, 1), Open))
+        Dim Limit As Integer = If(Length < 0, Arg.Length, Start + Length)
         Tag = String.Empty
-        If Close < 0 Then Return Arg
-        Tag = Arg.Substring(Open, Close - Open + 1)
-        BracketsDelete = Arg.Remove(Open, Close - Open + 1)
-        If Trim Then BracketsDelete = BracketsDelete.Trim
+        Do
+            Dim Open As Integer = Arg.IndexOf(Brackets.Substring(0, 1), Start, Math.Max(0, Math.Min(Limit, Arg.Length) - Start))
+            Dim Close As Integer = If(Open < 0, -1, Arg.IndexOf(Brackets.Substring(1, 1), Open))
+            If Close < 0 Then Exit Do
+            If Tag = "" Then Tag = Arg.Substring(Open, Close - Open + 1)
+            Arg = Arg.Remove(Open, Close - Open + 1)
+            Limit -= Close - Open + 1
+        Loop
+        Return If(Trim, Arg.Trim, Arg)
     End Function
 
     Public Function StringCase(ByVal Arg As String, ByVal Casing As EnumCase) As String

@@ -199,6 +199,9 @@ Module ModSettings
     SettingsField(0, SettingsFonts, EnumSettingsFonts.Wingdings, EnumSettingsType.Font, New Font("Wingdings", 12))
     SettingsField(0, SettingsFonts, EnumSettingsFonts.Wingdings2, EnumSettingsType.Font, New Font("Wingdings 2", 12))
     SettingsField(0, SettingsFonts, EnumSettingsFonts.Wingdings3, EnumSettingsType.Font, New Font("Wingdings 3", 12))
+    SettingsField(0, SettingsFonts, EnumSettingsFonts.Fontx10ScriptText, EnumSettingsType.Font, New Font(Fontname, 12))
+    SettingsField(0, SettingsFonts, EnumSettingsFonts.Fontx11TranslationHebrew, EnumSettingsType.Font, New Font(Fontname, 12))
+    SettingsField(0, SettingsFonts, EnumSettingsFonts.Fontx12TranslationGreek, EnumSettingsType.Font, New Font(Fontname, 12))
 
     'Colors
     SettingsField(0, SettingsColors, EnumSettingsColors.Used0, EnumSettingsType.Color, Color.Black)
