@@ -45,7 +45,7 @@ Public Module ModFtp
 
       Case EnumFtpConnectTo.Custom
 
-      Case EnumFtpConnectTo.BrideRexCom
+      Case EnumFtpConnectTo.BrideRexCom, EnumFtpConnectTo.App, EnumFtpConnectTo.QuestionPro, EnumFtpConnectTo.Reports
         SFtpConnectInfo.Hostname = "https://files.example/files"
         SFtpConnectInfo.Ftpname = "ftp://files.example/files"
         SFtpConnectInfo.Username = "FTP_USERNAME_1"
@@ -219,7 +219,7 @@ Public Module ModFtp
       If HtaccessError Or OnCellData Then
         If Not RequireHtaccess Then
           Select Case ConnectTo
-            Case EnumFtpConnectTo.BrideRexCom, EnumFtpConnectTo.BrideRexNet
+            Case EnumFtpConnectTo.BrideRexCom, EnumFtpConnectTo.BrideRexNet, EnumFtpConnectTo.App, EnumFtpConnectTo.QuestionPro, EnumFtpConnectTo.Reports
               DirFiles = FtpDirFilesWithCredsFromApache(ConnectTo, Route)
             Case EnumFtpConnectTo.AlteViaOrg
               DirFiles = FtpDirFilesWithCredsFromWindows(ConnectTo, Route)
@@ -227,7 +227,7 @@ Public Module ModFtp
         End If
       Else
         Select Case ConnectTo
-          Case EnumFtpConnectTo.BrideRexCom, EnumFtpConnectTo.BrideRexNet
+          Case EnumFtpConnectTo.BrideRexCom, EnumFtpConnectTo.BrideRexNet, EnumFtpConnectTo.App, EnumFtpConnectTo.QuestionPro, EnumFtpConnectTo.Reports
             DirFiles = FtpDirFilesFromApache(ConnectTo, Route, ListOfLinesOrHtaccessError)
           Case EnumFtpConnectTo.AlteViaOrg
             DirFiles = FtpDirFilesFromWindows(ConnectTo, Route, ListOfLinesOrHtaccessError)

@@ -18,9 +18,11 @@ Public Module ModSql
 
     '--- SQL text builders
 
-    ''' <summary>" WHERE Sql", or "" when Sql is empty.</summary>
+    ''' <summary>" WHERE Sql", or "" when Sql is empty; Sql that starts with WHERE already keeps it.</summary>
     Public Function SqlWhere(Sql As String) As String
-        Return If(String.IsNullOrWhiteSpace(Sql), "", " WHERE " & Sql)
+        If String.IsNullOrWhiteSpace(Sql) Then Return ""
+        If Sql.TrimStart.StartsWith("WHERE ", StringComparison.OrdinalIgnoreCase) Then Return " " & Sql.TrimStart
+        Return " WHERE " & Sql
     End Function
 
     ''' <summary>
