@@ -248,7 +248,7 @@ Friend Class FrmRangePopup
     Private Sub ClbGroup_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles ClbGroup.ItemCheck
 
         Static AlreadyChecked As Boolean
-        Dim ClbGroupItem As MyListBoxItem
+        Dim ClbGroupItem As ComboExItem
 
         If AlreadyChecked Then Exit Sub
         AlreadyChecked = True
@@ -373,7 +373,7 @@ Friend Class FrmRangePopup
                         If ClbDetail.CheckedItems.Count > 0 Then
                             ' Only the first checked item counts. With none checked, Breakdownx
                             ' becomes 0.
-                            Dim MyListBoxItem As MyListBoxItem = ClbDetail.Items.Item(ClbDetail.CheckedIndices(0))
+                            Dim MyListBoxItem As ComboExItem = ClbDetail.Items.Item(ClbDetail.CheckedIndices(0))
                             PublicRange.Breakdownx = MyListBoxItem.ItemData
                         Else
                             PublicRange.Breakdownx = 0

@@ -56,24 +56,3 @@ Public Class ImageComboBoxItem
     End Function
 
 End Class
-
-''' <summary>
-''' A list or combo entry that shows Text and carries an ItemData number and a Tag string.
-''' </summary>
-Public Class MyListBoxItem
-
-    Public Property Text As String
-    Public Property ItemData As Integer
-    Public Property Tag As String
-
-    Public Sub New(ByVal Text As String, ByVal ItemData As Integer, ByVal Tag As String)
-        Me.Text = Text
-        Me.ItemData = ItemData
-        Me.Tag = Tag
-    End Sub
-
-    Public Overrides Function ToString() As String
-        Return Text
-    End Function
-
-End Class

@@ -245,7 +245,7 @@ Partial Module ModSt
             End With
 
         ElseIf Cbo IsNot Nothing Then
-            Cbo.Items.Add(New MyListBoxItem(Text, 0, Tag))
+            Cbo.Items.Add(New ComboExItem(Text, 0, Tag))
 
         End If
 
@@ -254,7 +254,7 @@ Partial Module ModSt
     Public Sub TextxCboDraw(ByVal Cbo As ComboBox,
                             ByVal e As System.Windows.Forms.DrawItemEventArgs)
 
-        Dim Cm As MyListBoxItem
+        Dim Cm As ComboExItem
         Dim Tag As String()
         Dim Font As Font
         Dim Forecolor As Color

@@ -551,7 +551,7 @@ Partial Module ModSt
         For Each Breakdown In TempBreakdowns
             Select Case True
                 Case TypeOf Obj Is CheckedListBox
-                    CType(Obj, CheckedListBox).Items.Add(New MyListBoxItem(Breakdown.Description, Breakdown.Index, ""))
+                    CType(Obj, CheckedListBox).Items.Add(New ComboExItem(Breakdown.Description, Breakdown.Index, ""))
                 Case TypeOf Obj Is ListView
                     Dim Lsv As ListView = CType(Obj, ListView)
                     If Lsv.Columns.Count = 0 Then

@@ -404,7 +404,7 @@ Friend Class TextViewer
             Case EnumTextViewerMode.Listid
                 Dim Range As New ModSt.StructRange
                 If ModSt.ForceBreakdownMode Then
-                    With CType(CboChapter.SelectedItem, MyListBoxItem)
+                    With CType(CboChapter.SelectedItem, ComboExItem)
                         Dim Breakdownx As Integer = CInt(Val(.Tag))
                         Range.Type = ModSt.EnumRangeType.Breakdown
                         Range.Breakdownx = Breakdownx
@@ -422,7 +422,7 @@ Friend Class TextViewer
         If Val(Me.HscText.Tag) = 0 Then
             Dim ToRefx As Integer
             If ModSt.ForceBreakdownMode Then
-                With CType(Me.CboChapter.SelectedItem, MyListBoxItem)
+                With CType(Me.CboChapter.SelectedItem, ComboExItem)
                     Dim Breakdownx As Integer = CInt(Val(.Tag))
                     ToRefx = ModSt.TextData.Breakdowns(Breakdownx).Refxs(0)
                 End With
@@ -503,7 +503,7 @@ Friend Class TextViewer
             Dim SectionChapterx As Integer
             Dim NewRefxs As New List(Of Integer)
             If ModSt.ForceBreakdownMode Then
-                With CType(CboChapter.SelectedItem, MyListBoxItem)
+                With CType(CboChapter.SelectedItem, ComboExItem)
                     SectionChapterx = CInt(Val(.Tag))
                     For Each Refx As Integer In ModSt.TextData.Breakdowns(SectionChapterx).Refxs
                         ' Only verses of the breakdown whose _Sectionx equals the breakdown key
@@ -525,7 +525,7 @@ Friend Class TextViewer
 
             'CboChapter select chapter/breakdown item
             For Index As Integer = 0 To Me.CboChapter.Items.Count - 1
-                Dim ListItem As MyListBoxItem = CType(Me.CboChapter.Items(Index), MyListBoxItem)
+                Dim ListItem As ComboExItem = CType(Me.CboChapter.Items(Index), ComboExItem)
                 Dim ChapterBreakdownx As Integer
                 If ModSt.ForceBreakdownMode Then
                     ChapterBreakdownx = CInt(Val(ListItem.Tag))
