@@ -10,6 +10,7 @@ Public Class JobsTests
     Implements IDisposable
     Private ReadOnly Root As String = Path.Combine(Path.GetTempPath, "umjobs-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly Start As Date = Date.Now
+    Private Shared ReadOnly ServedData As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "servers", "data")
 
     ' The globals as CommonStart sets them for "2024fall BBT Acts", with the folders under Root.
     Public Sub New()
@@ -71,7 +72,7 @@ Public Class JobsTests
     <Fact>
     Public Sub FindFilesDownloadsTheNewerFileAndRecordsItsVersion()
         FindFilesAndDownload("/UpdateManager/2024fall")
-        Assert.StartsWith("Sample update file", File.ReadAllText(Path.Combine(PathProgFiles, "Sample.ques")))
+        Assert.Equal(File.ReadAllBytes(Path.Combine(ServedData, "Sample.ques.5")), File.ReadAllBytes(Path.Combine(PathProgFiles, "Sample.ques")))
         Assert.Equal(5, FileGetVersionFromSettings("Sample.ques"))
     End Sub
 
