@@ -281,9 +281,10 @@ Partial Public Module ModCommon
 #End Region
 
 #Region "Controls"
-    ''' <summary>Selects the item whose text is Text (ignoring case) and returns its index; -1 selects none.</summary>
+    ''' <summary>Selects the item whose text is Text (ignoring case), else the first item, and returns its index.</summary>
     Public Function CboSelectedIndexFromText(ByVal Cbo As ComboBox, ByVal Text As String) As Integer
-        Cbo.SelectedIndex = Cbo.FindStringExact(Text)
+        Dim Index = Cbo.FindStringExact(Text)
+        Cbo.SelectedIndex = If(Index < 0 AndAlso Cbo.Items.Count > 0, 0, Index)
         Return Cbo.SelectedIndex
     End Function
 

@@ -43,12 +43,12 @@ Partial Public Module ModCommon
     End Function
 
     ''' <summary>
-    ''' Replaces Length characters from the 1-based Start with Repl, as Mid(Arg, Start, Length) = Repl
-    ''' would, except that Repl may be longer or shorter.
+    ''' Replaces Length characters from the 0-based Start (as IndexOf gives it) with Repl, which may
+    ''' be longer or shorter.
     ''' </summary>
     Public Function MidEquals(ByVal Arg As String, ByVal Start As Integer, ByVal Length As Integer, ByVal Repl As String) As String
-        Length = Math.Min(Length, Arg.Length - Start + 1)
-        Return Arg.Substring(0, Start - 1) & Repl & Arg.Substring(Start - 1 + Length)
+        Length = Math.Min(Length, Arg.Length - Start)
+        Return Arg.Substring(0, Start) & Repl & Arg.Substring(Start + Length)
     End Function
 
     Public Function StringCreate(ByVal Chr As String, ByVal Count As Integer) As String

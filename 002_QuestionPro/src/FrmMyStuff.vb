@@ -19,6 +19,8 @@ Friend Class FrmMyStuff
             TabMain.TabPages.Remove(TabMain.TabPages(TabMyVerses.Name))
         End If
 
+        ' Mono leaves the tab that a removal selects hidden until it is shown.
+        TabMain.SelectedTab?.Show()
         ' This loads the tab selected when the form opens.
         TabMain_Click(Nothing, Nothing)
     End Sub

@@ -556,7 +556,7 @@ Friend Class FrmQuesOutput
           QuesOutputToDb(PublicQi, PublicQds, "", Ext)
         Case EnumQuesOutput.Quiz
           ' Quiz only closes the form; the caller acts on PublicOutputAction.
-          Me.Close()
+          DialogResult = DialogResult.OK
         Case EnumQuesOutput.QmByJasonRoe
           OutputToQm(PublicQi, PublicQds)
       End Select

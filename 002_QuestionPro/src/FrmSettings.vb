@@ -154,6 +154,9 @@ Public Class FrmSettings
       TabMain.TabPages.Remove(TabMain.TabPages(TabSpeech.Name))
     End If 'Add Speech Tab
 
+    ' Mono leaves the tab that a removal selects hidden until it is shown.
+    TabMain.SelectedTab?.Show()
+
     'Click Main Tab To Force Load First Tab
     '--------------------------------------
     TabMain_Click(Nothing, Nothing)

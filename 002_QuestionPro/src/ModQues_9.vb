@@ -102,7 +102,7 @@ Partial Module ModQues
                     ' this key.
                     s = SetNbr + "-" + Val(Tubo).ToString("00")
                 Case ColNameQuesNbr
-                    s = QuesNbrDisplay(Qi, Qd, Item.Index, SetFlag, False)
+                    s = QuesNbrDisplay(Qi, Qd, Item.Index + 1, SetFlag, False)
                 Case ColNameQuesKindSortX, ColNameQuesCategorySortX
                     s = Qd.Kind.ToString("00") + "-" + Qd.Category.ToString("00") + "-" + Qd.RefxLow.ToString("0000")
                 Case ColNameSellistListid

@@ -109,7 +109,7 @@ Public Module ModSql
     ''' callers read the file name back from it.
     ''' </summary>
     Public Function SQLiteConn(File As String) As SQLiteConnection
-        Dim Cn As New SQLiteConnection("Data Source=" & File.Replace("\"c, IO.Path.DirectorySeparatorChar) & ";Version=3;")
+        Dim Cn As New SQLiteConnection("Data Source=" & File.Replace("\"c, IO.Path.DirectorySeparatorChar) & ";Version=3;FailIfMissing=True;")
         Cn.Open()
         Return Cn
     End Function

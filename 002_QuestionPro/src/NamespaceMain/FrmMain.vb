@@ -370,7 +370,7 @@ Public Class FrmMain
                 End If
 
                 'Reset segs
-                SQLiteCmd(ModQues.QuesFileSegs, "UPDATE Segs SET SegsUsedCount=0")
+                If File.Exists(ModQues.QuesFileSegs) Then SQLiteCmd(ModQues.QuesFileSegs, "UPDATE Segs SET SegsUsedCount=0")
         End Select
 
         For Each FileQ In ResetFiles
