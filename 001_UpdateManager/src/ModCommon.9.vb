@@ -86,7 +86,8 @@ Partial Public Module ModCommon
     End Function
 
     Public Function StringReplaceAll(ByVal Arg As String, ByVal Find As String, ByVal Repl As String) As String
-        If Find = "" Or Repl.Contains(Find) Then Return Arg.Replace(Find, Repl)
+        If Find = "" Then Return Arg
+        If Repl.Contains(Find) Then Return Arg.Replace(Find, Repl)
         Do While Arg.Contains(Find)
             Arg = Arg.Replace(Find, Repl)
         Loop

@@ -7,7 +7,8 @@ Module ModMain
   Public SettingsLocalFile As String
   ''' <summary>
   ''' One row, and one column per EnumSettingsLocal member, so adding a member grows the array by
-  ''' itself; with the 24 members listed, columns run 0 to 23.
+  ''' itself; with the 24 members listed and PathFileIn, an older name of ImportFile, columns run
+  ''' 0 to 24.
   ''' </summary>
   Public SettingsLocal(0, [Enum].GetNames(GetType(EnumSettingsLocal)).Length - 1) As ModSettingsFile.StructSettings
 
@@ -52,8 +53,6 @@ Module ModMain
     ImportFile
     PathFileIn = ImportFile
 
-    SelectSetQuesPerText
-
   End Enum
 
   ''' <summary>
@@ -62,7 +61,7 @@ Module ModMain
   Public Enum EnumSettings
     QuizChkAnswer = EnumSettingsLocal.QuizShowAnswerFlag
     QuizChkKeyword = EnumSettingsLocal.QuizShowKeywordFlag
-    iSetAutorefSetQuesPerText = EnumSettingsLocal.SelectSetQuesPerText
+    iSetAutorefSetQuesPerText = EnumSettingsLocal.SelectSetDescription
   End Enum
   Public Const iSetQuesOutputMode As Integer = EnumSettingsLocal.SelectOuputMode
   Public Const iSetQuesSortOutOfStock As Integer = EnumSettingsLocal.SelectNewOnlyFlag
@@ -71,7 +70,7 @@ Module ModMain
   Public Const iSetSelectSetNbr As Integer = EnumSettingsLocal.SelectSetMax
   Public Const iSetQuesSelectDistributionType As Integer = EnumSettingsLocal.SelectDistributionType
   Public Const iSetQuesRandom As Integer = EnumSettingsLocal.SelectRandomFlag
-  Public Const iSetAutorefSetQuesPerText As Integer = EnumSettingsLocal.SelectSetQuesPerText
+  Public Const iSetAutorefSetQuesPerText As Integer = EnumSettingsLocal.SelectSetDescription
 
   ''' <summary>
   ''' Sets the type and default value of each local setting, and the path of the file that holds
@@ -136,7 +135,6 @@ Module ModMain
 
     '....import
     SettingsField(0, SettingsLocal, EnumSettingsLocal.ImportFile, ModSettingsFile.EnumSettingsType.Str, "")
-    SettingsField(0, SettingsLocal, EnumSettingsLocal.SelectSetQuesPerText, ModSettingsFile.EnumSettingsType.Str, "")
 
 
     Return

@@ -24,7 +24,7 @@ Partial Module ModQues
         QuesFileOfficial = QuesFileFind("Official")
         QuesFileSegs = QuesFileFind("Segs")
         QuesFileAutobonus = QuesFileFind("Autobonus")
-        QuesFileAgXP5 = QuesFileFind("XP5").ToLower
+        QuesFileAgXP5 = QuesFileFind("XP5")
         QuesVersionCheckFiles = New List(Of StructFtpFile)
         If OrgcodexIn(EnumOrgcodex.BBT, EnumOrgcodex.BBB) And QuesWordSujbectBegs Is Nothing Then
             QuesHomographs = New List(Of StructEntry)
@@ -376,7 +376,7 @@ Partial Module ModQues
         Else
             ' Indent and tab codes become tabs, as in RtzToRtf; every other markup code goes.
             Text = System.Text.RegularExpressions.Regex.Replace(Text, "(" & ModRtz.RtzIndent & "|" & ModRtz.RtzTab & ")[^┤]*┤", vbTab)
-            Text = System.Text.RegularExpressions.Regex.Replace(Text, ModRtz.RtzBeg & "[^┤]*┤", "").Replace(vbLf, vbCrLf)
+            Text = ModRtz.RtzStrip(Text).Replace(vbLf, vbCrLf)
         End If
         Dim Msg As String
         If File = "" Then

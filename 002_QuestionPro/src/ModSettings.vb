@@ -130,12 +130,12 @@ Module ModSettings
     'UPCJR colors
     UPCJR_Junior
     UPCJR_Beginner
+    Highlight5_Green_Orange
     FENVAVO_People = UPCI_People
     FENVAVO_Places = UPCI_Places
     FENVAVO_BodyParts = UPCI_BodyParts
     FENVAVO_Animals = UPCI_Animals
     FENVAVO_RefProGold = UPCI_RefProGold
-    Highlight5_Green_Orange
   End Enum
 
   'Settings arrays
@@ -243,6 +243,7 @@ Module ModSettings
     SettingsField(0, SettingsColors, EnumSettingsColors.UPCI_OutOfRangeGray, EnumSettingsType.Color, Color.FromArgb(211, 211, 211))
     SettingsField(0, SettingsColors, EnumSettingsColors.UPCI_KeyBlue, EnumSettingsType.Color, Color.Blue)
     SettingsField(0, SettingsColors, EnumSettingsColors.UPCI_RefProGold, EnumSettingsType.Color, Color.Olive)
+    SettingsField(0, SettingsColors, EnumSettingsColors.Highlight5_Green_Orange, EnumSettingsType.Color, Color.Orange)
 
     SettingsField(0, SettingsColors, EnumSettingsColors.UPCI_People, EnumSettingsType.Color, Color.FromArgb(255, 255, 180))
     SettingsField(0, SettingsColors, EnumSettingsColors.UPCI_Places, EnumSettingsType.Color, Color.FromArgb(190, 255, 190))
