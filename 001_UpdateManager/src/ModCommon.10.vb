@@ -276,7 +276,7 @@ Partial Public Module ModCommon
 
     ''' <summary>The indexes 0 to Count - 1 in random order.</summary>
     Public Function IntegerRandomizers(ByVal Count As Integer) As Integer()
-        Return Enumerable.Range(0, Count).OrderBy(Function(I) RandomX.Next).ToArray
+        Return ArrayRandomize(Enumerable.Range(0, Count).ToArray)
     End Function
 #End Region
 
