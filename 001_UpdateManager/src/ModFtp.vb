@@ -800,7 +800,7 @@ Public Module ModFtp
           Next
         End If
       Else
-        Dim FileInfo As FileInfo = New FileInfo(System.Diagnostics.Process.GetCurrentProcess.MainModule.FileName)
+        Dim FileInfo As FileInfo = New FileInfo(System.Reflection.Assembly.GetExecutingAssembly.Location)
         Dim ProgId As EnumProgId = ProgIdGet(FilenameEdit(FileInfo.Name, True))
         ProgIds.Add(ProgId.ToString)
       End If
