@@ -160,6 +160,7 @@ Friend Class FrmFtp
                 End If
             Next r
             ModFtp.FtpDownload(ListFtpFilesToDownload, "File(s)")
+            PublicDownloadedFiles.AddRange(From F In ListFtpFilesToDownload Where F.Success Select F.LocalFi.FullName)
             PublicUpdateManagerFlag = ListFtpFilesToDownload.Exists(Function(F) F.Success AndAlso F.LocalFi.Name = "XUpdateManager.exe")
             If ProgInfo.Id = EnumProgId.UpdateManager Then
                 If PublicPathToUpdateables <> "" Then

@@ -71,8 +71,10 @@ Public Class JobsTests
 
     <Fact>
     Public Sub FindFilesDownloadsTheNewerFileAndRecordsItsVersion()
-        FindFilesAndDownload("/UpdateManager/2024fall")
+        Dim Frm As FrmFtp = FindFilesAndDownload("/UpdateManager/2024fall")
         Assert.Equal(File.ReadAllBytes(Path.Combine(ServedData, "Sample.ques.5")), File.ReadAllBytes(Path.Combine(PathProgFiles, "Sample.ques")))
+        ' The downloaded list that QuestionPro's Download reads for its .qshare notice.
+        Assert.Equal(File.ReadAllBytes(Path.Combine(ServedData, "Sample.ques.5")), File.ReadAllBytes(Assert.Single(Frm.PublicDownloadedFiles)))
         Assert.Equal(5, FileGetVersionFromSettings("Sample.ques"))
     End Sub
 

@@ -63,8 +63,11 @@ fi
 # 4. Served tree and sample data (FTP and HTTPS see the same folders)
 UPD=$ROOT/files/UpdateManager/$SEASON_AND_SUB
 SELF=$ROOT/files/UpdateManager/selfupdate      # a newer UpdateManager.exe, for the self-update test
-mkdir -p "$UPD" "$SELF" "$ROOT/files/announcements" "$ROOT/files/Users"
+QUES=$ROOT/files/Question-Pro/$SEASON_AND_SUB    # QuestionPro's Download
+mkdir -p "$UPD" "$SELF" "$QUES" "$ROOT/files/announcements" "$ROOT/files/Users" \
+  "$ROOT/files/app/question-pro_sync" "$ROOT/files/app/question-pro_codes"   # Export to Device uploads
 cp "$HERE/data/Manifest.xml" "$HERE"/data/Sample.* "$UPD/"
+cp "$HERE"/data/*.qshare "$QUES/"
 cp "$HERE/data/Manifest.xml" "$HERE"/data/UpdateManager.exe.* "$SELF/"
 cp "$HERE/data/updatemanager.html" "$ROOT/files/announcements/"
 
