@@ -1049,7 +1049,7 @@ Friend Class FrmSelect
                     End Select
                 End If
                 Select Case .PublicOutputAction
-                    Case ModQues.EnumQuesOutput.Select
+                    Case ModQues.EnumQuesOutput.Qpro
                         PublicRefreshFlag = True
                     Case ModQues.EnumQuesOutput.Quiz
                         With FrmQuiz

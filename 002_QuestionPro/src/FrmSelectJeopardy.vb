@@ -350,7 +350,7 @@ Friend Class FrmSelectJeopardy
                                     .Dispose()
                                 End With
                         End Select
-                    Case ModQues.EnumQuesOutput.Database, ModQues.EnumQuesOutput.DatabaseNew
+                    Case ModQues.EnumQuesOutput.Qpro
                         PublicRefreshFlag = True
                 End Select
 
