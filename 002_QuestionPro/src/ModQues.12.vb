@@ -317,13 +317,14 @@ Partial Module ModQues
     ''' <summary>
     ''' BBT/BBB question kinds, stored in QuesKind and used as array index, so 0 up without gaps.
     ''' Toss and Seg (0 and 1) are the tossups. The last seven are the kind names QuesKindTitle
-    ''' shows.
+    ''' shows. ContextVerse is the context bonus, BoContext, under the name the Jeopardy limits use.
     ''' </summary>
     Public Enum EnumQuesKindBBX
         All = -1
         Toss
         Seg
         BoContext
+        ContextVerse = BoContext
         BoMemoryVerse
         BoCategory
         BoConcordance
@@ -335,7 +336,6 @@ Partial Module ModQues
         BoFindWhat2
         BoFromTheSection
         BoID
-        ContextVerse
         LifeIssue
         Spot2
         Jeopardy_style
