@@ -37,9 +37,9 @@ Public Class StartedProgram
         ProgInfo.Id = EnumProgId.QuestionPro
         ProgInfo.Orgcodes = "/BBT/BBB/AG/UPCJR/UPCSR/AACS/PH/FM/BQF/CMA/"
         CommonStart(False, 2024, "fall", "BBT", "Acts")
-        ' CommonStart takes the exe's folder as PathProgFiles; the text and organisation files go there.
+        ' CommonStart takes the exe's folder as PathProgFiles; the text, organisation and Jeopardy phrase files go there.
         PathProgFiles = Folder("Prog")
-        For Each Name In {"St BBT.datadb", "Org BBT.datadb"}
+        For Each Name In {"St BBT.datadb", "Org BBT.datadb", "Prquestions BBT.datadb"}
             File.Copy(Path.Combine(Data, Name), Path.Combine(PathProgFiles, Name))
         Next
         SettingsExceptionInit()

@@ -1,0 +1,59 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+
+''' <summary>
+''' Jeopardy-style games from the shipped Segs, Autobonus and Prquestions files, over chapter 1 as
+''' in demo mode.
+''' </summary>
+<Collection("Started")>
+Public Class JeopardyTests
+    Private ReadOnly Program As StartedProgram
+
+    Public Sub New(Program As StartedProgram)
+        Me.Program = Program
+    End Sub
+
+    <Fact>
+    Public Sub TeamGameComesFromTheShippedSegs()
+        ' The README's start copies the question files to the documents folder, where QuesStart
+        ' finds them; they leave it again afterwards, so the other tests see the sample alone.
+        Dim Names() As String = {"Segs BBT.ques", "Autobonus BBT.ques"}
+        For Each Name In Names
+            File.Copy(Path.Combine(StartedProgram.Data, Name), Path.Combine(PathDocs, Name))
+        Next
+        Try
+            QuesStart()
+            StatusBarInit(Nothing, New ToolStripStatusLabel, New ToolStripProgressBar, New ToolStripStatusLabel)
+            Dim Regulation As New ModQuesRegulationJeopardy.StructQuesRegulationJeopardy With {
+                .CompetitionType = ModQues.EnumQuesCompetitionType.PracticeTeam, .Setxs = New List(Of Integer) From {1, 2}, .SetQuesPer = 5,
+                .Range = New ModSt.StructRange With {.Type = ModSt.EnumRangeType.Chapters, .Chapters = "1;"}}
+            Dim Args() As Object = {Regulation, False, False, 0}
+            Dim Qds As List(Of ModQues.StructQuesQd)
+            Using Form As New FrmSelectJeopardy
+                Qds = GetType(FrmSelectJeopardy).GetMethod("JeopardyFromSegs", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, Args)
+            End Using
+
+            Assert.Equal(2, Args(3))
+            Assert.All(Qds, Sub(Qd) Assert.InRange(Qd.RefxHigh, 1, 26))
+            For Setx As Integer = 1 To 2
+                Dim Game = Qds.Where(Function(Qd) Qd.Setx = Setx).ToList
+                ' Five four-part toss-ups, then the bonus breaks, one of the first three on a context
+                ' bonus.
+                Assert.Equal(5, Game.Take(5).Count(Function(Qd) Qd.Kind = ModQues.EnumQuesKindBBX.Seg And Qd.Question.Split("▓"c).Length = 4))
+                Dim Breaks = Game.Skip(5).ToList
+                Assert.NotEmpty(Breaks)
+                Assert.All(Breaks, Sub(Qd) Assert.StartsWith("BONUS BREAK", Qd.Header))
+                Assert.Contains(Breaks.Take(3), Function(Qd) Qd.Kind = ModQues.EnumQuesKindBBX.BoContext)
+            Next
+            ' The segs and bonuses used are counted in the files.
+            Assert.InRange(SQLiteScalar(QuesFileSegs, "SELECT COUNT(*) FROM Segs WHERE SegsUsedCount>0"), 40, 200)
+            Assert.InRange(SQLiteScalar(QuesFileAutobonus, "SELECT COUNT(*) FROM Ques WHERE QuesUsedCount>0"), 2, 20)
+        Finally
+            For Each Name In Names
+                File.Delete(Path.Combine(PathDocs, Name))
+            Next
+            QuesStart()
+        End Try
+    End Sub
+
+End Class
