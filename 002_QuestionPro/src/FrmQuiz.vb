@@ -363,6 +363,8 @@ Friend Class FrmQuiz
             ' A blank line separates question and answer except for a BBT or BBB bonus.
             .SkipLineBetweenQuesAns = OrgcodexNotIn(EnumOrgcodex.BBT, EnumOrgcodex.BBB) Or (OrgcodexIn(EnumOrgcodex.BBT, EnumOrgcodex.BBB) And QuestionTubo <> EnumQuesTubo.Bonus)
             .ShowVerse = OrgcodexNotIn(EnumOrgcodex.BBT, EnumOrgcodex.BBB)
+            .ShowHiliteKeywordsInQuestion = SettingsLocal(0, EnumSettings.QuizChkKeyword).Bool
+            .ShowHiliteKeywordsInAnswer = .ShowHiliteKeywordsInQuestion
 
         End With
 

@@ -16,8 +16,8 @@ Partial Module ModQues
     ''' answer; other lines are questions, and each answer belongs to the question line before it.
     ''' Qd.Answer is left out when the question text has its own "--" answers. Leadin is the first
     ''' question line; Question holds the question lines unless several of them have answers (a
-    ''' bonus), and Answer the answers without "--" and references, one a line. Answers is Nothing
-    ''' when there are none.
+    ''' bonus). Answer stays empty, as a quiz keeps it while the answer is hidden; QuesMapAnsverses
+    ''' fills it. Answers is Nothing when there are none.
     ''' </summary>
     Public Function QuesMap(ByVal Qd As StructQuesQd) As StructQuesMap
         Dim Map As New StructQuesMap With {.Leadin = "", .Question = "", .Answer = ""}
@@ -67,7 +67,6 @@ Partial Module ModQues
         If Answers.Count > 0 Then Map.Answers = Answers.ToArray
         If Questions.Count > 0 Then Map.Leadin = Questions(0).Edit
         If Questions.Where(Function(Q) Q.AnswerX >= 0).Count <= 1 Then Map.Question = String.Join(" ", Questions.Select(Function(Q) Q.Edit))
-        Map.Answer = String.Join(vbLf, Answers.Select(Function(A) A.Edit))
         Return Map
     End Function
 
