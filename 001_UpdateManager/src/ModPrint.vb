@@ -29,6 +29,7 @@ Public Module ModPrint
     ''' </summary>
     Public Sub PdocStart(ByVal Pdoc As PrintDocument, ByVal PaperSize As EnumPaperSize, ByVal PrintAction As PrintAction, ByVal ShowDialog As Boolean)
         Pdoc.DefaultPageSettings.PaperSize = PaperSizeGet(PaperSize)
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Pdoc.PrintController = New PostScriptPrintController
         If PrintAction = PrintAction.PrintToPreview Then
             Using Ppd As New PrintPreviewDialog
                 Ppd.Document = Pdoc
@@ -43,6 +44,22 @@ Public Module ModPrint
             Pdoc.Print()
         End If
     End Sub
+
+    ''' <summary>
+    ''' Prints as StandardPrintController does. Mono's PostScript pages place text in points but
+    ''' lines and images in hundredths of an inch; in points scaled to hundredths of an inch both
+    ''' land where the page's hundredths of an inch put them.
+    ''' </summary>
+    Private Class PostScriptPrintController
+        Inherits StandardPrintController
+        Public Overrides Function OnStartPage(ByVal document As PrintDocument, ByVal e As PrintPageEventArgs) As Graphics
+            Dim G As Graphics = MyBase.OnStartPage(document, e)
+            G.PageUnit = GraphicsUnit.Point
+            G.ResetTransform()
+            G.ScaleTransform(0.72F, 0.72F)
+            Return G
+        End Function
+    End Class
 
     ''' <summary>
     ''' The same, starting from the printer chosen last time (kept in PdocSave) and keeping the

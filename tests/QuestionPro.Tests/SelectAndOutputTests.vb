@@ -17,6 +17,19 @@ Public Class SelectAndOutputTests
         Return QuesFileToQd(Program.SampleCopy, "", EnumSortOrder.Key, False)
     End Function
 
+    ' Presses OK on the dialogs the code opens (message boxes, the printer dialog).
+    Private Shared Function DialogsAnswered() As Timer
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               For Each Frm In Application.OpenForms.OfType(Of Form).Where(Function(F) F.Modal).ToList
+                                   Dim Ok As Button = CType(Frm.AcceptButton, Button)
+                                   If Ok IsNot Nothing Then Ok.PerformClick() Else Frm.DialogResult = DialogResult.OK
+                               Next
+                           End Sub
+        T.Start()
+        Return T
+    End Function
+
     '--- Quiz, as Select opens it after Output > Quiz
 
     Private Function QuizShown(Qd As ModQues.StructQuesQd) As FrmQuiz
@@ -52,6 +65,36 @@ Public Class SelectAndOutputTests
             Quiz.ChkKeyword.Checked = True
             Assert.NotEqual(Plain, Pixels(Quiz))
         End Using
+    End Sub
+
+    '--- Output > Print
+
+    <Fact>
+    Public Sub PrintWritesTheQuestionsAndAnswersOnThePage()
+        Dim PrintDir As New DirectoryInfo(If(Environment.GetEnvironmentVariable("QP_PRINTDIR"), "/var/tmp/qp-print"))
+        Dim Start As Date = Date.Now.AddSeconds(-1)
+        Using Output As New FrmQuesOutput With {.PublicQi = QuesFileToQi(Program.SampleCopy, True), .PublicQds = Sample()}, Answers = DialogsAnswered()
+            Output.Show()
+            Output.LsvExOutput.Items.Cast(Of ListViewItem).Single(Function(I) CType(I.Tag, EnumQuesOutput) = EnumQuesOutput.Print).Checked = True
+            Output.ButExProcess.PerformClick()
+        End Using
+        ' cups-pdf writes the job's PDF a moment after it is queued.
+        Dim Text As String = ""
+        For Wait As Integer = 1 To 100
+            Dim Pdf As FileInfo = PrintDir.GetFiles("*.pdf").Where(Function(F) F.LastWriteTime >= Start).OrderBy(Function(F) F.LastWriteTime).LastOrDefault
+            If Pdf IsNot Nothing Then
+                Using ToText = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", "-layout """ & Pdf.FullName & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+                    Text = ToText.StandardOutput.ReadToEnd
+                    ToText.WaitForExit()
+                End Using
+                If Text.Contains("--A prophet") Then Exit For
+            End If
+            Threading.Thread.Sleep(200)
+        Next
+        ' The longest question wraps inside the page, and the last question closes the list.
+        Assert.Contains("John truly baptized with water; but with what were the apostles to be baptized not many days", Text)
+        Assert.Contains("--The Holy Ghost [Acts 1:5]", Text)
+        Assert.Contains("--A prophet [Acts 3:22]", Text)
     End Sub
 
 End Class

@@ -3,6 +3,7 @@
 #   HTTPS/HTTP  apache2  https://files.example/files/...   (root /srv/um-www)
 #   FTP         vsftpd   ftp://files.example/files/...     user FTP_USERNAME_1 / FTP_PASSWORD_1
 #   SMTP        aiosmtpd mail.vendor.example:587 STARTTLS, any login; mail in /var/tmp/um-mail
+#   Printer     cups     default printer PDF (cups-pdf), jobs in /var/tmp/qp-print (start-printer.sh)
 # Safe to run again: it refreshes the config and data and restarts the servers.
 set -euo pipefail
 
@@ -111,3 +112,6 @@ echo "https  https://files.example/files/UpdateManager/$SEASON_AND_SUB/ (also ht
 echo "ftp    ftp://files.example/files/UpdateManager/ user $FTP_USER pass $FTP_PASS (pid $(cat /run/um-vsftpd.pid))"
 echo "smtp   mail.vendor.example:587 STARTTLS, any AUTH; mail in $MAILDIR/<n>.eml (pid $(cat /run/um-smtp.pid))"
 echo "tls    CA $CERTDIR/ca.crt in the system store; $mono_trust"
+
+# 10. The printer stand-in for QuestionPro's Print, Print Preview and List > Print
+bash "$HERE/start-printer.sh"
