@@ -219,7 +219,7 @@ Partial Class FrmMyStuff
         Me.GrdMyVerses.Name = "GrdMyVerses"
         Me.GrdMyVerses.ReadOnly = True
         Me.GrdMyVerses.RowHeadersVisible = False
-        Me.GrdMyVerses.RowTemplate.Height = 16
+        Me.GrdMyVerses.RowTemplate.Height = 18
         Me.GrdMyVerses.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.GrdMyVerses.Size = New System.Drawing.Size(164, 311)
         Me.GrdMyVerses.TabIndex = 0

@@ -97,4 +97,21 @@ Public Class SelectAndOutputTests
         Assert.Contains("--A prophet [Acts 3:22]", Text)
     End Sub
 
+    '--- My Stuff, from Select's Verse Filter
+
+    <Fact>
+    Public Sub MyStuffVerseGridShowsTheVerses()
+        Using Frm As New FrmMyStuff With {.PublicMyVerses = True}
+            Frm.Show()
+            Dim Grid As DataGridView = Frm.GrdMyVerses
+            Assert.Equal("Acts 1:1", Grid.Rows(0).Cells("ColumnVerse").Value)
+            Dim Cell As Rectangle = Grid.GetCellDisplayRectangle(Grid.Columns("ColumnVerse").Index, 0, False)
+            Using Bmp As New Bitmap(Grid.Width, Grid.Height)
+                Grid.DrawToBitmap(Bmp, New Rectangle(Point.Empty, Grid.Size))
+                Dim Inked = Enumerable.Range(Cell.Left, Cell.Width).SelectMany(Function(X) Enumerable.Range(Cell.Top, Cell.Height).Select(Function(Y) Bmp.GetPixel(X, Y).GetBrightness))
+                Assert.Contains(Inked, Function(B) B < 0.5)
+            End Using
+        End Using
+    End Sub
+
 End Class
