@@ -188,13 +188,13 @@ Public Class FrmException
     End Sub
 
     Private Sub ButExReport_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButExReport.Click
-        Dim ReportText = ButExReport.Tag & vbCrLf & "Details: " & Join(ReportBase.ToArray, vbCrLf)
+        Dim ReportText = ButExReport.Tag & vbCrLf & "Details: " & TxtDetails.Text & vbCrLf & Join(ReportBase.ToArray, vbCrLf)
         MessageBox.Show(ReportText, ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
     Private Sub ButExClipboard_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButExClipboard.Click
         ' Builds the same text as ButExReport_Click, so the clipboard matches what View Report
         ' shows.
-        Dim ReportText = ButExReport.Tag & vbCrLf & "Details: " & Join(ReportBase.ToArray, vbCrLf)
+        Dim ReportText = ButExReport.Tag & vbCrLf & "Details: " & TxtDetails.Text & vbCrLf & Join(ReportBase.ToArray, vbCrLf)
         ClipboardSetText(ReportText, TextDataFormat.Text)
         MessageBox.Show("The report has been copied to your clipboard. You may now email it to support at support@vendor.example", ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub

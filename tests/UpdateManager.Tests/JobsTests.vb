@@ -136,13 +136,16 @@ Public Class JobsTests
     End Sub
 
     <Fact>
-    Public Sub TroubleReportIsRefusedOnceSupportHasEnded()
-        Using Frm As New FrmException With {.PublicManualReport = True}
+    Public Sub TroubleReportAfterSupportEndedStillReachesTheClipboardWithTheQuestion()
+        Using Frm As New FrmException With {.PublicManualReport = True}, Answers = MessageBoxesAnswered()
             Frm.Show()
             Assert.True(Now > HelpEnds())
             Assert.False(Frm.ButExOk.Enabled)
             Assert.Contains("Technical Support for this product ended on 11/30/2024.", Frm.LabMessage.Text)
+            Frm.TxtDetails.Text = "Print ends in No printers are installed."
+            Frm.ButExClipboard.PerformClick()
         End Using
+        Assert.Contains("Details: Print ends in No printers are installed." & vbCrLf & "Org: ", Clipboard.GetText)
     End Sub
 
     <Fact>
