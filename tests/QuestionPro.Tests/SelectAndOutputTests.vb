@@ -114,4 +114,42 @@ Public Class SelectAndOutputTests
         End Using
     End Sub
 
+    '--- Range drop-downs
+
+    ' The range panel as Select sets it up for BBT.
+    Private Shared Function RangeShown(Host As Form) As Range
+        Dim R As New Range With {.ShowBreakdown = True, .ShowBreakdownChapters = True, .ShowChapters = True, .ShowChaptersMulti = True,
+            .ShowCustom = True, .ShowCustomVerses = True, .Save = True, .gp = RangeFromSettings(ModSt.EnumSettingsRangeFileType.Main)}
+        Host.Controls.Add(R)
+        R.Initialize()
+        Return R
+    End Function
+
+    <Fact>
+    Public Sub RangePopupSetsTheChaptersOnceValidated()
+        Using Host As New Form
+            Host.Show()
+            Try
+                ' Unvalidated, as UserCheck leaves the program when no code is found.
+                DemoMode = True
+                Assert.False(RangeShown(Host).RadExChapters.But.Enabled)
+                ' Validated, as UserCheck leaves it after a valid code; the test sets it.
+                DemoMode = False
+                Dim R As Range = RangeShown(Host)
+                R.RadExChapters.Rad.Checked = True
+                R.RadExChapters.But.PerformClick()
+                Dim Popup As FrmRangePopup = Application.OpenForms.OfType(Of FrmRangePopup).Single
+                Assert.Equal({"Acts 1", "Acts 2", "Acts 3"}, Popup.ClbDetail.Items.Cast(Of Object).Select(Function(I) I.ToString))
+                Popup.ClbDetail.SetItemChecked(2, True)
+                ' Clicking elsewhere deactivates the popup, which saves the range.
+                GetType(Form).GetMethod("OnDeactivate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Popup, {EventArgs.Empty})
+                Assert.Equal("1;3;", R.gp.Chapters)
+            Finally
+                DemoMode = False
+            End Try
+        End Using
+        SettingsRead(ModSt.EnumSettingsRangeFileType.Main, SettingsRangeFiles(ModSt.EnumSettingsRangeFileType.Main), SettingsRanges)
+        Assert.Equal("1;3;", RangeFromSettings(ModSt.EnumSettingsRangeFileType.Main).Chapters)
+    End Sub
+
 End Class
