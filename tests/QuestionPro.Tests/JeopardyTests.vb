@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Windows.Forms
 
 ''' <summary>
 ''' Jeopardy-style games from the shipped Segs, Autobonus and Prquestions files, over chapter 1 as
@@ -23,7 +22,6 @@ Public Class JeopardyTests
         Next
         Try
             QuesStart()
-            StatusBarInit(Nothing, New ToolStripStatusLabel, New ToolStripProgressBar, New ToolStripStatusLabel)
             Dim Regulation As New ModQuesRegulationJeopardy.StructQuesRegulationJeopardy With {
                 .CompetitionType = ModQues.EnumQuesCompetitionType.PracticeTeam, .Setxs = New List(Of Integer) From {1, 2}, .SetQuesPer = 5,
                 .Range = New ModSt.StructRange With {.Type = ModSt.EnumRangeType.Chapters, .Chapters = "1;"}}

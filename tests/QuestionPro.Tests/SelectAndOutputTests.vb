@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' What Select leads to, on the started program and the shipped sample file: the quiz, Print
 ''' (to the printer that tests/servers/start-printer.sh sets up), My Stuff's verse grid and the

@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Windows.Forms
 
 ''' <summary>
 ''' The started program's jobs against the update server that tests/servers/start-servers.sh runs
@@ -11,8 +10,6 @@ Public Class ServerJobsTests
 
     Public Sub New(Program As StartedProgram)
         Me.Program = Program
-        ' FrmMain's status bar, where the transfers report their progress.
-        StatusBarInit(Nothing, New ToolStripStatusLabel, New ToolStripProgressBar, New ToolStripStatusLabel)
     End Sub
 
     <Fact>

@@ -52,6 +52,8 @@ Public Class StartedProgram
         SettingsGlobal(0, 0).Str = DriverGet(True)
         TextStart()
         QuesStart()
+        ' FrmMain's status bar, where the jobs report their progress.
+        StatusBarInit(Nothing, New ToolStripStatusLabel, New ToolStripProgressBar, New ToolStripStatusLabel)
     End Sub
 
     Public Function Folder(Name As String) As String
