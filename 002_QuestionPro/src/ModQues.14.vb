@@ -431,7 +431,7 @@ Partial Module ModQues
                 For Each Kind As EnumQuesKindBBX In [Enum].GetValues(GetType(EnumQuesKindBBX))
                     If Kind >= 0 AndAlso (Tubo = EnumQuesTubo.None OrElse QuesKindTubo(Kind) = Tubo) Then Kinds.Add(Kind)
                 Next
-                Return Kinds.ToArray
+                Return Kinds.Distinct.ToArray
             Case EnumOrgcodex.AG, EnumOrgcodex.PH : KindType = GetType(EnumQuesKindAG)
             Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR : KindType = GetType(EnumQuesKindUPCI)
             Case EnumOrgcodex.AACS : KindType = GetType(EnumQuesKindAACS)
