@@ -12,6 +12,6 @@ done
 for proj in */*.Tests.vbproj; do
   dotnet build -nologo -v q "$proj"
   dll=$(dirname "$proj")/bin/Debug/net48/$(basename "$proj" .vbproj).dll
-  MONO_IOMAP=all xvfb-run -a mono "$runner" "$dll" || status=1
+  MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" || status=1
 done
 exit $status

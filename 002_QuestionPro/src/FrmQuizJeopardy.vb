@@ -30,6 +30,8 @@ Friend Class FrmQuizJeopardy
     Private IndiFlag As Boolean
 
     Private Sub FrmQuizJeopardy_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' Mono cannot maximize a fixed border, so the board takes the working area, as Maximized would.
+        Bounds = Screen.FromControl(Me).WorkingArea
         IndiFlag = True
         Dim CurrentSet As Integer
         For CurrentQ As Integer = 0 To PublicQds.Length - 1

@@ -41,6 +41,13 @@ Namespace DevComponents.DotNetBar.Metro
                 End If
             End Set
         End Property
+
+        ''' <summary>Mono gives a fixed border its size as both the least and the largest size, so the
+        ''' window manager cannot maximize it: a maximized form takes the working area itself.</summary>
+        Protected Overrides Sub OnLoad(e As EventArgs)
+            If WindowState = FormWindowState.Maximized Then Bounds = Screen.FromControl(Me).WorkingArea
+            MyBase.OnLoad(e)
+        End Sub
     End Class
 
     ''' <summary>The strings of the shell's own menus. The stand-in has no such menus, so they

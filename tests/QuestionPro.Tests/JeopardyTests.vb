@@ -43,6 +43,13 @@ Public Class JeopardyTests
                 Assert.All(Breaks, Sub(Qd) Assert.StartsWith("BONUS BREAK", Qd.Header))
                 Assert.Contains(Breaks.Take(3), Function(Qd) Qd.Kind = ModQues.EnumQuesKindBBX.BoContext)
             Next
+            ' Quiz opens the board on the screen's working area, as its designer's Maximized means, so
+            ' every row shows, the bonus breaks too.
+            Using Board As New FrmQuizJeopardy With {.PublicQds = Qds.ToArray}
+                Board.Show()
+                Assert.Equal(Screen.FromControl(Board).WorkingArea.Size, Board.Size)
+                Assert.True(Board.ClientRectangle.Contains(Board.PanCatboard.Bounds))
+            End Using
             ' The segs and bonuses used are counted in the files.
             Assert.InRange(SQLiteScalar(QuesFileSegs, "SELECT COUNT(*) FROM Segs WHERE SegsUsedCount>0"), 40, 200)
             Assert.InRange(SQLiteScalar(QuesFileAutobonus, "SELECT COUNT(*) FROM Ques WHERE QuesUsedCount>0"), 2, 20)
