@@ -69,7 +69,7 @@ Partial Module ModSt
             ' Slot 0 is set to a blank so that no non-blank word can match it. A result of 0 then
             ' always means "not found".
             TextData.Wordxs(0).Word = " "
-            Dim ArgFind As Integer = Array.FindIndex(Of StructTextData.StructWordx)(TextData.Wordxs, Function(x) x.Word = Arg)
+            Dim ArgFind As Integer = Array.FindIndex(Of StructTextData.StructWordx)(TextData.Wordxs, Function(x) String.Equals(x.Word, Arg, StringComparison.OrdinalIgnoreCase))
             If ArgFind >= 0 Then WordWordx = ArgFind
         End If
     End Function

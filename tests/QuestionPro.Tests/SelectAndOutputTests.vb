@@ -65,6 +65,21 @@ Public Class SelectAndOutputTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub QuizMarkKeywordMarksTheKeywordsOfABonusQuestionLine()
+        ' "reward" and "headlong" are used once in Acts (1:18); the answer has no keyword.
+        Dim Qd As ModQues.StructQuesQd = Sample(0)
+        Qd.Kind = EnumQuesKindBBX.BoContext
+        Qd.Question = "For 10 points, in Acts 1:18:" & vbLf & "Who bought a field with the reward of iniquity and fell headlong?" & vbLf & "--This man [Acts 1:18]"
+        Using Quiz = QuizShown(Qd)
+            Quiz.ChkAnswer.Checked = True
+            Quiz.ChkKeyword.Checked = False
+            Dim Plain = Pixels(Quiz)
+            Quiz.ChkKeyword.Checked = True
+            Assert.NotEqual(Plain, Pixels(Quiz))
+        End Using
+    End Sub
+
     '--- Output > Print
 
     <Fact>
