@@ -16,20 +16,28 @@ Partial Module ModQues
     ''' answer; other lines are questions, and each answer belongs to the question line before it.
     ''' Qd.Answer is left out when the question text has its own "--" answers. Leadin is the first
     ''' question line; Question holds the question lines unless several of them have answers (a
-    ''' bonus). Answer stays empty, as a quiz keeps it while the answer is hidden; QuesMapAnsverses
-    ''' fills it. Answers is Nothing when there are none.
+    ''' bonus), part by part in a segment question: its parts are joined by "▓", and Question joins
+    ''' their question lines by "▓" again, as QuesFormat_BBX lays the parts out. Answer stays empty,
+    ''' as a quiz keeps it while the answer is hidden; QuesMapAnsverses fills it. Answers is Nothing
+    ''' when there are none.
     ''' </summary>
     Public Function QuesMap(ByVal Qd As StructQuesQd) As StructQuesMap
         Dim Map As New StructQuesMap With {.Leadin = "", .Question = "", .Answer = ""}
         Dim Pars As New List(Of StructQuesMap.StructMapPar)
         Dim Questions As New List(Of StructQuesMap.StructMapQuestion)
         Dim Answers As New List(Of StructQuesMap.StructMapAnswer)
+        ' The first question of each "▓" part.
+        Dim PartStarts As New List(Of Integer) From {0}
         ' Qd.Answer counts only when the question text holds no answer lines of its own.
         Dim Sources() As String = {If(Qd.Question, ""), If(Qd.Answer, "")}
         If Sources(0).StartsWith("--") OrElse Sources(0).Contains(vbLf & "--") Then Sources(1) = ""
         For Pass As Integer = 0 To 1
-            For Each Line As String In Sources(Pass).Replace(vbCr, "").Split(ControlChars.Lf)
+            For Each Line As String In Sources(Pass).Replace(vbCr, "").Replace("▓", vbLf & "▓").Split(ControlChars.Lf)
                 Line = Line.Trim
+                If Line.StartsWith("▓") Then
+                    PartStarts.Add(Questions.Count)
+                    Line = Line.Substring(1).Trim
+                End If
                 If Line = "" Then Continue For
                 Dim Zone As EnumQuesZone = If(Pass = 0, EnumQuesZone.Question, EnumQuesZone.Answer)
                 Select Case True
@@ -66,7 +74,13 @@ Partial Module ModQues
         Map.Questions = Questions.ToArray
         If Answers.Count > 0 Then Map.Answers = Answers.ToArray
         If Questions.Count > 0 Then Map.Leadin = Questions(0).Edit
-        If Questions.Where(Function(Q) Q.AnswerX >= 0).Count <= 1 Then Map.Question = String.Join(" ", Questions.Select(Function(Q) Q.Edit))
+        PartStarts.Add(Questions.Count)
+        Dim PartQuestions As New List(Of String)
+        For Px As Integer = 0 To PartStarts.Count - 2
+            Dim Part As List(Of StructQuesMap.StructMapQuestion) = Questions.GetRange(PartStarts(Px), PartStarts(Px + 1) - PartStarts(Px))
+            If Part.Where(Function(Q) Q.AnswerX >= 0).Count <= 1 Then PartQuestions.Add(String.Join(" ", Part.Select(Function(Q) Q.Edit)))
+        Next
+        Map.Question = String.Join("▓", PartQuestions)
         Return Map
     End Function
 

@@ -52,6 +52,31 @@ Public Class SelectAndOutputTests
     End Sub
 
     <Fact>
+    Public Sub QuizWithShowAnswerOffShowsEveryPartOfASegmentQuestion()
+        ' A four-part segment toss-up as a Jeopardy-style game holds it, its parts joined by "▓".
+        Dim Parts() As String = {"What was the field called?" & vbLf & "--ACELDAMA [Acts 1:19]",
+            "With whom was Matthias numbered?" & vbLf & "--ELEVEN APOSTLES [Acts 1:26]",
+            "What came from heaven?" & vbLf & "--A SOUND [Acts 2:2]",
+            "What appeared unto them?" & vbLf & "--CLOVEN TONGUES [Acts 2:3]"}
+        Dim Hidden As New List(Of Integer)
+        Dim Shown As Integer
+        For Each Question As String In {Parts(0), String.Join("▓", Parts)}
+            Dim Qd As ModQues.StructQuesQd = Sample(0)
+            Qd.Kind = EnumQuesKindBBX.Seg
+            Qd.Question = Question
+            Using Quiz = QuizShown(Qd)
+                Quiz.ChkAnswer.Checked = False
+                Hidden.Add(Quiz.PicBoxHiliteQ.PicText.Image.Height)
+                Quiz.ButShow.PerformClick()
+                Shown = Quiz.PicBoxHiliteQ.PicText.Image.Height
+            End Using
+        Next
+        ' Hidden, the four parts take more lines than the first alone, and fewer than with answers.
+        Assert.True(Hidden(1) > Hidden(0), "only the first part shown")
+        Assert.True(Shown > Hidden(1), "answers shown before Show")
+    End Sub
+
+    <Fact>
     Public Sub QuizMarkKeywordMarksTheKeywordsOfTheAnswer()
         ' A segment toss-up lists its answer as an answer line; "Aceldama" is used once in Acts.
         Dim Qd As ModQues.StructQuesQd = Sample(7)
