@@ -494,10 +494,10 @@ Partial Public Module ModCommon
             Case "" : Exit Function
             Case " " : MeasureTextWidth = g.MeasureString(Arg, FontTemp).Width
             Case Else
-                ' Trailing spaces are not measured by default. They are trimmed and one space is
-                ' put in front so it still counts, e.g. "ab  " becomes " ab". Arg must not be
-                ' Nothing.
-                If Arg.Substring(Arg.Length - 1) = " " Then Arg = " " & Arg.TrimEnd
+                ' Trailing spaces are not measured by default, nor under Mono the non-breaking
+                ' spaces that ModRtz prints them as. They are trimmed and one space is put in
+                ' front so it still counts, e.g. "ab  " becomes " ab". Arg must not be Nothing.
+                If Arg.Substring(Arg.Length - 1) = " " Or Arg.Substring(Arg.Length - 1) = ChrW(160) Then Arg = " " & Arg.TrimEnd
                 Dim ranges() As CharacterRange = {New CharacterRange(0, Arg.Length)}
                 Dim format As New StringFormat
                 format = StringFormat.GenericTypographic
