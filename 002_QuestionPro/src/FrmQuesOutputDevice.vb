@@ -33,6 +33,7 @@ Public Class FrmQuesOutputDevice
 
         If Date.Now > ModQues.QuesPostExpirationDate Then
             ButExOk.Enabled = False
+            ButExNewCode.Enabled = False
             LabError.Text = "This software can no longer post question files."
         Else
             With LsvExCodes

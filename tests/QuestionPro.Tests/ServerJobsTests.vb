@@ -32,18 +32,21 @@ Public Class ServerJobsTests
             Frm.Show()
             Frm.LsvExOutput.Items.Cast(Of ListViewItem).Single(Function(I) CInt(I.Tag) = EnumQuesOutput.Device).Checked = True
             ' Posting is refused once QuesPostExpirationDate has passed, as it has: the device
-            ' dialog keeps its OK disabled. The test begins behind that gate and closes the dialog
-            ' with OK itself, with the sync code chosen above.
+            ' dialog keeps its OK and New Code disabled. The test begins behind that gate and closes
+            ' the dialog with OK itself, with the sync code chosen above.
             Assert.True(Now > ModQues.QuesPostExpirationDate)
+            Dim NewCodeEnabled As Boolean? = Nothing
             Using Answers As New Timer With {.Interval = 200}
                 AddHandler Answers.Tick, Sub()
                                              For Each Open In Application.OpenForms.OfType(Of Form).Where(Function(F) TypeOf F Is FrmQuesOutputDevice OrElse F.GetType.Name = "MessageBoxForm").ToList
+                                                 If TypeOf Open Is FrmQuesOutputDevice Then NewCodeEnabled = DirectCast(Open, FrmQuesOutputDevice).ButExNewCode.Enabled
                                                  Open.DialogResult = DialogResult.OK
                                              Next
                                          End Sub
                 Answers.Start()
                 GetType(FrmQuesOutput).GetMethod("ButExProcess_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Frm, {Nothing, EventArgs.Empty})
             End Using
+            Assert.False(NewCodeEnabled)
         End Using
         Dim Posted As FileInfo = Assert.Single(New DirectoryInfo(PathAppDataQuestionProSyncFiles).GetFiles(FtpStartsWithSeasonAndOrgcode() & Code & "~*.txt"))
         Dim Served As New ModFtp.StructFtpFile With {.ConnectTo = ModFtp.EnumFtpConnectTo.BrideRexCom, .RemoteRoute = "/app/question-pro_sync",
