@@ -152,7 +152,7 @@ Friend Class FrmFtp
                 If ListFtpFilesToDownload(r).LocalFi.Name.ToLower = "UpdateManager.exe".ToLower Then
                     'Endure the current UpdateManager.Exe (rename from UpdateManager.exe) is renamed and download if something better is available
                     Dim Updated As ModFtp.StructFtpFile = ListFtpFilesToDownload(r)
-                    Updated.LocalFi = New FileInfo(ListFtpFilesToDownload(r).LocalFi.FullName.Replace("UpdateManager.exe", "XUpdateManager.exe"))
+                    Updated.LocalFi = New FileInfo(Path.Combine(ListFtpFilesToDownload(r).LocalFi.DirectoryName, "XUpdateManager.exe"))
                     ListFtpFilesToDownload(r) = Updated
                 Else
                     'Make sure all other updatable files can be safely updated with this UpdateManager.exe
