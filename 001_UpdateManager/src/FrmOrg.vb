@@ -40,8 +40,8 @@ Class FrmOrg
         LabProg.Text = ProgInfo.Id.ToString
 
         Me.Height = 600
-        ' Stretches the list to the bottom of the 600 px form, leaving 7 px.
-        LsvExOrg.Height = Me.Height - LsvExOrg.Top - 7
+        ' Stretches the list to the bottom of the client area of the 600 px form, leaving 7 px.
+        LsvExOrg.Height = Me.ClientSize.Height - LsvExOrg.Top - 7
         Me.CenterToScreen()
 
         LsvExOrg.FullRowSelect = False
@@ -80,13 +80,16 @@ Class FrmOrg
 
         Dim CoverArtFolders As New List(Of String)
         Dim CoverArt As New IO.DirectoryInfo("C:\Users\DevUser\Documents\Quiz Projects\Graphics\Covers")
-        For Each Dir As IO.DirectoryInfo In CoverArt.GetDirectories("20*")
-            CoverArtFolders.Add(Dir.Name)
-        Next
+        If CoverArt.Exists Then
+            For Each Dir As IO.DirectoryInfo In CoverArt.GetDirectories("20*")
+                CoverArtFolders.Add(Dir.Name)
+            Next
+        End If
         Dim Il As ImageList = CoverArtPopImagelist(CoverArtFolders, New Size(60, 80), 6, Nothing, My.Settings.StartSeasonAndSub, My.Settings.StartOrgcode)
         LsvExOrg.SmallImageList = Il
         Dim Quarters As Integer = 6 'assume every orgcode does at least this many quarters
-        ' Needs at least one project. The first one found sets the first season column.
+        ' With no project the list is left empty. The first one found sets the first season column.
+        If ProjectsWithoutCopy.Count = 0 Then Exit Sub
         Dim FirstSplit() As String = ProjectsWithoutCopy(0).Split("~")
         Dim Season As String = FirstSplit(0)
         Dim Seasons As New List(Of String)
@@ -102,7 +105,7 @@ Class FrmOrg
             End If
         Next
 
-        Dim LastOrgcodex As EnumOrgcodex
+        Dim LastOrgcodex As EnumOrgcodex?
         ' Rows follow enum order, not folder order. Projects outside the six season columns are
         ' left out.
         For Each Orgcodex As EnumOrgcodex In [Enum].GetValues(GetType(EnumOrgcodex))
@@ -113,7 +116,7 @@ Class FrmOrg
                 Dim OrgcodeA As String = Split(1)
                 If Seasons.Contains(SeasonA) Then
                     If OrgcodeA = Orgcodex.ToString Then
-                        If Not Orgcodex = LastOrgcodex Then
+                        If Not LastOrgcodex.HasValue OrElse Orgcodex <> LastOrgcodex.Value Then
                             LastOrgcodex = Orgcodex
                             Lvi = LsvItemAdd(LsvExOrg, False, "")
                             With Lvi

@@ -49,7 +49,7 @@ Friend Class FrmOrg
         'DISPLAY
         Me.Height = 600
 
-        LsvExOrg.Height = Me.Height - LsvExOrg.Top - 7
+        LsvExOrg.Height = Me.ClientSize.Height - LsvExOrg.Top - 7
         CenterToScreen()
 
         'LISTVIEW
