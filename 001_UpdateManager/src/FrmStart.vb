@@ -102,7 +102,8 @@ Public Class FrmStart
 
                     End Using
                 Catch ex As Exception
-
+                    MessageBox.Show(String.Concat("Update Manager could not be updated. ", ex.Message),
+                        ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
 
