@@ -26,6 +26,8 @@ Partial Public Module ModCommon
                 FontTemp, SBrushFore, Rfx)
         End If
         e.DrawFocusRectangle()
+        SBrushBack.Dispose()
+        SBrushFore.Dispose()
     End Sub
     Public Sub ClbCheckbox(ByRef e As ItemCheckEventArgs,
                            ByVal Clb As CheckedListBox,
