@@ -250,7 +250,7 @@ Partial Public Module ModCommon
         ' A right single quote selected on its own is moved back one character, so the scan starts
         ' inside the word it belongs to.
         If Rtx.SelectedText = "’" Then
-            If Rtx.SelectionStart < Rtx.Text.Length - 1 Then
+            If Rtx.SelectionStart > 0 AndAlso Rtx.SelectionStart < Rtx.Text.Length - 1 Then
                 Rtx.SelectionStart -= 1
             End If
         End If
@@ -389,10 +389,10 @@ Partial Public Module ModCommon
             ' Selstart 4, curPos is 4 and iPos is 5, so RtxSel(3, 2) selects "cd" without its LF.
             Length = iPos - curPos
 
-            If Length > 0 Then
+            If Length >= 0 Then
                 RtxSel(Rtx, curPos - 1, iPos - curPos + 1)
             Else
-                'Space only paragraphs
+                'Empty paragraphs
                 Rtx.SelectionLength = 0
             End If
         End If
@@ -410,7 +410,7 @@ Partial Public Module ModCommon
                 ' Selstart 2, Pos is 3 after the first paragraph, so "ab" is returned. A Selstart
                 ' past the end returns the last paragraph.
                 Pos += strA(intC).Length + 1
-                If Pos >= Selstart Then Exit For
+                If Pos > Selstart Then Exit For
             Next
             txt = strA(Par)
         End If
@@ -562,11 +562,11 @@ Partial Public Module ModCommon
             '1. Read the File1 and convert it to byte array
             '2. Compute Hash 
             '
-            Stream = New FileStream(FileFullPath1, FileMode.Open)
+            Stream = New FileStream(FileFullPath1, FileMode.Open, FileAccess.Read)
             Reader = New System.IO.StreamReader(Stream)
 
-            ConvertedBytes1 = ConvertASCIIToBytes.GetBytes(Reader.ReadToEnd)
-            Hash1 = ConvertASCIIToBytes.GetString(MD5Obj.ComputeHash(ConvertedBytes1))
+            ConvertedBytes1 = New BinaryReader(Stream).ReadBytes(CInt(Stream.Length))
+            Hash1 = BitConverter.ToString(MD5Obj.ComputeHash(ConvertedBytes1))
 
             Reader.Close()
             Stream.Close()
@@ -575,13 +575,13 @@ Partial Public Module ModCommon
             '2. Compute Hash 
             '3. Compare Hash1 and Hash2 
             '
-            Stream = New FileStream(FileFullPath2, FileMode.Open)
+            Stream = New FileStream(FileFullPath2, FileMode.Open, FileAccess.Read)
             Reader = New StreamReader(Stream)
 
-            ConvertedBytes2 = ConvertASCIIToBytes.GetBytes(Reader.ReadToEnd)
-            Hash2 = ConvertASCIIToBytes.GetString(MD5Obj.ComputeHash(ConvertedBytes2))
+            ConvertedBytes2 = New BinaryReader(Stream).ReadBytes(CInt(Stream.Length))
+            Hash2 = BitConverter.ToString(MD5Obj.ComputeHash(ConvertedBytes2))
 
-            ' Each file's text is hashed with MD5, and the two hashes are compared as strings.
+            ' Each file's bytes are hashed with MD5, and the two hashes are compared as strings.
             FilesCompare = (Hash1 = Hash2)
 
             Reader.Close()
@@ -598,12 +598,13 @@ Partial Public Module ModCommon
 
     Public Function FileGetVersionInfo(ByVal Filename As String) As System.Version
         Dim asmSoft As New System.Reflection.AssemblyName
-        ' Retries on any exception with no limit, so this returns only once the file can be read
-        ' as an assembly name.
+        ' Retries with no limit unless the file is missing or is not an assembly, which throw;
+        ' otherwise this returns only once the file can be read as an assembly name.
         While True
             Try
                 asmSoft = System.Reflection.AssemblyName.GetAssemblyName(Filename)
             Catch exc As Exception
+                If TypeOf exc Is BadImageFormatException OrElse Not File.Exists(Filename) Then Throw
                 Wait(1, True)
                 Continue While
             End Try
@@ -719,7 +720,7 @@ Partial Public Module ModCommon
         If intTally > 1 Then
             For intC As Integer = 1 To intTally - 1
                 Dim intIndex As Integer = FilenameRemoveInvalid.IndexOf(".")
-                FilenameRemoveInvalid = MidEquals(FilenameRemoveInvalid, CInt(intC), 1, "")
+                FilenameRemoveInvalid = FilenameRemoveInvalid.Remove(intIndex, 1)
             Next
         End If
     End Function
