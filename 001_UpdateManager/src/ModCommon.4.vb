@@ -74,13 +74,13 @@ GetNewFile:
 
 DeleteFile:
 
-                        ' Retries until the delete succeeds, pumping messages between tries; the
-                        ' dialog is not shown again meanwhile.
+                        ' If the delete fails, the user is told and the dialog is shown again so
+                        ' another name can be chosen.
                         Try
                             Infile.Delete()
                         Catch ex As Exception
-                            Application.DoEvents()
-                            GoTo DeleteFile
+                            MessageBox.Show("This file cannot be overwritten.", ProgTitle(), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            GoTo GetNewFile
                         End Try
 
                     Else
@@ -272,6 +272,7 @@ TryAgain:
 
         For Each Table In JsonTables
 
+            If JsonLines.Count > 1 Then JsonLines(JsonLines.Count - 1) &= ","
             JsonLines.Add("   " & Quotes(Table.Name) & ": [")
             JsonLines.Add("")
 
@@ -300,10 +301,10 @@ TryAgain:
                         RecordList(RecordList.Count - 1) &= ","
                     End If
 
-                    ' Double quotes become \" so a value stays inside its JSON string, e.g. say
-                    ' "hi" becomes say \"hi\".
-                    Dim Value As String = Field.Value.Replace("""", "¤")
-                    Value = Value.Replace("¤", "\""")
+                    ' Backslashes, double quotes and line breaks are escaped so a value stays inside
+                    ' its JSON string, e.g. say "hi" becomes say \"hi\".
+                    Dim Value As String = Field.Value.Replace("\", "\\").Replace("""", "\""")
+                    Value = Value.Replace(vbCr, "\r").Replace(vbLf, "\n").Replace(vbTab, "\t")
 
                     RecordList.Add("         """ & Field.Key & """:""" & Value & """")
 
@@ -471,10 +472,14 @@ TryAgain:
     End Function
 
     Public Sub PicClear(Pic As PictureBox)
-        Dim Bmp As New Bitmap(Pic.Width, Pic.Height, Pic.CreateGraphics)
+        Dim PicGrp As Graphics = Pic.CreateGraphics
+        Dim Bmp As New Bitmap(Pic.Width, Pic.Height, PicGrp)
+        PicGrp.Dispose()
         Dim Grp As Graphics = Graphics.FromImage(Bmp)
         Grp.Clear(Color.White)
+        Dim OldImage As Image = Pic.Image
         Pic.Image = Bmp
+        If OldImage IsNot Nothing Then OldImage.Dispose()
         Grp.Dispose()
     End Sub
 
@@ -555,6 +560,9 @@ TryAgain:
         'DRAW
 
         g.FillPath(brush, gp)
+        gp.Dispose()
+        brush.Dispose()
+        g.Dispose()
 
     End Function
 
@@ -599,7 +607,10 @@ TryAgain:
         'BORDER
 
         DrawRoundedRectangleCorners(Rect, gp)
-        g.FillPath(New SolidBrush(Color.Black), gp)
+        Using BorderBrush As New SolidBrush(Color.Black)
+            g.FillPath(BorderBrush, gp)
+        End Using
+        gp.Dispose()
 
         'FILL
 
@@ -609,7 +620,10 @@ TryAgain:
         Dim RecFill As New Rectangle(Margin, Margin, Rect.Width - BorderSize * 2, Rect.Height - BorderSize * 2)
         gp = New Drawing2D.GraphicsPath
         DrawRoundedRectangleCorners(RecFill, gp)
-        g.FillPath(New SolidBrush(Color.White), gp)
+        Using FillBrush As New SolidBrush(Color.White)
+            g.FillPath(FillBrush, gp)
+        End Using
+        gp.Dispose()
 
     End Sub
 
@@ -645,10 +659,16 @@ TryAgain:
 
         ' Color.Empty as the outline means fill only.
         If ColorOutline <> Nothing Then
-            g.FillPolygon(New SolidBrush(Backcolor), DiamondPoints)
-            g.DrawPolygon(New Pen(ColorOutline, PenWidth), DiamondPoints)
+            Using FillBrush As New SolidBrush(Backcolor)
+                g.FillPolygon(FillBrush, DiamondPoints)
+            End Using
+            Using OutlinePen As New Pen(ColorOutline, PenWidth)
+                g.DrawPolygon(OutlinePen, DiamondPoints)
+            End Using
         Else
-            g.FillPolygon(New SolidBrush(Backcolor), DiamondPoints)
+            Using FillBrush As New SolidBrush(Backcolor)
+                g.FillPolygon(FillBrush, DiamondPoints)
+            End Using
         End If
 
     End Sub
@@ -687,6 +707,7 @@ TryAgain:
         arcTemp.X = arcBounds.Left
         Call g.DrawArc(MPenTemp, arcTemp, 90, 90)
         Call g.DrawLine(MPenTemp, MIntxaxis, MIntyaxis + CInt(MDiameter / 2), MIntxaxis, MIntyaxis + MIntheight - CInt(MDiameter / 2))
+        MPenTemp.Dispose()
 
     End Sub
 
