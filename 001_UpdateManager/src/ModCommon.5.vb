@@ -17,7 +17,9 @@ Partial Public Module ModCommon
     Private Sub RectangleRoundedFill(ByVal g As Graphics, ByVal Font As Font, ByVal Text As String, ByVal Rect As Rectangle, ByVal Backcolor As Color, ByVal Forecolor As Color, ByVal ArcSize As Integer, ByVal Border As Boolean)
         Using path As GraphicsPath = New GraphicsPath
             RectangleRoundedGetPath(path, Rect, ArcSize, Border)
-            g.FillPath(New SolidBrush(Backcolor), path)
+            Using fillBrush As New SolidBrush(Backcolor)
+                g.FillPath(fillBrush, path)
+            End Using
         End Using
         If Text <> "" Then
             ' Without a font, Arial 12 is the starting size for the shrink.
@@ -31,12 +33,16 @@ Partial Public Module ModCommon
             ' shrinking.
             Dim rect0 As Rectangle = New Rectangle(Rect.X - 1, Rect.Y - 1, Rect.Width + 2, Rect.Height + 4)
             DrawStringShrink(g, Text, Font, brush, rect0, sf, 0.5)
+            brush.Dispose()
+            sf.Dispose()
         End If
     End Sub
     Private Sub RectangleRoundedBorder(ByVal g As Graphics, ByVal Rect As Rectangle, ByVal Backcolor As Color, ByVal ArcSize As Integer, ByVal Border As Boolean)
         Using path As GraphicsPath = New GraphicsPath
             RectangleRoundedGetPath(path, Rect, ArcSize, Border)
-            g.DrawPath(New Pen(Backcolor), path)
+            Using borderPen As New Pen(Backcolor)
+                g.DrawPath(borderPen, path)
+            End Using
         End Using
     End Sub
     ''' <summary>
@@ -137,7 +143,7 @@ Partial Public Module ModCommon
 
             ' The bitmap is 30x16 and the badge 28x14 at (1,1), leaving a 1 px margin all round.
             Dim btm As New Bitmap(IndexColWidthTextNum3, 16)
-            Dim g As Graphics = Graphics.FromImage(btm)
+            Using g As Graphics = Graphics.FromImage(btm)
             g.SmoothingMode = SmoothingMode.HighQuality
             g.TextRenderingHint = TextRenderingHint.ClearTypeGridFit
             g.CompositingQuality = CompositingQuality.HighQuality
@@ -148,11 +154,13 @@ Partial Public Module ModCommon
             RectangleRoundedDraw(g, fontCulture, orgcode.ToString, New Rectangle(rectangleLocation.X, rectangleLocation.Y, rectangleSize.Width, rectangleSize.Height),
                                  arcSize, color, Color.White, forecolor, False)
 
-            g.Dispose()
+            End Using
             ' Images are keyed "Orgcodex_" plus the enum name, so reloading a code already in the
             ' list adds a second image under the same key.
             Iml.Images.Add("Orgcodex_" & orgcode.ToString, btm)
         Next
+        fontCulture.Dispose()
+        sf.Dispose()
     End Sub
     Public Function OrgcodexName(ByVal OrgCodex As ModCommon.EnumOrgcodex, Optional ByVal Abbreviate As Boolean = False) As String
         Dim Arg As String = String.Empty
@@ -439,7 +447,7 @@ Partial Public Module ModCommon
                 Application.DoEvents()
             End If
             ' A "Temp" message is cleared by the next UpdateProgress call.
-            If Temporary Then StatusBarLabelMessage.Tag = "Temp"
+            StatusBarLabelMessage.Tag = If(Temporary, "Temp", Nothing)
             UpdateCursor(True, CursorCurrent)
         End If
     End Sub
@@ -538,10 +546,12 @@ Partial Public Module ModCommon
             workingFont = New Font(InFont.Name, FontSize, InFont.Style)
             Dim textSize As SizeF = g.MeasureString(Arg, workingFont)
             If textSize.Width <= (Rect.Width - Gap) And textSize.Height <= (Rect.Height - Gap) Then Exit Do
+            workingFont.Dispose()
             FontSize = FontSize - 0.25
         Loop
         'Draw string to screen.
         g.DrawString(Arg, workingFont, InBrush, Rect, Sf)
+        workingFont.Dispose()
     End Sub
     Public Sub DrawStringVertical(ByVal g As Graphics, ByVal Rect As Rectangle, ByVal Forecolor As Color, ByVal Font As Font, ByVal Arg As String)
         Dim StringSize As SizeF = g.MeasureString(Arg, Font)
@@ -555,7 +565,10 @@ Partial Public Module ModCommon
         ' rotation turns around the rectangle's top-left corner. Save and Restore keep these
         ' transforms from leaking into later drawing on the same Graphics.
         Dim ptFont As Point = New Point(-(Rect.Height / 2) - (StringSize.Width / 2), (Rect.Width / 2) - (StringSize.Height / 2))
-        g.DrawString(Arg, Font, New SolidBrush(Forecolor), ptFont, strFormat)
+        Using textBrush As New SolidBrush(Forecolor)
+            g.DrawString(Arg, Font, textBrush, ptFont, strFormat)
+        End Using
+        strFormat.Dispose()
         g.Restore(stateG)
     End Sub
 #End Region
