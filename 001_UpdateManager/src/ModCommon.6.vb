@@ -15,6 +15,7 @@ Imports System.Drawing.Printing
 
 Partial Public Module ModCommon
     Private Counter As Integer
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
     Public Function ProgTitle() As String
         Dim TempProgTitle As String = String.Empty
@@ -195,8 +196,8 @@ Partial Public Module ModCommon
         If UseSubjectForMessage Then EmailMessage = Subject
 
         UpdateCursor(True, Cursors.WaitCursor)
-        Dim MailClient As SmtpClient
-        Dim Mail As MailMessage
+        Dim MailClient As SmtpClient = Nothing
+        Dim Mail As MailMessage = Nothing
         Try
             MailClient = New SmtpClient
             With MailClient
@@ -230,6 +231,9 @@ Partial Public Module ModCommon
                                              & "From: " & AddressFromEmail & vbCrLf _
                                              & "To: " & Join(AddressToEmails.ToArray, vbCrLf) & vbCrLf & ex.ToString,
                                              ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Mail IsNot Nothing Then Mail.Dispose()
+            If MailClient IsNot Nothing Then MailClient.Dispose()
         End Try
         UpdateCursor(True, Cursors.Default)
     End Function
@@ -262,10 +266,12 @@ Partial Public Module ModCommon
         If UseSubjectForMessage Then EmailMessage = Subject
 
         UpdateCursor(True, Cursors.WaitCursor)
+        Dim Mail As MailMessage = Nothing
+        Dim MailClient As SmtpClient = Nothing
         Try
             Dim AddrFrom As MailAddress = New MailAddress(AddressFrom, DisplayFrom)
             Dim AddrTo As MailAddress = New MailAddress(AddressTo, DisplayTo)
-            Dim Mail As MailMessage = New MailMessage(AddrFrom, AddrTo)
+            Mail = New MailMessage(AddrFrom, AddrTo)
             With Mail
                 ' The Message-Id is a new GUID at the SMTP host, so each send gets its own id.
                 .Headers.Add("Message-Id", String.Format("<{0}@{1}>", Guid.NewGuid.ToString(), Host))
@@ -282,7 +288,7 @@ Partial Public Module ModCommon
                     .Attachments.Add(attch)
                 End If
             End With
-            Dim MailClient As SmtpClient = New SmtpClient(Host, IndexColWidthTextNum2)
+            MailClient = New SmtpClient(Host, IndexColWidthTextNum2)
             With MailClient
                 .EnableSsl = True
                 .UseDefaultCredentials = False
@@ -301,6 +307,9 @@ Partial Public Module ModCommon
         Catch ex As Exception
             If ShowMessage Then MessageBox.Show(EmailMessage & vbCrLf & vbCrLf & "NOT sent successfully.",
                                                ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Mail IsNot Nothing Then Mail.Dispose()
+            If MailClient IsNot Nothing Then MailClient.Dispose()
         End Try
         UpdateCursor(True, Cursors.Default)
     End Function
@@ -349,7 +358,9 @@ Partial Public Module ModCommon
         ' The cast throws if the image is not a Bitmap.
         pic = CType(Img, Bitmap)
         pichicon = pic.GetHicon()
-        Return System.Drawing.Icon.FromHandle(pichicon)
+        Dim TempIcon As System.Drawing.Icon = CType(System.Drawing.Icon.FromHandle(pichicon).Clone(), System.Drawing.Icon)
+        If Type.GetType("Mono.Runtime") Is Nothing Then DestroyIcon(pichicon)
+        Return TempIcon
     End Function
 
     Public Function FontSet(Fontname As String, Fontsize As Single, Bold As Boolean, Italic As Boolean,
@@ -373,6 +384,7 @@ Partial Public Module ModCommon
         Do
             TempFont = New Font(Font.Name, FontsizeGetAdjusted, Font.Style)
             TempSize = g.MeasureString(Arg, TempFont)
+            TempFont.Dispose()
             If TempSize.Width < WidthMax - Padding And TempSize.Height < HeightMax - Padding Then Exit Do
             FontsizeGetAdjusted -= 0.5
         Loop
