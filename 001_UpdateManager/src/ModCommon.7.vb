@@ -81,7 +81,7 @@ Partial Module ModCommon
   End Function
 
   ''' <summary>
-  ''' Runs CInt(Seconds * 100) + 1 sleeps of 10 ms with message pumping between them, so 1.5 seconds
+  ''' Runs CInt(Seconds * 100) + 1 sleeps of 10 ms with message pumping between them when DoDoevents is True, so 1.5 seconds
   ''' gives 151 passes, about 1.51 s plus the time spent in DoEvents. A negative value gives no
   ''' passes.
   ''' </summary>
@@ -89,7 +89,7 @@ Partial Module ModCommon
     For count As Integer = 0 To CInt(Seconds * 100)
       Threading.Thread.Sleep(10)
 
-      Application.DoEvents()
+      If DoDoevents Then Application.DoEvents()
     Next
   End Sub
 
@@ -127,9 +127,9 @@ Partial Module ModCommon
     For Each Part As String In sAry
       'Part is like 'type=poem'
       If Part.Length >= Targ.Length Then
-        ' Matches any part that begins with Targ, and the first such part wins. If the part has no
+        ' Matches the part whose name before "=" equals Targ, and the first such part wins. If the part has no
         ' "=", IndexOf returns -1 and the whole part is returned.
-        If Part.Substring(0, Targ.Length) = Targ Then
+        If Part.Split("="c)(0) = Targ Then
           Dim Ix As Integer = Part.IndexOf("=")
           S = Part.Substring(Ix + 1)
           Exit For
@@ -175,7 +175,7 @@ Partial Module ModCommon
         If TargetStartsWithTag <> "" Then
           Line = Line.Substring(TargetStartsWithTag.Length)
         End If
-        If RemoveTag = True Then
+        If RemoveTag = True AndAlso TargetStartsWithTag <> "" Then
           ' After the leading tag is stripped, this also removes any later copies of the tag
           ' inside the line.
           Line = Line.Replace(TargetStartsWithTag, "")
@@ -184,8 +184,8 @@ Partial Module ModCommon
         If Ix = -1 Then
           Ix = ctr
         End If
-        ctr += 1
       End If
+      ctr += 1
     Next
     Return KeepLines
   End Function
