@@ -396,7 +396,7 @@ Partial Public Module ModCommon
         ElseIf Backcolor = Nothing Then
           Bc = OrgcodexColor(OrgcodeOrgcodex(OrgcodeUpper))
         End If
-        Dim Bmp As Bitmap = CoverArtGetImage(Fi, Iml.ImageSize, 6, Bc)
+        Dim Bmp As Bitmap = CoverArtGetImage(Fi, Iml.ImageSize, Bordersize, Bc)
         ' The image key is the edited file name, and callers look covers up by it.
         Iml.Images.Add(FilenameEdit(Fi.Name, True), Bmp)
       Next
@@ -412,8 +412,7 @@ Partial Public Module ModCommon
       ' The picture is shrunk by the full border and then drawn offset by half of it. With a
       ' 100x100 size and a border of 6, it becomes 94x94 at (3,3), which leaves a 3-pixel frame of
       ' Backcolor.
-      Dim Img As New Bitmap(Image.FromFile(Fi.FullName), ImageSize.Width - Bordersize, ImageSize.Height - Bordersize)
-      Using G As Graphics = Graphics.FromImage(Bmp)
+      Using Src As Image = Image.FromFile(Fi.FullName), Img As New Bitmap(Src, ImageSize.Width - Bordersize, ImageSize.Height - Bordersize), G As Graphics = Graphics.FromImage(Bmp)
         G.Clear(Backcolor)
         ' CInt rounds halves to even, so an odd border splits unevenly: a border of 5 gives an
         ' offset of 2, not 3.
