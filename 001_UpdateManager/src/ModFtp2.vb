@@ -214,10 +214,15 @@ Public Module ModFtp2
                 Dim success4 As Boolean = .Connect()
                 If Not success4 Then
                     .SaveLastError("ftpError.txt")
+                    .Dispose()
+                    FtpBusy = False
                     Ftp2Connect = Nothing
                 Else
                     Dim success5 As Boolean = .SetTypeBinary()
                     If Not success5 Then
+                        .Disconnect()
+                        .Dispose()
+                        FtpBusy = False
                         Ftp2Connect = Nothing
                     End If
                 End If
@@ -453,7 +458,10 @@ Public Module ModFtp2
                 Else
                     successCount += 1
                 End If
-                If ProgressCanceled Then Exit For
+                If ProgressCanceled Then
+                    If i < Files.Length - 1 Then Ftp2Download = False
+                    Exit For
+                End If
             Next
             UpdateMessage(ShowProgress, 0, False)
             UpdateProgress(ShowProgress, 0, 0, "")
@@ -739,6 +747,7 @@ Public Module ModFtp2
             Next
         Catch ex As Exception
             'Failure
+            FtpResult = EnumFtpResult.InternetError
         End Try
 
     End Function
@@ -916,23 +925,25 @@ Public Module ModFtp2
 
         If HttpClientData.Files IsNot Nothing AndAlso HttpClientData.Files.Length > 0 Then
             For I = 0 To HttpClientData.Files.Length - 1
-                'Delete local file
-                Try
-                    HttpClientData.Files(I).LocalFi.Delete()
-                Catch ex As Exception
-
-                End Try
                 Try
                     'Set up request
                     Dim request As New HttpRequestMessage(HttpMethod.Get, HttpClientData.Files(I).RemoteUrl)
                     Dim result As HttpResponseMessage = Client.SendAsync(request).Result
                     If result.StatusCode = HttpStatusCode.OK Then
                         Dim byteArray As Byte() = result.Content().ReadAsByteArrayAsync().Result
+                        'Delete local file
+                        Try
+                            HttpClientData.Files(I).LocalFi.Delete()
+                        Catch ex As Exception
+
+                        End Try
                         File.WriteAllBytes(HttpClientData.Files(I).LocalFi.FullName, byteArray)
 
                         'Success
                         HttpClientData.Files(I).Success = True
-                        HttpClientData.Success = True
+                        If I = 0 Then HttpClientData.Success = True
+                    Else
+                        HttpClientData.Success = False
                     End If
                 Catch ex As Exception
                     'Failure
@@ -957,6 +968,7 @@ Public Module ModFtp2
             targetDrivers.Add(ModInfo.Orgcodex.ToString)
         End If
 
+        FtpResult = EnumFtpResult.Connecting
         Dim httpClientFiles = HttpClientUpdatesFindGetFiles(Url, Pattern, PathTo, PathToUpdateables, ShowMessages)
 
         'Determine if no manifest required (UpdateManager Updates)
@@ -1002,7 +1014,8 @@ Public Module ModFtp2
             Next
         End If
 
-        If HttpClientUpdatesFind.Count = 0 Then
+        If FtpResult = EnumFtpResult.InternetError Then
+        ElseIf HttpClientUpdatesFind.Count = 0 Then
             FtpResult = EnumFtpResult.UpToDate
         Else
             FtpResult = EnumFtpResult.NeedsUpdating
