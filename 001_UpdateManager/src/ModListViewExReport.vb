@@ -109,7 +109,7 @@ Module ModListViewExReport
 			Next
 
 		Next
-		ClipboardSetText(ClipboardString, TextDataFormat.Text)
+		If Not Report.ReverseClipboard = -1 Then ClipboardSetText(ClipboardString, TextDataFormat.Text)
 		HoldLsvExs = LsvExs
 		HoldReport = Report
 		' Scale multiplies every font size, and a zero size would make the Font constructor throw.
@@ -451,6 +451,7 @@ Module ModListViewExReport
 								End If
 								Dim NewFont As Font = FontSet(LsvItmFont.Name, LsvItmFont.Size * Report.Scale, LsvItmFont.Bold, LsvItmFont.Italic, LsvItmFont.Underline)
 								ReportsCell(g, LvwItem.SubItems(.Index).Text, MarginBoundsLeft + SubPointX, MarginBoundsTop + MarginBoundsTopCurrent, .Width * Report.Scale, PointyRow, NewFont, .TextAlign, False, False, Report.ColorFlag, LvwItem.SubItems(.Index).BackColor, LvwItem.SubItems(.Index).ForeColor, 0)
+								NewFont.Dispose()
 
 							End If
 
@@ -501,6 +502,7 @@ Module ModListViewExReport
 								' it, so the next page starts with the following item.
 								If Test.Contains(ReportPrintCodeNewpage) Then
 									Itemx += 1
+									PrintedItems += 1
 									Test = Test.Replace(ReportPrintCodeNewpage, "")
 									Exit While
 								End If
@@ -510,6 +512,7 @@ Module ModListViewExReport
 				' This keeps the bottom of each column at the latest row. The vertical gridlines
 				' drawn after the page therefore end at the last row printed.
 				HoldColumnXY(ch.Index).Height = MarginBoundsTop + MarginBoundsTopCurrent + PointyRow
+				If ch.Width > 0 Then HoldColumnXY(ch.Index + 1).Height = MarginBoundsTop + MarginBoundsTopCurrent + PointyRow
 			Next
 			'End of one line
 			MarginBoundsTopCurrent += PointyRow
@@ -605,6 +608,7 @@ Module ModListViewExReport
 					' This ignores X and Width and centers across a fixed band 850 wide starting
 					' at 0.
 					g.DrawString(Arg, PrintFont, New SolidBrush(Forecolor), New Rectangle(0, Y, 850, Height), Sf)
+					PrintFont.Dispose()
 				Case Arg.StartsWith(">")
 
 					'No centering, wrapping or conserve
@@ -648,6 +652,7 @@ Module ModListViewExReport
 					End If
 
 					g.DrawString(Arg, NewFont, New SolidBrush(Forecolor), New Rectangle(X, Y + bumpY, Width, Height), Sf)
+					NewFont.Dispose()
 
 			End Select
 
