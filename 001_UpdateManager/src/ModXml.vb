@@ -58,7 +58,10 @@ Module ModXml
         Dim EndTag As String = StartTag.Replace("<", "</")
         If Not EndTag.EndsWith(">") Then EndTag = EndTag.Trim & ">"
         Dim I As Integer = Arg.IndexOf(EndTag)
-        If I = -1 Then Stop 't end tag wasn't found
+        If I = -1 Then 'end tag wasn't found, so the section runs to the end of Arg
+            I = Arg.Length
+            EndTag = ""
+        End If
         Dim StartAt As Integer = StartTag.Length
         If Not StartTag.EndsWith(">") Then StartAt = Arg.IndexOf(">") + 1
         Dim Section As String = Arg.Substring(StartAt, I - StartAt)
