@@ -11,7 +11,7 @@ Friend Class DbList
 
     ''' <summary>
     ''' Full path of the checked twriter or tused file, or empty when none is checked. VerifyFileExt
-    ''' resets and refills it on each check.
+    ''' resets and refills it on each check or uncheck.
     ''' </summary>
     Public PublicTestFile As String
 
@@ -46,12 +46,14 @@ Friend Class DbList
     Private Sub LsvExDb_ItemChecked(sender As Object, e As Windows.Forms.ItemCheckedEventArgs) Handles LsvExDb.ItemChecked
         'must pass VerifyPassword first and then VerifyFileExt
         If LsvExDb.Initialized Then
-            ' Unchecking is not verified. VerifyPassword may uncheck the item itself, which
-            ' re-enters here with Checked False.
+            ' Unchecking only refreshes PublicTestFile. VerifyPassword may uncheck the item itself,
+            ' which re-enters here with Checked False.
             If e.Item.Checked Then
                 If VerifyPassword(e.Item) = True Then
                     VerifyFileExt()
                 End If
+            Else
+                VerifyFileExt()
             End If
             ' Raised whether or not verification passed, so handlers must read e.Item.Checked
             ' rather than assume it is still checked.
@@ -435,11 +437,10 @@ Friend Class DbList
                 If SelectedCount > 0 Then
                     Dim Fi As New IO.FileInfo(Fullname)
                     If PublicTestFile <> "" Then
-                        If (Not MixError) And Fi.Extension <> ExtWithDot(EnumExt.twriter) Then
+                        If (Not MixError) And Fi.Extension <> ExtWithDot(EnumExt.twriter) And Fi.Extension <> ExtWithDot(EnumExt.tused) Then
                             Msg = "Cannot select databases of different types."
                             MixError = True
-                        End If
-                        If (Not TestError) Then
+                        ElseIf (Not TestError) Then
                             Msg = "Only 1 test database can be selected."
                             TestError = True
                         End If
@@ -447,8 +448,8 @@ Friend Class DbList
                 End If
                 If Msg <> "" Then
                     Windows.Forms.MessageBox.Show(Msg, ModCommon.ProgTitle, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning)
-                    ' Unchecking re-enters LsvExDb_ItemChecked, which only forwards the event for
-                    ' unchecked rows.
+                    ' Unchecking re-enters LsvExDb_ItemChecked, which refreshes PublicTestFile and
+                    ' forwards the event for unchecked rows.
                     LsvExDb.Items(ItemIndex).Checked = False
                     LsvExDb.Items(ItemIndex).Selected = False
                     Exit For
@@ -520,14 +521,14 @@ Friend Class DbList
             'Get new filenames
             Dim Filenames As New List(Of String)
             For Each Item As Windows.Forms.ListViewItem In LsvExDb.Items
-                Filenames.Add(Item.SubItems("Filename").Text)
+                Filenames.Add(Item.SubItems("Filename").Text.ToLower)
             Next
 
             'Get new filenames that exist in FTP but not local
             Dim Results As New List(Of String)
             For Each CheckFile In ModQues.QuesVersionCheckFiles
-                ' This comparison is case-sensitive, unlike the version match above.
-                If Not Filenames.Contains(CheckFile.RemoteFilenameEdit) Then
+                ' This comparison ignores case, like the version match above.
+                If Not Filenames.Contains(CheckFile.RemoteFilenameEdit.ToLower) Then
                     ' The tag is stripped only for display.
                     Results.Add(ModFtp.FtpFilenameRemoveTag(CheckFile.RemoteFilenameEdit))
                 End If
