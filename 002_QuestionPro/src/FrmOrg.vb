@@ -101,16 +101,19 @@ Friend Class FrmOrg
         Dim strCoverartFolders As New List(Of String)
         Dim strRootCoverartFolder As String = "C:\Users\DevUser\Documents\Studio Projects\Graphics\Covers"
         Dim diCoverartyFolder As New DirectoryInfo(strRootCoverartFolder)
-        For Each diCoverartyYear As DirectoryInfo In diCoverartyFolder.GetDirectories("20*")
-            strCoverartFolders.Add(diCoverartyYear.Name)
-        Next
+        If diCoverartyFolder.Exists Then
+            For Each diCoverartyYear As DirectoryInfo In diCoverartyFolder.GetDirectories("20*")
+                strCoverartFolders.Add(diCoverartyYear.Name)
+            Next
+        End If
 
         Dim ilstImage As ImageList = CoverArtPopImagelist(strCoverartFolders, New Size(60, 80), 6, Nothing, My.Settings.StartSeasonAndSub, My.Settings.StartOrgcode)
         LsvExOrg.SmallImageList = ilstImage
 
         Dim intColCount As Integer = 6
         ' The first matching folder's season starts the columns. With no matching folders,
-        ' indexing the empty list throws.
+        ' the list is left empty.
+        If strYearFolders.Count = 0 Then Exit Sub
         Dim strDetail() As String = strYearFolders(0).Split("~")
         Dim strSeason As String = strDetail(0)
 
@@ -130,7 +133,7 @@ Friend Class FrmOrg
         Next
 
         'LIST
-        Dim strLastOrgcodex As EnumOrgcodex
+        Dim strLastOrgcodex As EnumOrgcodex? = Nothing
         For Each strOrgCodex As EnumOrgcodex In [Enum].GetValues(GetType(EnumOrgcodex))
             Dim lviOrgCodex As New ListViewItem
             'CYCLE THROUGH ITEMS FOR A GROUPING OF answers
@@ -143,7 +146,7 @@ Friend Class FrmOrg
                     If strOrgcodeFolder = strOrgCodex.ToString Then
                         ' A row is added only the first time an orgcode matches, so an orgcode
                         ' with no folder in these seasons gets no row.
-                        If strOrgCodex <> strLastOrgcodex Then
+                        If Not strLastOrgcodex.HasValue OrElse strOrgCodex <> strLastOrgcodex.Value Then
                             strLastOrgcodex = strOrgCodex
                             lviOrgCodex = LsvItemAdd(LsvExOrg, False, "")
                             lviOrgCodex.BackColor = OrgcodexColor(OrgcodeOrgcodex(strOrgcodeFolder))
