@@ -206,8 +206,8 @@ Friend Class FrmQuesImport
         ButExImport.Enabled = False 'Protect from slamming it
         ButExOk.Enabled = False
 
-        ' The file path comes from the local settings, which Browse writes, not from PublicFileIn.
-        Fi = New IO.FileInfo(ModMain.SettingsLocal(0, EnumSettingsLocal.PathFileIn).Str)
+        ' The file path comes from PublicFileIn, which Browse or the caller sets.
+        Fi = New IO.FileInfo(PublicFileIn)
         Select Case ExtFromFile(Fi.Name)
             Case EnumExt.xlsx
                 ImportExcel(Fi)
@@ -290,7 +290,7 @@ Friend Class FrmQuesImport
     Private Sub ButExOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButExOk.Click
         Dim BufferS As String
         UpdateCursor(True, Cursors.WaitCursor)
-        Dim Fi As IO.FileInfo = New IO.FileInfo(ModMain.SettingsLocal(0, EnumSettingsLocal.PathFileIn).Str)
+        Dim Fi As IO.FileInfo = New IO.FileInfo(PublicFileIn)
         Dim FolderOut As String = Fi.DirectoryName
         If PublicPathOut <> "" Then FolderOut = PublicPathOut
         Dim FoutQues As New IO.FileInfo(FolderOut & "\" & ModCommon.FilenameEdit(Fi.Name, True) & ExtWithDot(Ext))
@@ -436,7 +436,7 @@ Friend Class FrmQuesImport
             Dim Rowx As Integer
 
             '=== Get the column headings
-            For Colx1 As Integer = 1 To [Enum].GetValues(GetType(EnumExcelCols)).Length - 1
+            For Colx1 As Integer = 1 To xlWorkSheet.UsedRange.Column + xlWorkSheet.UsedRange.Columns.Count - 1
                 Dim Header As Object = ExcelImportCell(xlWorkSheet, 1, Colx1).ToUpper
                 For Each eFn As EnumExcelCols In [Enum].GetValues(GetType(EnumExcelCols))
                     Dim Buffer As String = String.Empty
@@ -472,7 +472,7 @@ Friend Class FrmQuesImport
                             If QdIn.Question <> "" Then
                                 QdIn = ModQues.QuesParse_AG(QdIn)
                                 RefHighLow(Nothing, QdIn.Answer, QdIn.RefxLow, QdIn.RefxHigh)
-                                If QdIn.RefxLow = 0 Then Stop
+                                If QdIn.RefxLow = 0 AndAlso System.Diagnostics.Debugger.IsAttached Then Stop
                                 ImportSave(QdIn, -1, -1, -1)
                             End If
                             QdIn = Qd
@@ -483,7 +483,7 @@ Friend Class FrmQuesImport
                     'Save the last item!
                     QdIn = ModQues.QuesParse_AG(QdIn)
                     RefHighLow(Nothing, QdIn.Answer, QdIn.RefxLow, QdIn.RefxHigh)
-                    If QdIn.RefxLow = 0 Then Stop
+                    If QdIn.RefxLow = 0 AndAlso System.Diagnostics.Debugger.IsAttached Then Stop
                     ImportSave(QdIn, -1, -1, -1)
                 Case Else
                     Dim QdIn As ModQues.StructQuesQd
@@ -737,7 +737,7 @@ Friend Class FrmQuesImport
         Dim Linein As String
         Dim Lines() As String
 
-        Lines = My.Computer.FileSystem.ReadAllText(Fi.FullName, System.Text.Encoding.UTF7).Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Lines = My.Computer.FileSystem.ReadAllText(Fi.FullName).Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
 
         For Each Linein In Lines
             ' Indent counts lines here and only feeds the progress bar.
@@ -748,7 +748,7 @@ Friend Class FrmQuesImport
             Linein = Linein.Trim
             'Do not exit on blank line. For FM this is the end of a section! Instead exit on buffer
             ImportLinein(Linein, Zone, QdIn, Setx, Points, Memory)
-            If DialogResult = Windows.Forms.DialogResult.Cancel Then Exit For
+            If Not Reading Then Exit For
         Next
     End Sub
 
@@ -870,8 +870,9 @@ Friend Class FrmQuesImport
             End If
             Indent = LineEnd + 1 'Advance
             UpdateProgress(True, Indent, CharsMax, Indent.ToString)
-            If DialogResult = Windows.Forms.DialogResult.Cancel Then Exit Do
+            If Not Reading Then Exit Do
         Loop
+        rtf.Dispose()
 
         'Pull the author for the whole file
         Qi.Author = ""
@@ -1025,6 +1026,7 @@ Friend Class FrmQuesImport
                     Qd.Setx = 0
                 Case RadOptionsSetsYes.Checked
                     If Qd.Nbr = 0 Then 'Dynamically figure questions per set
+                        If NbrLast > Qi.SetQuesPer Then CountNbr = NbrLast - Qi.SetQuesPer
                         CountNbr += 1
                         Qd.Nbr = Qi.SetQuesPer + CountNbr
                     Else
@@ -1078,6 +1080,7 @@ Friend Class FrmQuesImport
                 QuestionsWithErrors += 1
                 LabExErrors.Lab.Text = QuestionsWithErrors.ToString
             End If
+            Qd.Author = CurrentAuthor
             Qds.Add(Qd)
             Errors.Add(Join(CurrentQuesErrors.ToArray, vbCrLf))
 
@@ -1149,7 +1152,8 @@ Friend Class FrmQuesImport
                     ArgVerse = ArgVerse.Substring(Versex.ToString.Length).Trim 'Remove the verse so loop below will find more
                     If ArgVerse.StartsWith(",") Or ArgVerse.StartsWith("and") Then
                         ArgVerse = ArgVerse.Replace("and", "")
-                        ArgVerse = ArgVerse.TrimStart(New Char() {"s", " "})
+                        ArgVerse = ArgVerse.TrimStart(New Char() {",", "s", " "})
+                        If ArgVerse = "" Then Exit Do
                     Else
                         Exit Do
                     End If
@@ -1469,7 +1473,7 @@ Friend Class FrmQuesImport
                     Answer = Answer.Trim({" "c, "("c})
                     Dim AnswerSplit As String() = Answer.Split(" "c)
                     'Try the full text of the first two words
-                    If AnswerSplit(1).Contains(":") Then 'If it fails the only other path it to parse and try to figure out what the user is trying to do. Perhaps it reaches a point where it's unworkable.
+                    If AnswerSplit.Length > 1 AndAlso AnswerSplit(1).Contains(":") Then 'If it fails the only other path it to parse and try to figure out what the user is trying to do. Perhaps it reaches a point where it's unworkable.
                         RefHighLow(Nothing, "[" & AnswerSplit(0) & " " & AnswerSplit(1) & "]", QdIn.RefxLow, QdIn.RefxHigh)
                         If QdIn.RefxLow > 0 Then QdIn.Answer = Answer.Trim({" "c, ")"c})
                     End If
@@ -1534,7 +1538,7 @@ Friend Class FrmQuesImport
                         Next
                         QdIn.Answer = QdIn.Answer.Trim({" "c, ")"c})
                     End If
-                    If QdIn.RefxLow = 0 Then Stop
+                    If QdIn.RefxLow = 0 AndAlso System.Diagnostics.Debugger.IsAttached Then Stop
                     Zone = ModQues.EnumQuesZone.Question
                     ' Answer is a field, so it must be cleared for the next question.
                     Answer = ""
@@ -1586,7 +1590,7 @@ Friend Class FrmQuesImport
             End If
         End If
         RefHighLow(Nothing, "[" & Command & "]", QD.RefxLow, QD.RefxHigh)
-        If QD.RefxLow = 0 Or QD.RefxHigh = 0 Then Stop
+        If (QD.RefxLow = 0 Or QD.RefxHigh = 0) AndAlso System.Diagnostics.Debugger.IsAttached Then Stop
         If PublicFileIn.ToUpper.Contains("UNPUBLISHED") Then QD.Question = "Unpublished " & QD.Question
         Refs = "[" & RefxFormat(QD.RefxLow, QD.RefxHigh, EnumRefStyle.Mini) & "] "
         QD.Answer = Refs & QD.Answer

@@ -127,6 +127,16 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Worksheet
         Private ReadOnly Values As New Dictionary(Of Long, Object)
+        Private FirstColumn As Integer = Integer.MaxValue
+        Private LastColumn As Integer
+
+        ''' <summary>The columns from the first to the last that hold a value; A1 alone when none does.</summary>
+        Public ReadOnly Property UsedRange As Range
+            Get
+                If LastColumn = 0 Then Return New Range(Nothing, 1, 1)
+                Return New Range(Nothing, FirstColumn, LastColumn - FirstColumn + 1)
+            End Get
+        End Property
 
         ''' <summary>One cell, by 1-based row and column as in Excel.</summary>
         Public ReadOnly Property Cells(RowIndex As Integer, ColumnIndex As Integer) As Range
@@ -134,7 +144,7 @@ Namespace Microsoft.Office.Interop.Excel
                 If RowIndex < 1 OrElse ColumnIndex < 1 Then Throw New ArgumentOutOfRangeException(NameOf(RowIndex), "Excel rows and columns start at 1.")
                 Dim Value As Object = Nothing
                 Values.TryGetValue(Key(RowIndex, ColumnIndex), Value)
-                Return New Range(Value)
+                Return New Range(Value, ColumnIndex, 1)
             End Get
         End Property
 
@@ -147,7 +157,10 @@ Namespace Microsoft.Office.Interop.Excel
                 For Each Cell As X.Cell In Row.Elements(Of X.Cell)()
                     Colx = If(Cell.CellReference Is Nothing, Colx + 1, ColumnOf(Cell.CellReference.Value))
                     Dim Value As Object = ReadCell(Cell, Strings, DateStyles, Date1904)
-                    If Value IsNot Nothing Then Values(Key(Rowx, Colx)) = Value
+                    If Value Is Nothing Then Continue For
+                    Values(Key(Rowx, Colx)) = Value
+                    FirstColumn = System.Math.Min(FirstColumn, Colx)
+                    LastColumn = System.Math.Max(LastColumn, Colx)
                 Next
             Next
         End Sub
@@ -188,12 +201,23 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
     End Class
 
-    ''' <summary>A single cell as handed out by Worksheet.Cells.</summary>
+    ''' <summary>A single cell as handed out by Worksheet.Cells, or the used columns of a sheet.</summary>
     Public Class Range
         Public ReadOnly Property Value As Object
+        ''' <summary>The first column, 1-based.</summary>
+        Public ReadOnly Property Column As Integer
+        Public ReadOnly Property Count As Integer
 
-        Friend Sub New(Value As Object)
+        Public ReadOnly Property Columns As Range
+            Get
+                Return Me
+            End Get
+        End Property
+
+        Friend Sub New(Value As Object, Column As Integer, Count As Integer)
             Me.Value = Value
+            Me.Column = Column
+            Me.Count = Count
         End Sub
     End Class
 End Namespace
