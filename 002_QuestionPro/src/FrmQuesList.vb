@@ -201,6 +201,7 @@ Friend Class FrmQuesList
             LsvTemp.Columns("Ques").Width = 9999
             LsvTemp.Tag = Text
             LsvTemp.Print(ModCommon.PdocGlobal, PrintAction.PrintToPrinter, True, True)
+            LsvTemp.Dispose()
         End If
     End Sub
 
@@ -272,7 +273,7 @@ Friend Class FrmQuesList
                     LsvItem.Checked = True
                 Case PublicKey = PublicQds(i).Key
                     ' intSelected stays 0 when no key matches, so the first row is selected.
-                    intSelected = i
+                    intSelected = LsvItem.Index
                 Case PublicPreSelect IsNot Nothing AndAlso PublicPreSelect.IndexOf(PublicQds(i).Key) >= 0
                     LsvItem.Checked = True
             End Select
