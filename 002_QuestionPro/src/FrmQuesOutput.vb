@@ -344,7 +344,7 @@ Friend Class FrmQuesOutput
       OrgcodexIn(EnumOrgcodex.AACS, EnumOrgcodex.UPCSR, EnumOrgcodex.UPCJR) _
     Then
       Dim Fi As New FileInfo(PathProgFiles + "\Question-Writer.exe")
-      If AdminMode Or Fi.Exists Then
+      If Not AdminMode And Fi.Exists Then
         LsvItem = LsvItemAdd(LsvExOutput, False)
         LsvSubitem(LsvItem, 0, "Qwriter Database", ExtImage(EnumExt.qwriter))
         LsvItem.Tag = EnumQuesOutput.Qwriter
@@ -376,6 +376,8 @@ Friend Class FrmQuesOutput
           SettingsQues(0, 2).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowAlternate
           SettingsQues(0, 3).Bool = LsvItem.Checked
+        Case EnumSettingsQues.FormatShowAddInfo
+          SettingsQues(0, 4).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowVerse
           SettingsQues(0, 5).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowKeyword
@@ -458,8 +460,8 @@ Friend Class FrmQuesOutput
     Else
       PublicOutputAction = CType(Val(LsvExOutput.CheckedItems(0).Tag), EnumQuesOutput)
 
-      ' Every action except List marks the selection as outputted, including Quiz and a cancelled
-      ' filename prompt.
+      ' Every action except List marks the selection as outputted, including Quiz; a cancelled
+      ' filename prompt clears the mark below.
       PublicOutputted = Not PublicOutputAction = EnumQuesOutput.List
 
       Select Case PublicOutputAction
@@ -543,6 +545,8 @@ Friend Class FrmQuesOutput
             Filename = FilenameRemoveInvalid(Filename)
             QuesOutputToText(PublicOutputAction, PublicQi, PublicQds, PublicOutputMode <> 0, _
                              True, PublicFormatSettings, PathDocs + "\" + Filename, True)
+          Else
+            PublicOutputted = False
           End If
         Case EnumQuesOutput.Clipboard
           QuesOutputToText(PublicOutputAction, PublicQi, PublicQds, PublicOutputMode <> 0, _
