@@ -69,7 +69,8 @@ Public Class FrmQuesSearch
         If LsvExQ.SelectedItems.Count <> 1 Then Return
 
         Dim lsvexq_tag As Integer = Val(LsvExQ.SelectedItems(0).Tag)
-        ' LsvExQ only has rows after a file row was selected, so index 0 exists here.
+        ' LsvExQ keeps its rows when the file selection is cleared, so index 0 may not exist here.
+        If LsvExFiles.SelectedIndices.Count = 0 Then Return
         Dim lsvexfiles_sel As Integer = LsvExFiles.SelectedIndices(0)
         ModQuesList.QuesListDisplay(LsvExQ, PicBoxHiliteQ, Fontsize, SearchedQis(lsvexfiles_sel), SearchedQds(lsvexfiles_sel), Val(LsvExQ.SelectedItems(0).Tag), Nothing, True)
         If LsvExQ.CheckBoxes = True And LsvExQ.SelectedItems.Count > 1 Then
