@@ -51,6 +51,7 @@ Friend Class FrmQuesSets
     Private Sub LsvExSet_DoubleClick(sender As Object, e As EventArgs) Handles LsvExSet.DoubleClick
         If LsvExSet.SelectedItems.Count > 0 Then
             ButExOk_Click(Nothing, Nothing)
+            If LsvExSet.CheckedItems.Count = 0 Then Exit Sub
             DialogResult = DialogResult.OK
             Me.Close()
         End If
