@@ -171,9 +171,10 @@ Friend Class FrmQuiz
     End Sub
 
     Private Sub FrmQuizResize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
-        ' Resize can fire before the list is filled, and QuizShow reads SelectedItems(0).
-        If LsvExQ.Items.Count > 0 Then
-            Call QuizShow(Qx, False, False)
+        ' Resize can fire while no row is selected, and QuizShow reads SelectedItems(0).
+        ' While Show is still enabled the answer stays hidden.
+        If LsvExQ.SelectedItems.Count > 0 Then
+            Call QuizShow(Qx, ButShow.Enabled, SettingsLocal(0, EnumSettings.QuizChkAnswer).Bool)
         End If
     End Sub
 
@@ -396,8 +397,8 @@ Friend Class FrmQuiz
 
         End Select
 
-        ' Reached from Show or a resize while answers are hidden, so the bulb is lit as the answer
-        ' appears.
+        ' Reached from Show, or from a resize after Show, while answers are hidden, so the bulb is
+        ' lit as the answer appears.
         If Not Restrict And Not SettingsLocal(0, EnumSettings.QuizChkAnswer).Bool Then
             Call Bulbtimer(True)
         End If
