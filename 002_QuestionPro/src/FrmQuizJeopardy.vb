@@ -13,7 +13,7 @@ Friend Class FrmQuizJeopardy
     ''' </summary>
     Private ShowQds As List(Of ModQues.StructQuesQd)() = Nothing
     ''' <summary>
-    ''' These bounds cap the board at seven category rows and six squares per row.
+    ''' They are resized to fit the rows and squares of the selected round.
     ''' </summary>
     Private PanCats(0 To 6) As Panel
     Private ButPoints(0 To 6, 0 To 5) As Button
@@ -69,6 +69,19 @@ Friend Class FrmQuizJeopardy
 
     Private Sub CboExSet_CboSelectedIndexChanged(sender As Object, e As EventArgs) Handles CboExSet.CboSelectedIndexChanged
         Dim ThisSet As Integer = Val(CboExSet.Cbo.SelectedItem)
+        For i As Integer = PanCatboard.Controls.Count - 1 To 0 Step -1
+            Dim OldCtl As Control = PanCatboard.Controls(i)
+            Dim OldFonts As New List(Of Font)
+            If TypeOf OldCtl Is Button Then OldFonts.Add(OldCtl.Font)
+            For Each OldChild As Control In OldCtl.Controls
+                OldFonts.Add(OldChild.Font)
+            Next
+            OldCtl.Dispose()
+            For Each OldFont As Font In OldFonts
+                OldFont.Dispose()
+            Next
+        Next
+        LastBut = Nothing
         PanCatboard.Controls.Clear()
 
         ' Width 1165 gives 1107 for the overall width, then 111 per square, and 555 for the
@@ -87,7 +100,7 @@ Friend Class FrmQuizJeopardy
         ' Index of the newest extra toss-up row. Extra bonuses that follow it are appended to that
         ' row.
         Dim LastEnterBonusQd As Integer = 0
-        Dim CurrentShowQds As Integer = 0
+        Dim CurrentShowQds As Integer = -1
         Dim MaxCount As Integer = 0
         Dim CurrentBonusQds As Integer = 0
         For CurrentQd = 0 To PublicQds.Length - 1
@@ -124,7 +137,7 @@ Friend Class FrmQuizJeopardy
                 ElseIf PublicQds(CurrentQd).JeopardyBonus Then
                     ' All plain bonuses in the round share one row, which is created when the
                     ' first one is met.
-                    If CurrentShowQds = 0 Then
+                    If CurrentShowQds = -1 Then
                         CurrentShowQds = CurrentBonusQds
                         ReDim Preserve ShowQds(CurrentBonusQds)
                         ShowQds(CurrentBonusQds) = New List(Of ModQues.StructQuesQd)
@@ -161,10 +174,14 @@ Friend Class FrmQuizJeopardy
                 End If
                 ' The longest row sets how many buttons every row gets, which keeps the columns
                 ' aligned across rows.
-                If ShowQds(ShowQds.Length - 1).Count > MaxCount Then MaxCount = ShowQds(ShowQds.Length - 1).Count
+                For Each ShowRow As List(Of ModQues.StructQuesQd) In ShowQds
+                    If ShowRow.Count > MaxCount Then MaxCount = ShowRow.Count
+                Next
             End If
         Next
 
+        ReDim PanCats(ShowQds.Length - 1)
+        ReDim ButPoints(ShowQds.Length - 1, MaxCount - 1)
         For CurrentBin As Integer = 0 To ShowQds.Length - 1
             Dim CategoryHeader As String = ShowQds(CurrentBin)(0).Header
             If CategoryHeader.IndexOf("(") > 0 Then CategoryHeader = CategoryHeader.Replace("(", vbLf & "(")
