@@ -110,6 +110,7 @@ Friend Class FrmRangePopup
                 ' items.
                 Select Case True
                     Case PublicAlternateFlag
+                        ColumnLimit = 3
                     Case ModSt.ForceBreakdownMode
                         ColumnLimit = 3
                         For Counter = 0 To UBound(ModSt.TextData.Breakdowns)
