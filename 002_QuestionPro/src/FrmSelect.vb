@@ -819,7 +819,11 @@ Friend Class FrmSelect
                 ' FilesCheckForErrors also builds GenerateFiles, AppQuesFilex and Xp5Filex. It
                 ' must run before QuesRegulation is filled below and before QuesRegulationGen
                 ' reads GenerateFiles.
-                If (FilesCheckForErrors()) Then Exit Sub
+                If (FilesCheckForErrors()) Then
+                    FrmProgress.Dispose()
+                    UpdateCursor(True, Cursors.Default)
+                    Exit Sub
+                End If
                 Dim SetType As ModQuesRegulation.EnumRegulationSetType
                 SetType = CType(CType(CboExSetQuesPer.Cbo.SelectedItem, ComboExItem).ItemData, ModQuesRegulation.EnumRegulationSetType)
                 NSetQuesPer = ModQuesRegulation.QuesRegulationSetTypeQuesPer(SetType)
@@ -880,6 +884,8 @@ Friend Class FrmSelect
                                 ' totalling 17.
                                 If (NTotal <> QuesBufferPer - NReviewMax) Then
                                     MessageBox.Show("You have specified " & NTotal.ToString & " questions, but you need a total of " & (QuesBufferPer - NReviewMax).ToString & " questions. (" & QuesBufferPer.ToString & " per " & OrgcodexVerbiage(EnumVerbiage.RoundSetQuiz).ToLower & " minus " & NReviewMax.ToString & " review)", ModCommon.ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                    FrmProgress.Dispose()
+                                    UpdateCursor(True, Cursors.Default)
                                     Exit Sub
                                 End If
                         End Select
@@ -1169,6 +1175,7 @@ Friend Class FrmSelect
         Dim Keys As List(Of ModQues.StructQuesSeg)
         Dim ListidCategory As ModSt.EnumListid
         Dim Qd2 As ModQues.StructQuesQd
+        Dim Found As Boolean
         '
         '   Get segs which match category
         '   Init
@@ -1204,10 +1211,11 @@ Friend Class FrmSelect
                             End With
                             UsedRefxs.Add(QsSeg.Location.Refx)
                             UsedKeys.Add(QsSeg.Key)
+                            Found = True
                             Exit For
                         End If
                     Next
-                    Exit For
+                    If (Found) Then Exit For
                 Next
             End If
         End If
@@ -1435,15 +1443,15 @@ Friend Class FrmSelect
                                                 End With
                                             End If
                                         Else
-                                            ' Review covers references from 1 through the last
-                                            ' reference of the main range. A main range starting
-                                            ' at reference 1 gets no review.
+                                            ' Review covers references from 1 through the
+                                            ' reference just before the main range. A main range
+                                            ' starting at reference 1 gets no review.
                                             If (Chapterxs(0) <> 1) Then
                                                 ReviewFlag = True
                                                 With SelectRangeReview
                                                     .Type = EnumRangeType.Custom
                                                     .CustomRefxLow = 1
-                                                    .CustomRefxHigh = Chapterxs(Chapterxs.Length - 1)
+                                                    .CustomRefxHigh = Chapterxs(0) - 1
                                                 End With
                                             End If
                                         End If
@@ -1486,7 +1494,7 @@ Friend Class FrmSelect
                 If (RangeMain.ChkXP5.Checked) Then
                     SelectSqlReview = QuesSql(RangeReviewXP5.gp, Nothing, False, SettingsLocal(0, 2).Bool, Sql2, False)
                 Else
-                    SelectSqlReview = QuesSql(RangeReview.gp, Nothing, False, SettingsLocal(0, 2).Bool, Sql2, False)
+                    SelectSqlReview = QuesSql(If(ReviewFlag, SelectRangeReview, RangeReview.gp), Nothing, False, SettingsLocal(0, 2).Bool, Sql2, False)
                 End If
                 SelectSqlReview = ModSql.SqlAnd(SelectSqlReview, Sql1)
                 SelectSqlReview = ModSql.SqlAnd(SelectSqlReview, Sql0)
