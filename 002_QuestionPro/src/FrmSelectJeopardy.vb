@@ -458,7 +458,7 @@ Friend Class FrmSelectJeopardy
                         End If
 
                         Dim TextExtraSeeds As String = String.Empty
-                        Dim EndWiths() As String = {"ED", "ING", "ES", "S", "NESS", "LESS", "FUL"}
+                        Dim EndWiths() As String = {"NESS", "LESS", "ED", "ING", "ES", "S", "FUL"}
                         For Each look As String In EndWiths
                             ' Only single-word answers qualify. EndsWith is case-sensitive, and
                             ' the first ending in array order wins.
@@ -565,9 +565,9 @@ Friend Class FrmSelectJeopardy
                                 Case 1
                                     Dim EndWiths() As String = {"ED", "ING", "LY", "NESS", "LESS"}
                                     For Each EndWith As String In EndWiths
-                                        ' The last matching group in array order wins, and it may
-                                        ' be found anywhere in the answer.
-                                        If Qds(i).Answer.Contains(EndWith) Then
+                                        ' The last matching group in array order wins, and it must
+                                        ' end the answer.
+                                        If Qds(i).Answer.EndsWith(EndWith) Then
                                             Category = ModQues.EnumQuesCategoryBBX.EndWith
                                             CategoryExtra = EndWith
                                         End If
@@ -655,7 +655,7 @@ Friend Class FrmSelectJeopardy
                             Exit For
                         End If
                     Next
-                    Exit For
+                    If ReturnQd.Answer <> "" Then Exit For
                 Next
             End If
         End If
@@ -955,10 +955,11 @@ Friend Class FrmSelectJeopardy
                     End If
                 Next
                 Try
-                    ' Write failures are caught and dropped. The generated sets are still
+                    ' Write failures are reported to the user. The generated sets are still
                     ' returned.
                     ModSql.SQLiteCmd(QuesFileSegs, SqlUsedCounts)
                 Catch ex As Exception
+                    MessageBox.Show("Could not save the used counts of the segs:" & vbCrLf & ex.Message, ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End Try
 
                 SqlUsedCounts.Clear()
@@ -978,6 +979,7 @@ Friend Class FrmSelectJeopardy
                 Try
                     ModSql.SQLiteCmd(QuesFileAutobonus, SqlUsedCounts)
                 Catch ex As Exception
+                    MessageBox.Show("Could not save the used counts of the questions:" & vbCrLf & ex.Message, ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End Try
 
             End If
@@ -1108,7 +1110,7 @@ Friend Class FrmSelectJeopardy
         Next
 
         '--count up all the counts from above and assign percentages 
-        Dim PercentageTotal As Integer = 0
+        Dim PercentageTotal As Double = 0
         For i As Integer = 0 To ListidInfosArray.Length - 1
             PercentageTotal += ListidInfosArray(i).Count
         Next
