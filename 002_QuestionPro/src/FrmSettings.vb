@@ -559,11 +559,13 @@ RedoProc:
     '--------------------------
     For Each Page As TabPage In TabMain.TabPages
 
+      If Not Val(Page.Tag) = True Then Continue For
+
       'Select By Name
       '--------------
       Select Case Page.Name
 
-        ' This walks every page still in TabMain, whether or not its tab was ever opened.
+        ' This walks every page still in TabMain whose tab has been opened and loaded.
         Case TabDriver.Name 'Driver
 
           'Select Division Type
@@ -986,9 +988,10 @@ RedoProc:
 
     For Each strWav In My.Computer.FileSystem.GetFiles(PathProgFilesCommonInstallFilesSound, FileIO.SearchOption.SearchTopLevelOnly, "Sound_*_*.wav")
 
-      ' IndexOf runs on the full path, so the install folder path must contain no underscore. For
+      ' IndexOf runs on the file name only, so underscores in the folder path do not matter. For
       ' "...\Sound_bells_start.wav" the text between the first two underscores is "bells", which
       ' becomes "Bells".
+      strWav = Path.GetFileName(strWav)
       intStart = strWav.IndexOf("_")
       intEnd = strWav.IndexOf("_", intStart + 1)
       strTheme = StringCase(strWav.Substring(intStart + 1, intEnd - intStart - 1), EnumCase.Proper)
