@@ -124,7 +124,9 @@ Public Class FrmSplash
         ' A copy cached by an earlier run is used even when this download failed.
         If PicFi.Exists Then
             Try
-                FrmBitmaps.ImlSplash.Images.Add(ImageName, Image.FromFile(PicFi.FullName))
+                Using Img As Image = Image.FromFile(PicFi.FullName)
+                    FrmBitmaps.ImlSplash.Images.Add(ImageName, New Bitmap(Img))
+                End Using
             Catch ex As Exception
             End Try
         End If
