@@ -68,9 +68,9 @@ Public Class FrmSyncFiles
       Else
       End If
 
-      ' Local files are deleted only after the server call has been made.
+      ' A local file is deleted only when its own server delete has succeeded.
       For Each SfileX As ModFtp.StructFtpFile In LstStruct
-        SfileX.LocalFi.Delete()
+        If SfileX.Success Then SfileX.LocalFi.Delete()
       Next
 
       FilesPop()
@@ -97,6 +97,7 @@ Public Class FrmSyncFiles
     UpdateCursor(True, Cursors.WaitCursor)
 
     LsvExFiles.Items.Clear()
+    LsvExFiles.Groups.Clear()
 
     Dim LstQues As List(Of StructQuesSyncFile) = QuesSyncFilesGetFromLocal(UserCurrent.Email)
 
