@@ -68,8 +68,10 @@ Friend Class FrmTestPrint
     Private Sub LsvExSet_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles LsvExSet.DoubleClick
         If LsvExSet.SelectedItems.Count > 0 Then
             ButExOk_Click(Nothing, Nothing)
-            DialogResult = Windows.Forms.DialogResult.OK
-            Me.Close()
+            If LsvExSet.CheckedItems.Count > 0 Then
+                DialogResult = Windows.Forms.DialogResult.OK
+                Me.Close()
+            End If
         End If
     End Sub
     Private Sub ButExOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButExOk.Click
