@@ -51,10 +51,10 @@ Public Class FrmText
       Key4 = "Scripture"
     End If
 
+    If PublicRefx = 0 Then PublicRefx = 1
     FrmInit(Me, ImageListGetImage(FrmBitmaps.Iml16x16, Key4), TextData.Verses(PublicRefx).Ref, Nothing, Nothing)
 
     'Initialize Control data
-    If PublicRefx = 0 Then PublicRefx = 1
 
     TextViewer1.RefxDisplayed = PublicRefx
 
