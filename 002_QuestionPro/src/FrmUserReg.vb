@@ -106,6 +106,10 @@ Public Class FrmUserReg
         ' update picture
         PicInfoComplete.Image = ImageListGetImage(FrmBitmaps.Iml32x32, "Complete")
 
+        ' copy entered information into the user record
+        UserCurrent.Name = strInfoName
+        UserCurrent.Group = strInfoGroup
+
         ' go update user and download new cert
         UserDbSave(UserCurrent, blnPublicValDownload)
 
