@@ -27,7 +27,9 @@ Public Module ModExcel
         'Excel Type
         Dim xlApp As New Microsoft.Office.Interop.Excel.Application
         'File Type
-        Dim xlWorkBook As Microsoft.Office.Interop.Excel.Workbook = xlApp.Workbooks.Open(File, True, True)
+        Dim xlWorkBook As Microsoft.Office.Interop.Excel.Workbook = Nothing
+        Try
+        xlWorkBook = xlApp.Workbooks.Open(File, True, True)
         'Loop on Sheets.
         For Each xlSheet In xlWorkBook.Worksheets
             Rowx = 1
@@ -46,11 +48,13 @@ Public Module ModExcel
             End While
             ExcelReleaseObject(xlSheet)
         Next
+        Finally
         ' False closes without saving or prompting.
-        xlWorkBook.Close(False)
+        If xlWorkBook IsNot Nothing Then xlWorkBook.Close(False)
         xlApp.Quit()
         ExcelReleaseObject(xlApp)
-        ExcelReleaseObject(xlWorkBook)
+        If xlWorkBook IsNot Nothing Then ExcelReleaseObject(xlWorkBook)
+        End Try
         Return LstTxt
     End Function
 End Module
