@@ -102,7 +102,7 @@ Public Module ModListViewEx
         For Each Lsvi In LsvEx.Items
             ' An exact match always counts. A case-insensitive match counts only when MatchCase is
             ' False.
-            If Lsvi.Tag = Target OrElse (Not MatchCase And Lsvi.Tag.toupper = Target.ToUpper) Then Indexs.Add(Lsvi.Index)
+            If Lsvi.Tag = Target OrElse (Not MatchCase AndAlso Lsvi.Tag IsNot Nothing AndAlso Lsvi.Tag.toupper = Target.ToUpper) Then Indexs.Add(Lsvi.Index)
         Next
         Return Indexs
     End Function
@@ -173,7 +173,7 @@ Public Module ModListViewEx
                         Sf.LineAlignment = StringAlignment.Center
                         Sf.Alignment = StringAlignment.Near
                         Sf.Trimming = StringTrimming.EllipsisCharacter
-                        Dim Size As SizeF = e.Graphics.MeasureString(e.SubItem.Text, LsvEx.Font)
+                        Dim Size As SizeF = e.Graphics.MeasureString(ItemText, LsvEx.Font)
                         Dim ItemX As Integer = Bounds.Location.X
                         Dim ItemY As Integer = Bounds.Location.Y + (Bounds.Height - Size.Height) / 2
                         Dim SepX As Integer = 4
@@ -184,6 +184,7 @@ Public Module ModListViewEx
                         Dim ItemTop As Integer = ItemY
                         Dim Rect As New Rectangle(ItemLeft, ItemY, ItemWidth, Size.Height)
                         e.Graphics.DrawString(ItemSide, LsvEx.Font, Brush, Rect, Sf)
+                        Brush.Dispose()
                     End If
                     Exit For
                 End If
