@@ -11,7 +11,7 @@ Partial Module ModQues
     ''' writes no number and shifts the tabs.
     ''' </summary>
     Private Function QuesFormat_NZ(ByVal MarkupScheme As ModRtz.EnumMarkupScheme, ByVal Qd As StructQuesQd, ByVal QuesNbr As String, ByVal FormatSettings As StructQuesFormatSettings) As String
-        Dim SaveTabs As Integer() = FormatSettings.Tabs
+        Dim SaveTabs As Integer() = CType(FormatSettings.Tabs.Clone(), Integer())
         Dim RtzOut As String = ModRtz.RtzColorx(ModSettings.EnumSettingsColors.QuesHeader, FormatSettings.ColorFlag) & "├\b1┤" & QuesKindToCode(Qd.Kind) & "├\b0┤"
 
         '  Compute paragraph indents
@@ -34,8 +34,6 @@ Partial Module ModQues
                     FormatSettings.Tabs(3) = FormatSettings.Tabs(2)
                     FormatSettings.Tabs(2) = FormatSettings.Tabs(1)
                     FormatSettings.Tabs(1) = 0
-                Else
-                    RtzOut += "├ZTab" & FormatSettings.Tabs(1).ToString & "┤" & QuesNbr.ToString
                 End If
                 RtzOut += "├ZTab" & FormatSettings.Tabs(1).ToString & "┤" & QuesNbr.ToString
                 RtzOut += "├Li" & FormatSettings.Tabs(2).ToString & "┤" & ModRtz.RtzColorx(ModSettings.EnumSettingsColors.Used0, FormatSettings.ColorFlag) & Qd.Question & vbLf
@@ -48,7 +46,7 @@ Partial Module ModQues
 
         '  Restore FormatSettings.Tabs
 
-        FormatSettings.Tabs = SaveTabs
+        SaveTabs.CopyTo(FormatSettings.Tabs, 0)
 
         Return RtzOut
 
@@ -75,10 +73,6 @@ Partial Module ModQues
                 If QuesNbr <> "" Then RtzOut += QuesNbr.Trim
                 RtzOut += "\tab " & ModRtz.RtzColorx(ModSettings.EnumSettingsColors.Used0, FormatSettings.ColorFlag) & Qd.Question & vbLf
             Case ModRtz.EnumMarkupScheme.Rtz
-                If QuesNbr <> "" Then
-                    RtzOut += "├ZTab" & FormatSettings.Tabs(1).ToString & "┤" & QuesNbr.ToString
-                End If
-
                 RtzOut += "├ZTab" & FormatSettings.Tabs(1).ToString & "┤" & QuesNbr.ToString
                 RtzOut += "├Li" & FormatSettings.Tabs(2).ToString & "┤" & ModRtz.RtzColorx(ModSettings.EnumSettingsColors.Used0, FormatSettings.ColorFlag) & Qd.Question & vbLf
         End Select
