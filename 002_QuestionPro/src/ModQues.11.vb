@@ -114,8 +114,8 @@ Partial Module ModQues
                     Ends.Add(TextData.Wordxs(Wordx).Word.Substring(TextData.Wordxs(Wordx).Word.Length - i))
                 End If
             Next
-            Dim Temps As New List(Of String)
             For i = 2 To 4
+                Dim Temps As New List(Of String)
                 Dim MaxDiscardChars As Integer = TextData.Wordxs(Wordx).Word.Length - i - 1
                 ' j starts at 1 and stops early so the fragment never touches the first or last
                 ' character; for "JERUSALEM" (9 letters) with i = 2, j runs 1 to 6, giving "ER"
@@ -339,7 +339,7 @@ Partial Module ModQues
 
         For Each Qd As StructQuesQd In Qds
             ' Qd.Setx must lie in 0 to SetMax.
-            If Not Setids(Qd.Setx).Contains(Qd.Header) Then
+            If Not Setids(Qd.Setx).Contains("{CATEGORY}" & Qd.Header) Then
                 Setids(Qd.Setx).Add("{CATEGORY}" & Qd.Header)
                 Setxs(Qd.Setx) += 1
             End If
@@ -492,7 +492,7 @@ Partial Module ModQues
                         TagInfo.Max = -1
                         Rv.Add(TagInfo)
 
-                        TagInfo.Count = 1
+                        TagInfo.Count = 0
                         ReDim Preserve TagInfos(TagInfosMax)
                         TagInfos(TagInfosMax) = TagInfo
                         TagIndex = TagInfosMax
