@@ -180,7 +180,7 @@ Partial Module ModQues
                     Dim Item As ListViewItem = LsvItemAdd(LsvEx, False, "")
                     With Item
                         .Font = New Font(.Font.Name, .Font.Size, FontStyle.Bold)
-                        .Tag = "QuesRating>0"
+                        .Tag = "QuesRating>=0"
                         LsvSubitem(Item, "Index", 0.ToString, -1)
                         LsvSubitem(Item, ColNameSellistImage, "ALL", "RatingAll")
                     End With
