@@ -92,14 +92,14 @@ Partial Module ModQues
                     Case EnumQuesCategoryCMA.SIT.ToString : R = 5
                 End Select
             Case Else
-                For I = 0 To QuesKindLength(ModInfo.Orgcodex)
+                For I = 0 To QuesKindLength(ModInfo.Orgcodex) - 1
                     Dim CodeX As String = String.Empty
                     Select Case ModInfo.Orgcodex
                         Case EnumOrgcodex.AACS
                             CodeX = CType(I, EnumQuesKindAACS).ToString.Substring(0, 1)
                         Case EnumOrgcodex.NAZ
                             Dim NZ As EnumQuesKindNZ = CType(I, EnumQuesKindNZ)
-                            CodeX = NZ.ToString.Substring(0, NZ.ToString.IndexOf("_"))
+                            CodeX = NZ.ToString.Split("_"c)(0)
                     End Select
                     ' The first kind whose code matches wins. For AACS the code is one letter, so
                     ' kinds sharing a first letter resolve to the lower value.
@@ -121,9 +121,9 @@ Partial Module ModQues
             Case EnumOrgcodex.FM : Dim T As EnumQuesKindFM = CType(Kind, EnumQuesKindFM) : R &= T.ToString.Substring(0, 1)
             Case EnumOrgcodex.BQF : Dim T As EnumQuesKindBQF = CType(Kind, EnumQuesKindBQF) : R &= T.ToString.Substring(0, 1)
             Case EnumOrgcodex.CMA : Dim T As EnumQuesKindCMA = CType(Kind, EnumQuesKindCMA) : R &= T.ToString.Substring(0, 1)
-            ' Every EnumQuesKindNZ name must contain an underscore, or IndexOf returns -1 and
-            ' Substring throws. Example: a name AB_Cd gives code AB.
-            Case EnumOrgcodex.NAZ : Dim T As EnumQuesKindNZ = CType(Kind, EnumQuesKindNZ) : R &= T.ToString.Substring(0, T.ToString.IndexOf("_"))
+            ' The NZ code is the kind name up to its first underscore, or the whole name. Example: a
+            ' name AB_Cd gives code AB.
+            Case EnumOrgcodex.NAZ : Dim T As EnumQuesKindNZ = CType(Kind, EnumQuesKindNZ) : R &= T.ToString.Split("_"c)(0)
         End Select
 
         Return R
@@ -278,7 +278,7 @@ Partial Module ModQues
         ' Only the text before the first period is searched. If nothing matches, one answer is
         ' assumed, and only counts from one to four are recognized.
         Dim D As Integer = Arg.IndexOf(".")
-        Dim T As String = Arg
+        Dim T As String = Arg.ToUpper
         If D > 0 Then T = Arg.Substring(0, D).ToUpper
         ' HARVESTED is removed so it cannot break up the phrases checked below.
         T = T.Replace("HARVESTED", "").Trim
