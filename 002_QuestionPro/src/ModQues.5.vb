@@ -86,10 +86,10 @@ Partial Module ModQues
                 ' -
                 If FoundIt Then
                     ' -
-                    Qd.XPartsA = Val(WordBefore)
+                    Qd.XPartsA = ModSt.EnglishTextToValue(WordBefore, True, Nothing)
                 Else
                     ' -
-                    Qd.XPartsQ = Val(WordBefore)
+                    Qd.XPartsQ = ModSt.EnglishTextToValue(WordBefore, True, Nothing)
                 End If
             End If
             ' -
@@ -107,7 +107,7 @@ Partial Module ModQues
         End If
         ' -
         If Qd.XPartsQ = 0 Then Qd.XPartsQ = 1
-        ' Zero means no count was found or Val read no digits, so at least one part is always
+        ' Zero means no count was found or the word held no number, so at least one part is always
         ' recorded.
         If Qd.XPartsA = 0 Then Qd.XPartsA = 1
         ' -
