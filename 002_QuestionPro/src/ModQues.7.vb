@@ -62,6 +62,7 @@ Partial Module ModQues
                     ' the stored values.
                     If Qd.DateTimeCreated = DateTimeNull Then Qd.DateTimeCreated = Date.Now
                     If Qd.Guid = GuidNull Then Qd.Guid = Guid.NewGuid
+                    Qds(i - 1) = Qd
                     Guids = String.Empty
                     If Qd.Guids IsNot Nothing AndAlso Qd.Guids.Count > 0 Then
                         For Each g As Guid In Qd.Guids
@@ -130,6 +131,7 @@ Partial Module ModQues
                 If Qd.SaveMe Or Qds.Length = 1 Or Init Then    'As requested and always on single rec.
                     If Qd.DateTimeCreated = DateTimeNull Then Qd.DateTimeCreated = Date.Now
                     If Qd.Guid = GuidNull Then Qd.Guid = Guid.NewGuid
+                    Qds(i - 1) = Qd
                     Guids = String.Empty
                     If Qd.Guids IsNot Nothing AndAlso Qd.Guids.Count > 0 Then
                         For Each g As Guid In Qd.Guids
@@ -187,6 +189,7 @@ Partial Module ModQues
                 If Qd.SaveMe Or Qds.Length = 1 Or Init Then    'As requested and always on single rec.
                     If Qd.DateTimeCreated = DateTimeNull Then Qd.DateTimeCreated = Date.Now
                     If Qd.Guid = GuidNull Then Qd.Guid = Guid.NewGuid
+                    Qds(i - 1) = Qd
                     Guids = String.Empty
                     If Qd.Guids IsNot Nothing AndAlso Qd.Guids.Count > 0 Then
                         For Each g As Guid In Qd.Guids
