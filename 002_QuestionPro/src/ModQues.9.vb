@@ -201,6 +201,8 @@ Partial Module ModQues
           ' The number is right-aligned inside the column from 0 to Tabs(1).
           Ques &= ModRtz.RtzJustify(g2, HorizontalAlignment.Right, QuesNbr, 0, FormatSettings.Tabs(1), "")
           g2.Dispose()
+          If Bitx IsNot Nothing Then Bitx.Dispose()
+          Pictx.Dispose()
         End If
         Ques &= "├Li" & Tabs(2).ToString & "┤"
         If Qd.Header <> "" Then Ques &= ModRtz.RtzColorx(ModSettings.EnumSettingsColors.QuesHeader, FormatSettings.ColorFlag) & Qd.Header & " "
@@ -227,7 +229,7 @@ Partial Module ModQues
           End If
         End If
 
-        Ques &= "├ZTab" & Tabs(2).ToString & "┤" & BoldMark & "ANS." & "├Li" & FormatSettings.Tabs(3).ToString & "┤" & AnswerAlternate & BoldMarkX
+        Ques &= "├ZTab" & Tabs(2).ToString & "┤" & BoldMark & "ANS." & "├Li" & Tabs(3).ToString & "┤" & AnswerAlternate & BoldMarkX
         Ques &= AnsverseX
     End Select
 
@@ -395,6 +397,8 @@ Partial Module ModQues
         Dim Bmp As Bitmap = Nothing
         Dim g2 As Graphics = ModCommon.GraphicsInit(Width, Width, Color.White, Bmp)
         Ques &= ModRtz.RtzJustify(g2, HorizontalAlignment.Right, QuesNbr.ToString, CInt(FormatSettings.Tabs(1)), Width, "")
+        If g2 IsNot Nothing Then g2.Dispose()
+        If Bmp IsNot Nothing Then Bmp.Dispose()
         Ques &= "├Li" & FormatSettings.Tabs(2).ToString & "┤" & ModRtz.RtzColorx(ModSettings.EnumSettingsColors.Used0, FormatSettings.ColorFlag) & QdX.Question & vbLf
     End Select
 
