@@ -170,7 +170,7 @@ Partial Module ModQues
             If ShowPointsFlag Then QuesSellistPoints(LsvEx, False, False, True)
         End Select
         ' Kind rows are nested under every expanded type row.
-        If ShowKindsFlag Then QuesSellistKind(LsvEx, Tubo, False, False, False, Nothing, Nothing)
+        If ShowKindsFlag Then QuesSellistKind(LsvEx, Kind, False, False, False, Nothing, Nothing)
       End If
       ' A blank spacer row separates types when there are no checkboxes to show grouping.
       If Tubo = -1 And LsvEx.CheckBoxes = False Then LsvItemAdd(LsvEx, False, "")
