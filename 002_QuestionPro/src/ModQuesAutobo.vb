@@ -1438,6 +1438,8 @@ Module ModQuesAutobo
               ' The answer cites the first word's verse as the reference for the chapter.
               Qd2.Answer = "--" & ChapterxFormat(ChapterKey, 0, EnumRefStyle.Full) & "  " & RefxRefBracket(WordRefxs(0))
               Qd2.Chapterx = ChapterKey
+            Else
+              NoSegs = True
             End If
 
           Case EnumQuesCategoryBBX.WordInChapters,
@@ -1861,10 +1863,6 @@ Module ModQuesAutobo
             End Select
 
             Leadin &= " " & QuesCategoryTitleText & Subject
-
-            If Qd.Category = 0 Then
-              Stop
-            End If
         End Select
     End Select
 
@@ -2075,9 +2073,8 @@ Module ModQuesAutobo
 
     Dim FoundSegs As New List(Of StructQuesSeg)
 
-    ' AllSegs must not be Nothing here because Length is read directly. Returns Nothing when
-    ' nothing matches.
-    If AllSegs.Length > 0 Then
+    ' AllSegs may be Nothing. Returns Nothing when nothing matches.
+    If Not AllSegs Is Nothing AndAlso AllSegs.Length > 0 Then
       Dim Segs As New List(Of StructQuesSeg)
 
       For Each Seg In AllSegs
