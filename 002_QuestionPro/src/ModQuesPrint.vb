@@ -89,9 +89,11 @@ Module ModQuesPrint
         Dim ExceededList As New List(Of String)
         For i As Integer = 0 To FormatSettings.UpciSetxFontsize.Length - 1
           ' PrintPageDraw records each set's page count by set number. Any set that reached a
-          ' third page has its own size cut by 0.5 before the question is asked, e.g. 11 to 10.5.
+          ' third page has its own size (or the global size when it has none) cut by 0.5 before
+          ' the question is asked, e.g. 11 to 10.5.
           If FormatSettings.UpciSetxPageCount(i) > 2 Then
             ExceededList.Add(i.ToString)
+            If FormatSettings.UpciSetxFontsize(i) <= 0 Then FormatSettings.UpciSetxFontsize(i) = FormatSettings.FontSize
             FormatSettings.UpciSetxFontsize(i) -= 0.5
           End If
         Next
@@ -177,12 +179,13 @@ Module ModQuesPrint
     Dim IRoundStart As Integer = IStart
     Dim PageCountTemp As Integer = PageCount
     Dim PageDisplayCountTemp As Integer = PageDisplayCount
+    Dim PointsLastTemp As EnumQuesPointsAG = PointsLast
+    Dim FontSizeTemp As Single = FormatSettings.FontSize
     ' A per-set size above zero overrides the global size for this set only. It is put back at
     ' 207, so the next set starts from the global size again.
     If FormatSettings.UpciSetxFontsize IsNot Nothing Then
       If FormatSettings.UpciSetxFontsize(PrintQds(IStart).Setx) > 0 Then FormatSettings.FontSize = FormatSettings.UpciSetxFontsize(PrintQds(IStart).Setx)
     End If
-    Dim FontSizeTemp As Single = FormatSettings.FontSize
     ' Each pass draws one page. A retry or a skipped page clears the same surface and draws again,
     ' so only the page that leaves this loop is printed.
     Do
@@ -214,6 +217,7 @@ Module ModQuesPrint
           IStart = IStartLastSet
           PageCount = PageCountTemp
           PageDisplayCount = PageDisplayCountTemp
+          PointsLast = PointsLastTemp
 
         ' FromPage 0 means print from the start. Otherwise earlier pages are still laid out, so
         ' IStart and the page counters stay correct, but they are cleared and redrawn until
@@ -287,10 +291,10 @@ Module ModQuesPrint
       Dim IRoundStart As Integer = IStart
       Dim PageCountTemp As Integer = PageCount
       Dim PageDisplayCountTemp As Integer = PageDisplayCount
+      Dim FontSizeTemp As Single = FormatSettings.FontSize
       If FormatSettings.UpciSetxFontsize IsNot Nothing Then
         If FormatSettings.UpciSetxFontsize(PrintQds(IStart).Setx) > 0 Then FormatSettings.FontSize = FormatSettings.UpciSetxFontsize(PrintQds(IStart).Setx)
       End If
-      Dim FontSizeTemp As Single = FormatSettings.FontSize
       Do
 
         '=============================================================
@@ -360,7 +364,7 @@ Module ModQuesPrint
             ' Stay on the Bonus element while the next question is still a bonus. Otherwise step
             ' forward, then skip any element that has nothing to show: Questions when the next
             ' item is not a tossup, Bonus when it is a tossup, and Extra when it is not an extra.
-            If Not JeopardyElements(JeopardyElementCount) = EnumQuesPrintJeopardyElement.Bonus Or PrintQds(IStart).Kind = EnumQuesKind.Tossup Then
+            If (Not JeopardyElements(JeopardyElementCount) = EnumQuesPrintJeopardyElement.Bonus Or PrintQds(IStart).Kind = EnumQuesKind.Tossup) And JeopardyElementCount < JeopardyElements.Count - 1 Then
               JeopardyElementCount += 1
               Select Case JeopardyElements(JeopardyElementCount)
                 Case EnumQuesPrintJeopardyElement.Questions
@@ -694,6 +698,7 @@ Module ModQuesPrint
               Case PrintQds(hx).Nbr = 16
                 If UpciBeginnerReplacementx >= 0 Then
                   Text0 = PrintQds(UpciBeginnerReplacementx).Nbr.ToString & "B."
+                  UpciBeginnerReplacementParts = String.Empty
                   For i As Integer = 2 To 10
                     Dim Partword As String = EnglishCardinalToText(i).ToUpper
                     Dim Parts() As String = {Partword & " PART", Partword & "-PART",
@@ -729,6 +734,7 @@ Module ModQuesPrint
       End If
 
       Dim QuesNbrDisplayx As String = QuesNbrDisplay(PrintQi, PrintQds(hx), hx + 1, SetFlag, True)
+      If Text0 <> String.Empty Then QuesNbrDisplayx = Text0
       Dim Tubo As EnumQuesTubo = QuesQdTubo(PrintQds(hx))
       With FormatSettings
         .ColorFlag = False
@@ -748,7 +754,7 @@ Module ModQuesPrint
       ' upper bounds. Example: 2 + 5 lines, gap 1, 18 px gives 126 px. A further 50 px is kept
       ' clear above the footer.
       Dim lineheighttotal As Integer = (nlines0 + nlines2) * PrintVertGap * lineheight
-      If lineheighttotal + PrintY > e.MarginBounds.Height - PrintFooterHeight - 50 Then
+      If hx > IStart AndAlso lineheighttotal + PrintY > e.MarginBounds.Height - PrintFooterHeight - 50 Then
         e.HasMorePages = True
         ' The question is moved whole to the next page, and nothing of it is drawn here.
         Exit For
@@ -1024,7 +1030,7 @@ Module ModQuesPrint
       '=================================
       'Now print the question
       Dim lineheighttotal As Integer = Reports.Count * PrintVertGap * LineHeight
-      If lineheighttotal + PrintY > e.MarginBounds.Height - PrintFooterHeight - FooterTextHeight Then
+      If hx > IStart AndAlso lineheighttotal + PrintY > e.MarginBounds.Height - PrintFooterHeight - FooterTextHeight Then
         e.HasMorePages = True
         Exit For
       End If
@@ -1121,6 +1127,7 @@ Module ModQuesPrint
         Dim Image1 As Bitmap = My.Resources.ResourceManager.GetObject(LogoGetFile("", ModInfo.Orgcodex, Division, True, True, "Questions", False)).Clone
         Dim rec As New Rectangle(e.MarginBounds.Left, e.MarginBounds.Top, 0, 0)
         Dim recsize As Size = ImageDraw(e.Graphics, Image1, EnumAlign.Left, 1, 35, 0, True, SettingsColors(0, 19).Color, rec)
+        Image1.Dispose()
         LeftX1 += recsize.Width + 10
         Select Case ModInfo.Orgcodex
           Case EnumOrgcodex.BQF, EnumOrgcodex.CMA
