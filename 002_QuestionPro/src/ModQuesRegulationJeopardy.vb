@@ -503,7 +503,6 @@ Module ModQuesRegulationJeopardy
                      Or RegulationJeopardy.Local.Used.Answers.Contains(Seg.Answer) Then
             Continue For
          End If
-         StringAddDelim(QdBuild.Question, "▓")
          Dim Heading As String = String.Empty
          Dim Fluff As Boolean = False
 
@@ -524,6 +523,10 @@ Module ModQuesRegulationJeopardy
             End If
          End If
 
+         If Fluff And QdBuild.Refxs.Count = 3 Then
+            Continue For
+         End If
+         StringAddDelim(QdBuild.Question, "▓")
          QdBuild.Question &= Heading & Seg.Question & "?" & vbLf & "--" & Seg.Answer & " [" & TextData.Verses(Seg.Location.Refx).Ref & "]"
          RegulationJeopardy.Local.Used.Guids.Add(Seg.Guid)
          RegulationJeopardy.Local.Used.Refxs.Add(Seg.Location.Refx)
@@ -637,12 +640,12 @@ Module ModQuesRegulationJeopardy
                Header = "Non-sense Phrases"
          End Select
          ' The second pass can replace the first. A non-empty Header1 or Header2 overwrites
-         ' Header, and FromSectionSame appends the section to it.
+         ' Header, and FromSectionSame sets it to "From the section, " and the section.
          Dim Header1 As String = String.Empty
          Dim Header2 As String = String.Empty
          Select Case Listid
             Case EnumListid.FromSectionSame
-               Header &= ", " & Subject
+               Header = "From the section, " & Subject
             Case EnumListid.FromSectionDifferent
                Header = "From the section"
             Case EnumListid.PutTogetherCommonPhrase, EnumListid.PutTogetherNonsensePhrase, EnumListid.Mystery
@@ -936,7 +939,7 @@ Module ModQuesRegulationJeopardy
          Listid = EnumListid.PutTogetherCommonPhrase
          Return Listid
       End If
-      If Qd.Header.ToUpper.Contains("NONSENSE PHRASE") Then
+      If Qd.Header.ToUpper.Contains("NONSENSE PHRASE") OrElse Qd.Header.ToUpper.Contains("NON-SENSE PHRASE") Then
          Listid = EnumListid.PutTogetherNonsensePhrase
          Return Listid
       End If
@@ -1149,6 +1152,9 @@ Module ModQuesRegulationJeopardy
                   End If
                End If
             Next
+            If Listid <> EnumListid.None Then
+               Exit For
+            End If
          Next
       End If
 
@@ -1400,7 +1406,7 @@ Module ModQuesRegulationJeopardy
                      Manualie.Question &= " " & ModQues.QuesCategoryTitle(ModInfo.Orgcodex, Manualie.Kind, Manualie.Category, True, True)
                   End If
                   SetManualCount += 1
-                  BonusSet.Add(Manualie)
+                  Bonuses.Add(Manualie)
                Next
             End If
          End If
@@ -1439,6 +1445,12 @@ Module ModQuesRegulationJeopardy
          Next
          Dim RReturned As New List(Of ModQues.StructQuesQd)
          If BreakXses.Count > 0 Then
+            Dim ContextFound As Boolean = False
+            For Each BreakX As Integer In BreakXses
+               If Bonuses(BreakX).Kind = ModQues.EnumQuesKindBBX.ContextVerse Then
+                  ContextFound = True
+               End If
+            Next
             ' The break order is redrawn until a break built on a ContextVerse bonus lands among
             ' the first three breaks. RReturned is cleared before each redraw.
             While True
@@ -1498,7 +1510,7 @@ Module ModQuesRegulationJeopardy
                      LeaveLoop = True
                   End If
                Next
-               If LeaveLoop Then
+               If LeaveLoop Or ContextFound = False Then
                   Exit While
                End If
                RReturned.Clear()
