@@ -139,8 +139,7 @@ Partial Module ModQues
                     s = Qd.Listid2
                 Case ColNameQuesParts
                     Dim TwoPart As Boolean = True
-                    ' Here the two-part tag is searched in the question text, while the sort key
-                    ' below checks the header.
+                    ' The two-part tag is searched in the question text, as the sort key below does.
                     If TwoPart = Qd.Question.Contains(QuesTwoPartTagBbx) Then
                         Image = QuesImageParts(EnumQuesParts.TwoPart)
                         s = "2"
@@ -148,7 +147,7 @@ Partial Module ModQues
                 Case ColNameQuesPartsSortX
                     Dim TwoPart As Boolean = True
                     ' Two-part questions get "0" so they sort first.
-                    If TwoPart = Qd.Header.Contains(QuesTwoPartTagBbx) Then
+                    If TwoPart = Qd.Question.Contains(QuesTwoPartTagBbx) Then
                         s = "0" '2-Part
                     ElseIf TwoPart = (Tubo = EnumQuesTubo.Tossup) Then
                         s = "1" 'Tossup
