@@ -307,7 +307,7 @@ Module ModRtz
                            Dim CodeOldFound As Integer = CInt(Val(CodeFound.Substring(RtzHtagOff.Length)))
                            For HtagsRow As Integer = Htags.GetUpperBound(0) To 0 Step -1
                               If CInt(Htags(HtagsRow).Code) = CodeOldFound Then
-                                 Htags(HtagsRow).X2 = CLng(PrintX)
+                                 Htags(HtagsRow).X2 = CLng(PrintMarginLeft + PrintGutterLeft + PrintX)
                                  Exit For
                               End If
                            Next HtagsRow
@@ -429,7 +429,7 @@ Module ModRtz
                End Select
                Dim penx As New Pen(penCol, 1)
                penx.DashStyle = DashStyle.Dot
-               G.DrawLine(penx, subX, subY + 1, PrintX + PrintMarginLeft, subY + 1)
+               G.DrawLine(penx, subX, subY + 1, PrintX + PrintMarginLeft + PrintGutterLeft, subY + 1)
             End If
             PrintEffects.EffectsWavesCode = String.Empty
             PrintEffects.EffectsWavesText = String.Empty
@@ -1155,7 +1155,7 @@ Module ModRtz
                      Case Words(WordLen).Text.StartsWith(RtzY)
                      Case Words(WordLen).Text.StartsWith(RtzHalfline)
                      Case Words(WordLen).Text.StartsWith(RtzYOffset)
-                     Case Words(WordLen).Text.StartsWith(RtzDividerThick), Words(WordLen).Text.StartsWith(RtzDividerThin), Words(WordLen).Text.StartsWith(RtzDividerDot)
+                     Case Words(WordLen).Text.StartsWith(RtzDividerThick), Words(WordLen).Text.StartsWith(RtzDividerThin), Words(WordLen).Text.StartsWith(RtzDividerDot), Words(WordLen).Text.StartsWith(RtzDividerDash)
                      Case Words(WordLen).Text.StartsWith(RtzBub)
                      ' Blanks count as the width of their template, which is what Print advances
                      ' by.
@@ -1228,7 +1228,7 @@ Module ModRtz
                   WordsParsed(WordsParsedLast).Text += Text
                   ' Indent and tab codes reset the group's width. Their position comes in through
                   ' Effects.Indent and Effects.Tab instead.
-                  If Words(Wordsparsed1).Text.Contains(RtzIndent) Then
+                  If Words(Wordsparsed1).Text.Contains(RtzIndent) AndAlso Not Words(Wordsparsed1).Text.StartsWith(RtzListidImage) Then
                      WordsParsed(WordsParsedLast).Points = 0
                   Else
                      If Words(Wordsparsed1).Text.Contains(RtzTab) Then
@@ -1342,6 +1342,10 @@ Module ModRtz
          Else
             Lines(RowLast) &= RtzBarLowOFF
          End If
+         If PrintEffects.EffectsBoxCode = String.Empty Then
+         Else
+            Lines(RowLast) &= RtzBoxOFF
+         End If
       End If
       Dim Linesx As String() = Nothing
       If Not (Lines Is Nothing) Then
@@ -1368,7 +1372,7 @@ Module ModRtz
       Dim WordPointAdjustments(CInt(Words.GetUpperBound(0) - 1)) As Integer
       Dim WordsUsed(CInt(Words.GetUpperBound(0) - 1)) As Boolean
       Dim UsedCounter As Integer
-      Do While AdjustPoints > 0
+      Do While AdjustPoints > 0 AndAlso WordsUsed.Length > 0
          'Adding random (non chosen previously) fill area
          Dim Choice As Integer = RandomGetUsed(0, CInt(Words.GetUpperBound(0) - 1), WordsUsed, -1)
          WordPointAdjustments(Choice) += 1
@@ -1503,7 +1507,13 @@ Module ModRtz
    End Function
    Public Function RtzToPlain(ByVal Arg As String) As String
       Arg = Arg.Replace(vbTab, " ")
-      Arg = Arg.Replace(RtzFont, "")
+      Dim Pos As Integer = Arg.IndexOf(RtzFont)
+      Do While Pos >= 0
+         Dim Pos2 As Integer = Arg.IndexOf("┤", Pos)
+         If Pos2 = -1 Then Pos2 = Arg.Length - 1
+         Arg = Arg.Substring(0, Pos) & Arg.Substring(Pos2 + 1)
+         Pos = Arg.IndexOf(RtzFont)
+      Loop
       Arg = Arg.Replace(RtzBoldON, "")
       Arg = Arg.Replace(RtzItalicON, "")
       Arg = Arg.Replace(RtzUnderlineON, "")
@@ -1662,6 +1672,7 @@ Module ModRtz
             Dim Linex As Integer = WordsPos(WordsPosRow).Posi
             Temp.SelectionStart = Linex
             Temp.SelectionLength = WordsPos(WordsPosRow).Word.Length
+            If Temp.SelectionFont Is Nothing Then Temp.SelectionLength = 1
             '
             If CInt(Temp.SelectionFont.Bold) <> CharBoldLast Then
                If Temp.SelectionFont.Bold Then
@@ -1706,6 +1717,7 @@ Module ModRtz
             Reply = Reply & WordsPos(WordsPosRow).Bef & WordsPos(WordsPosRow).Word & WordsPos(WordsPosRow).Aft
          Next WordsPosRow
       End If
+      Temp.Dispose()
       Return Reply
    End Function
    ''' <summary>
@@ -2060,7 +2072,7 @@ Module ModRtz
          Y += Height
          ' Dotted separators go between lines only, not after the last.
          If Cell.SplitLineVert And Cell.BorderWidth > 0 And LineRow < Lines.Length - 1 Then
-            g.DrawLine(PenDot, Cell.X, Y, Cell.X + Width, Y)
+            g.DrawLine(PenDot, Cell.X, Y, Cell.X + Cell.Width, Y)
          End If
       Next LineRow
    End Sub
