@@ -138,9 +138,9 @@ Partial Module ModSt
 
     Public Function ListidToDescrip(ByVal Listids As List(Of EnumListid)) As String
         ListidToDescrip = ListidDescrip(Listids, True)
-        ' This goes by the commas in the joined text, so a title that itself holds commas, like
-        ' "1x, 2x, 3x Words", counts as three titles.
-        If IndexOfCount(ListidToDescrip, ",") + 1 > 4 Then ListidToDescrip = "Various"
+        ' This goes by the number of list kinds, so a title that itself holds commas, like
+        ' "1x, 2x, 3x Words", counts as one title.
+        If Listids IsNot Nothing AndAlso Listids.Count > 4 Then ListidToDescrip = "Various"
     End Function
 
     Public Function ListidDescrip(ByVal Listid As EnumListid, ByVal Formal As Boolean) As String
@@ -269,9 +269,9 @@ Partial Module ModSt
                                         Lsx.SubItems(HeaderColumn.Name).Text = Entrys(I).Locations(J).Refx.ToString("0000") & "." & Entrys(I).Locations(J).Wpos.ToString("0000") & "." & Entrys(I).Locations(J).Wlen.ToString("0000")
                                     End If
                                 Case HeaderColumn.Name.StartsWith(ColNameRef)
-                                    ' Only the last character is read as the index, so "Ref3"
-                                    ' gives 3; this covers Ref0 to Ref9.
-                                    Dim J As Integer = Val(HeaderColumn.Name.Substring(HeaderColumn.Name.Length - 1))
+                                    ' Everything after "Ref" is read as the index, so "Ref3"
+                                    ' gives 3 and "Ref12" gives 12.
+                                    Dim J As Integer = Val(HeaderColumn.Name.Substring(ColNameRef.Length))
                                     If J <= Entrys(I).Locations.GetUpperBound(0) Then
                                         Lsx.SubItems(HeaderColumn.Name).Text = TextData.Verses(Entrys(I).Locations(J).Refx).Ref
                                         ' The colour is set only when a numbered Ref column has a
@@ -388,7 +388,7 @@ Partial Module ModSt
             Indexs.Add(Index)
             ' Searching resumes past the matched text, so overlapping matches are not reported; no
             ' match gives an empty list.
-            Index += Target.Length
+            Index += Math.Max(Target.Length - 1, 0)
         Loop
 
         Return Indexs
