@@ -204,7 +204,7 @@ Partial Module ModSt
             End If
 
             ' If nothing matched, ItemX stays 0 and the first entry is checked.
-            LsvEx.Items(ItemX).Checked = True
+            If LsvEx.Items.Count > 0 Then LsvEx.Items(ItemX).Checked = True
 
         Else
             If Cbo IsNot Nothing Then
@@ -268,6 +268,7 @@ Partial Module ModSt
         ' other tag is drawn italic, white on maroon.
         Tag = Cm.Tag.Split("-")
         Font = New Font(FontnameDefault, 9, FontStyle.Regular)
+        Font.Dispose()
 
         If Tag.Length = 1 Then
             Font = FontSet(FontnameDefault, 10, True, False, False)
@@ -286,6 +287,7 @@ Partial Module ModSt
         End If
 
         CboDrawitem(Cbo, Font, Forecolor, Backcolor, e)
+        Font.Dispose()
 
     End Sub
 
