@@ -203,6 +203,7 @@ Partial Module ModSt
         'breakdowns
         TextData.Breakdowns = Nothing
         Conx = SQLiteConn(FileOrg(OrgDb))
+        Try
         Drx = SQLiteDr(Conx, "Select * FROM Breakdown", 0)
         ' With no rows, TextData.Breakdowns stays Nothing.
         If Drx.HasRows Then
@@ -229,10 +230,14 @@ Partial Module ModSt
             End While
             TextData.Breakdowns = Breakdowns.ToArray
         End If
-        Drx.Close()
-        Drx.Dispose()
-        Conx.Close()
-        Conx.Dispose()
+        Finally
+            If Drx IsNot Nothing Then
+                Drx.Close()
+                Drx.Dispose()
+            End If
+            Conx.Close()
+            Conx.Dispose()
+        End Try
         ' Requires TextData.Breakdowns loaded first. PopRefxs writes section data onto
         ' TextData.Verses.
         If ForceBreakdownMode Then
@@ -246,7 +251,7 @@ Partial Module ModSt
         Select Case ModInfo.Orgcodex
             Case EnumOrgcodex.AG
                 'get xp5 breakdown refxs
-                For Each Breakdown In TextData.Breakdowns
+                For Each Breakdown In If(TextData.Breakdowns, New StructBreakdown() {})
                     If Breakdown.Description.StartsWith("XP5") Then
                         SettingsRangeXP5breakdownxs.Add(Breakdown.Index)
                         ' Every XP5 breakdown's position is recorded, but refxs and chapters are
