@@ -307,7 +307,7 @@ Partial Module ModSt
                     Pattern = SqlAnd(Pattern, Wpos.ToString & ">=ManlistWpos AND " & Wpos.ToString & "<=ManlistWpos+ManlistWlen-1")
                 End If
             ElseIf ConcordOffset > 0 Then
-                Pattern = SqlAnd(Pattern, "ManlistWpos>" & Wpos.ToString)
+                Pattern = SqlAnd(Pattern, "ManlistWpos>" & ConcordOffset.ToString)
             End If
         End If
 
@@ -357,7 +357,15 @@ Partial Module ModSt
                 ' SQL LIKE is only a rough filter, so whole-word matching is checked again here.
                 ' TargetText "SON" passes LIKE on "MASON" but is rejected, because " MASON " does
                 ' not contain " SON ".
-                If TargetText = "" Or TargetText = EntryText Or (WposMustStartEntry = False And (" " & EntryText & " ").Contains(" " & TargetText & " ")) Then
+                Dim AltText As String = String.Empty
+                If TargetText <> "" AndAlso (ModInfo.Orgcodex = EnumOrgcodex.Pririlor Or ModInfo.Orgcodex = EnumOrgcodex.PririlorTrans) Then
+                    If Not WposMustStartEntry And (ModInfo.Season >= 2025 Or ModInfo.SeasonSub <> "") Then
+                        AltText = SqlGetValueStr(Dr, "ManlistTextTag").Trim
+                    Else
+                        AltText = SqlGetValueStr(Dr, "ManlistAlt").Trim
+                    End If
+                End If
+                If TargetText = "" Or TargetText = EntryText Or (WposMustStartEntry = False And (" " & EntryText & " ").Contains(" " & TargetText & " ")) Or (AltText <> "" And (TargetText = AltText Or (WposMustStartEntry = False And (" " & AltText & " ").Contains(" " & TargetText & " ")))) Then
                     Dim Entry As New StructEntry
                     Entry.Key = CInt(SqlGetValueInt(Dr, "ManlistKey"))
                     Entry.Listid = CType(CInt(SqlGetValueInt(Dr, "ManlistListid")), EnumListid)
@@ -477,9 +485,11 @@ Partial Module ModSt
                 Next
             Next
 
-            ' Key order already comes from SQL. Chrono is sorted again because merging and
-            ' ellipsis splitting can change the order.
+            ' Key order comes from SQL and is restored after merging. Chrono is sorted again
+            ' because merging and ellipsis splitting can change the order.
             Select Case SortOrder
+                Case EnumSortOrder.Key
+                    If OnlyUnique Then Array.Sort(ManlistX, Function(A As StructEntry, B As StructEntry) A.Key.CompareTo(B.Key))
                 Case EnumSortOrder.Chrono, ModCommon.EnumSortOrder.Alpha, ModCommon.EnumSortOrder.Random,
                      ModCommon.EnumSortOrder.Number, ModCommon.EnumSortOrder.Value, ModCommon.EnumSortOrder.Locator,
                      ModCommon.EnumSortOrder.LocatorHigh, ModCommon.EnumSortOrder.Listid
@@ -530,8 +540,9 @@ Partial Module ModSt
                 If I > 0 Then
                     'fix Wpos
                     Dim Posi As Integer = TextData.Verses(Refx).Text.IndexOf(Splits2(I))
-                    If Posi = -1 Then Stop
-                    EntryX.Locations(0).Wpos = PosiToWposFromRefx(Refx, Posi)
+                    If Posi <> -1 Then
+                        EntryX.Locations(0).Wpos = PosiToWposFromRefx(Refx, Posi)
+                    End If
                 End If
             Next
             Wpos = 1
@@ -597,7 +608,7 @@ Partial Module ModSt
             Case EnumSearchBy.Concord
                 Dim WposText As String = String.Empty
                 If TargetWpos > 0 Then
-                    WposText &= " AND ConcordWpos=" & TargetWpos.ToString
+                    WposText &= "ConcordWpos=" & TargetWpos.ToString
                 End If
                 Sql2 = Sql & SqlWhere(SqlAnd(RangeText, WposText))
 
