@@ -287,6 +287,8 @@ Partial Module ModSt
 
             If ItemxEntryEntrx > 0 Then
                 ReDim Preserve Commentaries(ItemxEntryEntrx - 1)
+            Else
+                Commentaries = Nothing
             End If
         End If
 
@@ -324,6 +326,11 @@ Partial Module ModSt
                     RecordEntrx += 1
                 End If
             End While
+            If RecordEntrx > 0 Then
+                ReDim Preserve Records(RecordEntrx - 1)
+            Else
+                Records = Nothing
+            End If
         End If
 
         SQLiteDr.Close()
@@ -442,9 +449,9 @@ Partial Module ModSt
                         End If
                         Xx = XAnswer
                     ' Only "1." to "8." and "1-" to "8-" mark a numbered question, so "9." or
-                    ' "10." falls through to the answer case. A line that is not an answer needs
-                    ' at least two characters here.
-                    Case SqNbrs.IndexOf(SqQAs(I).Substring(0, 2)) >= 0 ' numbered question
+                    ' "10." falls through to the answer case. A line shorter than two characters
+                    ' is treated as an unnumbered answer.
+                    Case SqQAs(I).Length >= 2 AndAlso SqNbrs.IndexOf(SqQAs(I).Substring(0, 2)) >= 0 ' numbered question
                         Xx = X
                     Case Else ' unnumbered answer (or question)
                         AnswerFlag = True
@@ -541,7 +548,10 @@ Partial Module ModSt
         End If
 
         ' get length of base entry word
-        Dim WordLength As Integer = CInt(MeasureWidth(Parses(Location.Wpos).Bef & EntryWord & Parses(Location.Wpos + Location.Wlen - 1).Aft, New Drawing.Font(Fontname, Fontsize)))
+        Dim WordLength As Integer
+        Using WordFont As New Drawing.Font(Fontname, Fontsize)
+            WordLength = CInt(MeasureWidth(Parses(Location.Wpos).Bef & EntryWord & Parses(Location.Wpos + Location.Wlen - 1).Aft, WordFont))
+        End Using
 
         Dim StartX As Integer
         Dim EndX As Integer
@@ -561,13 +571,14 @@ Partial Module ModSt
             ' Steps alternate between one word to the left and one to the right. The first word
             ' that would overflow WidthMax on either side ends the widening on both sides.
             ' Otherwise the loop runs until both the verse start and the verse end are reached.
+            Dim MeasureFont As New Drawing.Font(Fontname, Fontsize)
             Do
 
                 Dim WordLengthX As Integer = 0
                 Select Case F_endToggle
                     Case False ' step at start
                         If StartX > 1 Then
-                            WordLengthX = CInt(MeasureWidth(Parses(StartX - 1).Bef & Parses(StartX - 1).Word & Parses(StartX - 1).Aft, New Drawing.Font(Fontname, Fontsize)))
+                            WordLengthX = CInt(MeasureWidth(Parses(StartX - 1).Bef & Parses(StartX - 1).Word & Parses(StartX - 1).Aft, MeasureFont))
                             If WordLengthX + WordLength > WidthMax Then '  next word is too big
                                 Exit Do '  done
                             Else
@@ -580,7 +591,7 @@ Partial Module ModSt
                         If F_endToggle = BreakToEndalso Then
                             Select Case EndX < Parses.GetUpperBound(0)
                                 Case True
-                                    WordLengthX = CInt(MeasureWidth(Parses(EndX + 1).Bef & Parses(EndX + 1).Word & Parses(EndX + 1).Aft, New Drawing.Font(Fontname, Fontsize)))
+                                    WordLengthX = CInt(MeasureWidth(Parses(EndX + 1).Bef & Parses(EndX + 1).Word & Parses(EndX + 1).Aft, MeasureFont))
                                     If WordLengthX + WordLength > WidthMax Then '  next word is too big
                                         Exit Do '  done
                                     Else
@@ -596,6 +607,7 @@ Partial Module ModSt
                 WordLength = WordLength + WordLengthX
                 F_endToggle = Not F_endToggle
             Loop Until F_endStart And F_endLast
+            MeasureFont.Dispose()
         End If
 
         ' prepare base text
