@@ -169,7 +169,7 @@ Partial Module ModSt
             ' hundred" gives 3 * 100 = 300.
             If (Values(I4) = 100 Or Values(I4) = 1000) And Sum > 0 Then
                 Sum = Sum * Values(I4)
-            Else
+            ElseIf Values(I4) <> -1 Then
                 Sum += Values(I4)
             End If
             If Values(I4) > 0 Then I5 = I4
@@ -400,7 +400,7 @@ E11:            T &= TextData.Verses(R).Text.Substring(P2, 1)
                 R += 1
                 Offset = 0
             End If
-        Loop Until R = TextData.Verses.GetUpperBound(0)
+        Loop Until R > TextData.Verses.GetUpperBound(0)
         Dim ListStructEntrySorted As New List(Of StructEntry)
         If ListStructEntry.Count > 0 Then
             Dim MyStructEntry() As StructEntry = ListStructEntry.ToArray
