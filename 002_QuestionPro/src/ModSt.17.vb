@@ -369,7 +369,7 @@ Partial Module ModSt
                     Case ParseKey(Spot).Word.Substring(0, 1) = "*" _
                             AndAlso ParseKey(Spot).Word.Substring(1) = _
                             FixSubstring(ParseTarget(Spot).Word, ParseTarget(Spot).Word.Length - _
-                            ParseKey(Spot).Word.Length - 1, 999)
+                            ParseKey(Spot).Word.Length + 1, 999)
                         'Do nothing
                     Case ParseKey(Spot).Word.Substring(ParseKey(Spot).Word.Length - 1) = "*" _
                             AndAlso ParseTarget(Spot).Word.Length >= ParseKey(Spot).Word.Length - 1 _
@@ -442,11 +442,11 @@ Partial Module ModSt
     '    contains just one entry for each word.
     Function FindRepeated(Arg As String) As List(Of String)
         FindRepeated = New List(Of String)
-        Dim Parse() As StructParse = ParseGeneric(Arg.ToUpper, 0, False, "")
+        Dim Parse() As StructParse = ParseGeneric(Arg, 0, False, "")
         ' Parse results are numbered from 1, so each word from the second on is compared with the
         ' word before it.
         For Wpos As Integer = 2 To Parse.GetUpperBound(0)
-            If Parse(Wpos).Word = Parse(Wpos - 1).Word _
+            If Parse(Wpos).Word.ToUpper = Parse(Wpos - 1).Word.ToUpper _
                     And Parse(Wpos - 1).Aft.Trim = "" _
                     And Parse(Wpos - 1).Word <> Parse(Wpos - 1).Word.ToUpper Then
                 FindRepeated.Add(Parse(Wpos).Word)
