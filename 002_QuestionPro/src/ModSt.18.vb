@@ -72,7 +72,7 @@ Partial Module ModSt
             ' The loop lengthens the prefix one word at a time. It stops at the first length that
             ' no other verse shares. If every length tried is shared, JumpStr keeps the last one
             ' tried.
-            For W = 0 To Parses.GetUpperBound(0)
+            For W = 0 To ParsesTemp.GetUpperBound(0)
                 JumpStr = ModCommon.ParsesJoin(Parses:=ParsesTemp, BegWord:=0, EndWord:=W, EndDelim:=False, VerseNbrLines:=False).Trim
                 Dim Break As Boolean = False
                 For Match = 0 To JumpVerses.GetUpperBound(0)
@@ -370,10 +370,13 @@ Partial Module ModSt
                     PosX = ImageRect.X
                     For C = 0 To Title.Length - 1
                         Dim CharRect As New Rectangle(CInt(PosX), ImageRect.Y + OffsetY, ImageSize.Width, TitleFont.Height)
-                        g.DrawString(Title.Substring(C, 1), TitleFont, New SolidBrush(TitleColor), CharRect)
+                        Using TitleBrush As New SolidBrush(TitleColor)
+                            g.DrawString(Title.Substring(C, 1), TitleFont, TitleBrush, CharRect)
+                        End Using
                         PosX += CharWidths(C) + Spacing
                     Next
                     TitleHeight = TitleFont.Height + OffsetY
+                    TitleFont.Dispose()
             End Select
         End If
 
@@ -456,7 +459,6 @@ Partial Module ModSt
                         Case X.Location.Wpos <> Y.Location.Wpos
                             Result = X.Location.Wpos.CompareTo(Y.Location.Wpos)
                     End Select
-                    Result = X.Location.Refx.CompareTo(Y.Location.Refx)
                 Case ModCommon.EnumSortOrder.Alpha
                     Select Case True
                         Case X.WordxKey <> Y.WordxKey
