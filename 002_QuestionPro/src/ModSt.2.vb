@@ -265,10 +265,10 @@ Partial Module ModSt
                     Dim ChaptersFrom As Integer = CInt(Val(ChaptersFromTo(0)))
                     Dim ChaptersTo As Integer = CInt(Val(ChaptersFromTo(1)))
                     For CntChapters = ChaptersFrom To ChaptersTo
-                        ChaptersNew &= CntChapters.ToString & "~"
+                        ChaptersNew &= CntChapters.ToString & ";"
                     Next
                 Else
-                    ChaptersNew &= Val(Chapters) & "~"
+                    ChaptersNew &= Val(Chapters) & ";"
                 End If
 
             Next
@@ -498,17 +498,18 @@ Partial Module ModSt
 
             Case EnumRangeType.BreakdownFromTo
                 For CntBreakdownx = Range.BreakdownxFrom To Range.BreakdownxTo
-                    If TextData.Breakdowns(CntBreakdownx).Description.ToUpper.StartsWith("SEC") = False Then
+                    Dim CodeUpper As String = TextData.Breakdowns(CntBreakdownx).Code.ToUpper
+                    If If(ForceBreakdownMode, CodeUpper.StartsWith("SEC") = False, ModInfo.Orgcodex <> EnumOrgcodex.BBB OrElse CodeUpper.StartsWith("SEG")) Then
                         If TextData.Breakdowns(CntBreakdownx).Refxs.Contains(Refx) Then RangeRefxIn = True : Exit For
                     End If
                 Next
 
             Case EnumRangeType.Chapters
                 If ForceBreakdownMode Then
-                    Dim ChaptersList() As String = Range.Chapters.Split(New String() {","}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim ChaptersList() As String = Range.Chapters.Split(New String() {";"}, StringSplitOptions.RemoveEmptyEntries)
                     For Each Chapters As String In ChaptersList
                         Dim Chapter As Integer = CInt(Val(Chapters))
-                        If TextData.Breakdowns(Chapter).Refxs.Contains(Refx.ToString & ",") = True Then
+                        If TextData.Breakdowns(Chapter).Refxs.Contains(Refx) = True Then
                             RangeRefxIn = True
                             Exit For
                         End If
@@ -548,7 +549,8 @@ Partial Module ModSt
     Public Sub RangeRefxLowHigh(Range As StructRange, ByRef RefxLow As Integer, ByRef RefxHigh As Integer)
         Dim Refxs() As Integer = RangeRefxs(Range, True)
         If Refxs IsNot Nothing Then
-            ' These are the first and last entries in the order RangeRefxs returns them.
+            ' After sorting, these are the lowest and highest entries.
+            Array.Sort(Refxs)
             RefxLow = Refxs(0)
             RefxHigh = Refxs(Refxs.Length - 1)
         End If
