@@ -199,7 +199,7 @@ Partial Module ModSt
             g.fillEllipse(New SolidBrush(Color.White),
                           New RectangleF(Pt.X + Padding, Pt.Y, w - 1, h - 1))
             g.fillEllipse(New SolidBrush(Color.White),
-                          New RectangleF(Padding + 1, Pt.Y + 1, w - 2 - 1, h - 2 - 1))
+                          New RectangleF(Pt.X + Padding + 1, Pt.Y + 1, w - 2 - 1, h - 2 - 1))
 
       End Select
 
@@ -210,14 +210,18 @@ Partial Module ModSt
          Dim Outer As Single = Size * 0.025 'Padding 2.5% on all sides of Dot.
          Dim NbrRect As New RectangleF(Pt.X + Padding + Outer, Pt.Y,
                   w - (Outer * 4), h)
-         Dim NbrFont As Font
+         Dim NbrFont As Font = Nothing
          Do
+            If NbrFont IsNot Nothing Then NbrFont.Dispose()
             NbrFont = New Font("Tahoma", FontPercent, FontStyle.Bold)
             ' Only the width is tested. Each pass drops the size by half a point.
             If g.MeasureString(Nbr, NbrFont, New Point(0, 0), NbrForm).Width <= NbrRect.Width Then Exit Do
             FontPercent = FontPercent - 0.5
          Loop
-         g.DrawString(Nbr.ToString, NbrFont, New SolidBrush(DotColor), NbrRect, NbrForm)
+         Using NbrBrush As New SolidBrush(DotColor)
+            g.DrawString(Nbr.ToString, NbrFont, NbrBrush, NbrRect, NbrForm)
+         End Using
+         NbrFont.Dispose()
       End If
 
       If dispose Then g.Dispose()
@@ -408,6 +412,7 @@ Alldone:
             ' last piece of a group it keeps the previous one. Only this resets per group; Bookx,
             ' ChapterNbr and VerseNbr carry over across semicolons.
             Dim Bpos As Integer = Split.IndexOfAny({","c, "-"c})
+            Dim PriorPunctuation As String = StoredBetweenPunctuation
             Dim CPart As String = String.Empty
             If Bpos = -1 Then
                CPart = Split.Trim
@@ -435,14 +440,14 @@ Alldone:
                ' chapter.
                If Bookx = 0 And LoopRefx = 0 Then Exit Do
                If LoopRefx > 0 Then '-- Yes, it's a <ref>
-                  If Bookx = 0 Then
+                  If Bookx = 0 Or PriorPunctuation <> "-" Then
                      ReDim Preserve Return1(iu)
                      Return1(iu).RefxLow = LoopRefx
                      Return1(iu).RefxHigh = LoopRefx
                      iu += 1
                   Else
-                     ' Once Bookx is set, any later full reference fills in every verse after the
-                     ' previous entry up to it, whatever the punctuation. For example, a previous
+                     ' A full reference that follows a hyphen fills in every verse after the
+                     ' previous entry up to it. For example, a previous
                      ' entry of 4 and a LoopRefx of 7 add 5, 6 and 7. Nothing is added when
                      ' LoopRefx is not above the previous entry.
                      For LRef As Integer = Return1(iu - 1).RefxLow + 1 To LoopRefx
