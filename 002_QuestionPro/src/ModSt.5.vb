@@ -346,7 +346,7 @@ Partial Module ModSt
         Dim Analysis As New List(Of StructEntry)
         For Each Listid As EnumListid In Listids
             'Get All Entries
-            Dim Entries As StructEntry() = ManlistDbread(Range, Listids, EnumSortOrder.Chrono, 0, 0, 0, "", True, False, False,
+            Dim Entries As StructEntry() = ManlistDbread(Range, New EnumListid() {Listid}, EnumSortOrder.Chrono, 0, 0, 0, "", True, False, False,
                                                          False, False)
             'Filter Entries
             If Entries IsNot Nothing Then
@@ -750,8 +750,7 @@ Partial Module ModSt
 
     Public Function SectionxVerbiageBBX(Sectionx As Integer, Multiple As Boolean) As String
         Dim _section As String = SectionxTitleBBX(Sectionx, Multiple)
-        ' CInt(True) is -1 and CInt(False) is 0 in Visual Basic.
-        Dim _v As String = "Your " & StringPlural(CInt(Multiple), "answer", "answers") & " will come from the section, " & _section
+        Dim _v As String = "Your " & If(Multiple, "answers", "answer") & " will come from the section, " & _section
         Return _v
     End Function
 
