@@ -91,6 +91,7 @@ Partial Module ModSt
 
       WordxChapterx = False
       Dim Concords As StructConcord() = ConcordDbread(Nothing, EnumSearchBy.WordxKey, WordxKey, "", False)
+      If Concords Is Nothing Then Return False
       For Each Concord In Concords
          If TextData.Verses(Concord.Location.Refx).ChapterKey = Chapterx Then
             Return True
@@ -109,6 +110,7 @@ Partial Module ModSt
 
       WordxRefx = False
       Dim Concords As StructConcord() = ConcordDbread(Nothing, EnumSearchBy.WordxKey, WordxKey, "", False)
+      If Concords Is Nothing Then Return False
       For Each Concord In Concords
          If Concord.Location.Refx = Refx Then
             Return True
@@ -122,6 +124,7 @@ Partial Module ModSt
       Dim Count As Integer
       Dim Xrefs As StructEntry() = Nothing
       Dim Concords As StructConcord() = ConcordDbread(Nothing, EnumSearchBy.WordxKey, WordxKey, "", False)
+      If Concords Is Nothing Then Return Nothing
       For Each Concord In Concords
          ' Wpos 0 or less excludes every occurrence in verse Refx; a positive Wpos excludes only
          ' that one position. The result is Nothing when no other occurrence exists.
@@ -421,7 +424,7 @@ Partial Module ModSt
    Public Function EntrysGetRefxs(Range As StructRange, Word As String, ShowProgress As Boolean) As List(Of Integer)
 
       EntrysGetRefxs = New List(Of Integer)
-      Dim Entrys As List(Of StructEntry) = SearchKeyEntry(Nothing, Word, False, Nothing, ShowProgress)
+      Dim Entrys As List(Of StructEntry) = SearchKeyEntry(Range, Word, False, Nothing, ShowProgress)
       If Entrys.Count > 0 Then
          ' One refx is added per entry with no de-duplication, so the same verse can be listed
          ' more than once.
@@ -819,7 +822,7 @@ Partial Module ModSt
       HiliteVerse = RtzFontx(Fontx, Fontsize, 0, 0, 0) &
                     "├cf0┤" & RtzBackcolorx(EnumSettingsColors.White, True) & "☺"
       If Not HiliteMode.Title = "" Then
-         HiliteVerse = RtzFontx(Fontx, Fontsize, -1, 0, 0) & HiliteMode.Title & "├Halfline┤" & vbLf
+         HiliteVerse &= RtzFontx(Fontx, Fontsize, -1, 0, 0) & HiliteMode.Title & "├Halfline┤" & vbLf
       End If
       Dim RefxLast As Integer
       For I = 0 To HiliteMode.Refxs.Length - 1
