@@ -329,7 +329,7 @@ JumpDone:
             ' reference, manlist, keyword and hilite to htag (innermost). The final TrimStart
             ' adds a space only after an underline close, restoring the space trimmed off at
             ' the underline end.
-            Fin &= LayerUnderline(j).Bef & ParseLayer1Verse(j).Bef & Parses(j).Bef & LayerCrossRefs(j).Bef & LayerManlists(j).Bef & LayerKeywords(j).Bef & LayerHilites(j).Bef & LayerHtags(j).Bef & Before & NewWord & After & LayerHtags(j).Aft & LayerHilites(j).Aft & LayerManlists(j).Aft & LayerKeywords(j).Aft & LayerCrossRefs(j).Aft & InsertBeforeAft & Parses(j).Aft & ParseLayer1Verse(j).Aft & (LayerUnderline(j).Aft & Space(1)).TrimStart
+            Fin &= LayerUnderline(j).Bef & ParseLayer1Verse(j).Bef & Parses(j).Bef & LayerCrossRefs(j).Bef & LayerManlists(j).Bef & LayerKeywords(j).Bef & LayerHilites(j).Bef & LayerHtags(j).Bef & Before & NewWord & After & LayerHtags(j).Aft & LayerHilites(j).Aft & LayerKeywords(j).Aft & LayerManlists(j).Aft & LayerCrossRefs(j).Aft & InsertBeforeAft & Parses(j).Aft & ParseLayer1Verse(j).Aft & (LayerUnderline(j).Aft & Space(1)).TrimStart
             ' Counts only the plain Bef, Word and Aft, with none of the layer markup, so Htag
             ' offsets follow the plain text.
             HtagSelstart += (Parses(j).Bef & Parses(j).Word & Parses(j).Aft).Length
@@ -371,6 +371,7 @@ JumpDone:
         TwiceUsedGetRefxs = New List(Of Integer)
 
         Dim Concords() As StructConcord = ConcordDbread(Nothing, EnumSearchBy.WordxKey, WordxKey, "", False)
+        If Concords Is Nothing Then Exit Function
         For Each Concord As StructConcord In Concords
             If Not TwiceUsedGetRefxs.Contains(Concord.Location.Refx) Then
                 TwiceUsedGetRefxs.Add(Concord.Location.Refx)
