@@ -31,7 +31,7 @@ Partial Module ModSt
                         ' The length runs from the first word's position to the end of the last
                         ' word. Example: first word at Posi 10, last word at Posi 22 with 5
                         ' letters, giving 22 - 10 + 5 = 17.
-                        .Sellength = Parse(Hilites(HilitePtr).Location.Wpos + Hilites(HilitePtr).Location.Wlen - 1).Posi - Parse(Hilites(HilitePtr).Location.Wpos).Posi + Parse(Hilites(HilitePtr).Location.Wpos + Hilites(HilitePtr).Location.Wlen - 1).Word.Length
+                        .Sellength = Parse(Math.Min(Hilites(HilitePtr).Location.Wpos + Hilites(HilitePtr).Location.Wlen - 1, Parse.GetUpperBound(0))).Posi - Parse(Hilites(HilitePtr).Location.Wpos).Posi + Parse(Math.Min(Hilites(HilitePtr).Location.Wpos + Hilites(HilitePtr).Location.Wlen - 1, Parse.GetUpperBound(0))).Word.Length
                     End With
                     HtagMax += 1
                 End If
