@@ -224,7 +224,7 @@ Partial Module ModSt
             Case EnumOrgcodex.AG
                 ' The first breakdown whose description starts with "XP5-ALL" wins. If none
                 ' exists, AG_XP5_Breakdownx keeps its earlier value.
-                For Each Breakdown As StructBreakdown In TextData.Breakdowns
+                For Each Breakdown As StructBreakdown In If(TextData.Breakdowns, New StructBreakdown() {})
                     If Breakdown.Description.StartsWith("XP5-ALL") Then
                         AG_XP5_Breakdownx = Breakdown.Index
                         Exit For
@@ -428,7 +428,7 @@ Partial Module ModSt
     ''' </summary>
     Public Function BiblexFromOrgcodex(ByVal Orgcodex As EnumOrgcodex) As EnumBiblex
         Dim ReturnValue As EnumBiblex = EnumBiblex.None
-        Select Case ModInfo.Orgcodex
+        Select Case Orgcodex
             Case EnumOrgcodex.BBT, EnumOrgcodex.BBB
                 ReturnValue = EnumBiblex.CSB
             Case EnumOrgcodex.AG, EnumOrgcodex.PH
