@@ -115,7 +115,7 @@ Module ModTestPrint
                 End If
                 PrintContinued = TestPrintAnswersheet(e, False)
             Case EnumTestElement.ClassmarkerKey
-                TestPrintClassmarkerKey(e, False)
+                PrintContinued = TestPrintClassmarkerKey(e, False)
         End Select
 
         'Next page
@@ -545,8 +545,8 @@ Module ModTestPrint
         'Compute how many lines can be printed, abort if not enough
         Dim HeightLineQues As Integer = PrintFont.GetHeight(e.Graphics)
         ' Reserves room for the answer list and 55 units for the heading, the same amount as
-        ' HeaderHeight. The result is assigned to an Integer, so it is rounded.
-        Dim LinesMax As Integer = (e.MarginBounds.Height - PrintY - Lines_Height - 55) / HeightLineQues
+        ' HeaderHeight. The result is rounded down to whole lines.
+        Dim LinesMax As Integer = Int((e.MarginBounds.Height - PrintY - Lines_Height - 55) / HeightLineQues)
 
         ' When no line fits, neither the heading nor any lines print and PrintSectionQuesx stays
         ' put. The caller then treats the page as failed and resumes the section on the next page.
@@ -682,7 +682,10 @@ Module ModTestPrint
 Test_width:
                     ' Shrinks the answer font until the text measures under 120. Text that still
                     ' does not fit at size 1 reaches size 0, where the Font constructor throws.
-                    Dim HvcWidth As Integer = MeasureWidth(Ta(HvcAy).Text.Trim, New Font(SettingsFonts(0, 0).Font.Name, HvcFontsize))
+                    Dim HvcWidth As Integer
+                    Using MeasureFont As New Font(SettingsFonts(0, 0).Font.Name, HvcFontsize)
+                        HvcWidth = MeasureWidth(Ta(HvcAy).Text.Trim, MeasureFont)
+                    End Using
                     If HvcWidth >= 120 Then
                         'Lower font size
                         HvcFontsize -= 1
@@ -695,7 +698,8 @@ Test_width:
                 Next
 
                 'Compute print height now that the font size of the answers are known
-                EstimatedHeight = LineQues + LineAns + Margin
+                Dim EstimateLines() As String = RtzParse(e.Graphics, True, HvcText, e.MarginBounds.Width, 0, 0, False, False)
+                EstimatedHeight = (EstimateLines.Length - 1) * LineQues + LineAns + Margin
 
                 'Check to see if any text will print
                 If PrintY + EstimatedHeight > e.MarginBounds.Height Then Exit For
@@ -779,7 +783,10 @@ Test_width:
                 'Compute font size
                 Dim HvcFontsize As Integer = 8
 Test_width:
-                Dim HvcWidth As Integer = MeasureWidth(Ta(HvcAy).Text.Trim, New Font(SettingsFonts(0, 0).Font.Name, HvcFontsize))
+                Dim HvcWidth As Integer
+                Using MeasureFont As New Font(SettingsFonts(0, 0).Font.Name, HvcFontsize)
+                    HvcWidth = MeasureWidth(Ta(HvcAy).Text.Trim, MeasureFont)
+                End Using
                 If HvcWidth >= 120 Then
                     'Lower font size
                     HvcFontsize -= 1
@@ -929,7 +936,7 @@ Test_width:
         Output += RtzDivider("├ZDividerThin~", EnumSettingsColors.Black, 0, e.MarginBounds.Width)
 
         'Print the answersheet
-        Dim Qcodex As Integer
+        Dim Qcodex As Integer = PrintQuesCount
         Dim Lines() As String
         Dim PrintKey As String
         For x = 1 To BubblesColMax
@@ -953,6 +960,6 @@ Test_width:
         'Print answer key
         PrintLines(e.Graphics, Lines, 0)
 
-        Return PrintQuesCount < TestPrintTi.QuesMax
+        Return PrintQuesCount < MaxPrint
     End Function
 End Module
