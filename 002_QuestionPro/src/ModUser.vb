@@ -726,9 +726,13 @@ Module ModUser
 
         ' Creates initial file and fills in the data.
 
+        Dim conn As SQLiteConnection = Nothing
+        Dim ParmPlayer As SQLiteCommand = Nothing
+        Dim ParmGroup As SQLiteCommand = Nothing
+
         Try
 
-            Dim NewFi = New FileInfo(FiRegistrationInfo.FullName.Replace(".", "Temp."))
+            Dim NewFi = New FileInfo(FiRegistrationInfo.DirectoryName & "\" & FiRegistrationInfo.Name.Replace(".", "Temp."))
 
             SQLiteCreate("", NewFi.FullName, EnumExt.datadb)
 
@@ -738,12 +742,12 @@ Module ModUser
 
             ModSql.SQLiteCmd(NewFi.FullName, sql)
 
-            Dim conn As SQLiteConnection = ModSql.SQLiteConn(NewFi.FullName)
+            conn = ModSql.SQLiteConn(NewFi.FullName)
             ModSql.SQLiteCmdBegin(conn)
 
-            Dim ParmPlayer As SQLiteCommand = SQLiteParm(conn, "Player", {"PlayerKey", "PlayerGuid", "PlayerGroupGuid", "PlayerName", "PlayerGrade"}, , True)
+            ParmPlayer = SQLiteParm(conn, "Player", {"PlayerKey", "PlayerGuid", "PlayerGroupGuid", "PlayerName", "PlayerGrade"}, , True)
 
-            Dim ParmGroup As SQLiteCommand = SQLiteParm(conn, "[Group]", {"GroupKey", "GroupGuid", "GroupDivision", "GroupState", "GroupCity", "GroupName", "GroupNickname", "GroupEmail"}, , True)
+            ParmGroup = SQLiteParm(conn, "[Group]", {"GroupKey", "GroupGuid", "GroupDivision", "GroupState", "GroupCity", "GroupName", "GroupNickname", "GroupEmail"}, , True)
 
             Dim Div As EnumDiv
             Dim GroupName As String = String.Empty
@@ -796,6 +800,10 @@ Module ModUser
             Return True
 
         Catch ex As Exception
+
+            If ParmPlayer IsNot Nothing Then ParmPlayer.Dispose()
+            If ParmGroup IsNot Nothing Then ParmGroup.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
 
             Return False
 
