@@ -38,7 +38,7 @@ Module ModXml
         EndTag = StartTag.Replace("<", "</")
         If Not EndTag.EndsWith(">") Then EndTag = EndTag.Trim & ">"
         EndPos = Arg.IndexOf(EndTag)
-        If EndPos = -1 Then Stop
+        If EndPos = -1 Then Throw New FormatException("End tag " & EndTag & " not found.")
         StartPos = StartTag.Length
         ' Without ">", the start tag may carry attributes, so the value begins after the first ">"
         ' in Arg. Otherwise Arg must begin with StartTag itself.
