@@ -227,6 +227,11 @@ Public Class FrmMain
         If NoFileSelected() Then Exit Sub
         UpdateCursor(True, Cursors.WaitCursor)
         DbSelectOpen()
+        If QproQis.Count = 0 Then
+            DbSelectClose()
+            UpdateCursor(True, Cursors.Default)
+            Exit Sub
+        End If
 
         ' Only the first checked file's Segs value picks the Jeopardy or normal Select form; every
         ' checked file is still passed to it.
@@ -386,6 +391,11 @@ Public Class FrmMain
         If NoFileSelected() Then Exit Sub
         UpdateCursor(True, Cursors.WaitCursor)
         DbSelectOpen()
+        If QproFiles.Count = 0 Then
+            DbSelectClose()
+            UpdateCursor(True, Cursors.Default)
+            Exit Sub
+        End If
         Dim Quesxs() As Integer = Nothing
         With FrmQuesList
             Select Case ModInfo.Orgcodex
