@@ -18,8 +18,8 @@ Friend Class PictureBoxHilite
     Public Sub Hilite(ByVal Arg As String, ByVal ListTipsFlag As Boolean, ByVal Bible As String)
         Clear()
         Dim Lhtags() As StructHtag = HilitePic(PanText, PicText, Arg, Bible, False)
-        ' Tags are kept only when ListTipsFlag is set; otherwise the earlier list stays in force.
-        If ListTipsFlag Then Htags = Lhtags
+        ' Tags are kept only when ListTipsFlag is set; otherwise the list is emptied.
+        If ListTipsFlag Then Htags = Lhtags Else Htags = Nothing
     End Sub
 
     Private Sub PicText_MouseDown(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles PicText.MouseDown
