@@ -209,6 +209,7 @@ Public Class RichTextBoxEx : Inherits RichTextBox
 
     AddHandler PrintDoc.BeginPrint, AddressOf BeginPrint
     AddHandler PrintDoc.PrintPage, AddressOf PrintPage
+    AddHandler PrintDoc.EndPrint, AddressOf EndPrint
 
     QuestionPro.ModPrint.PdocStart(PdocSave, PrintDoc, QuestionPro.ModPrint.EnumPaperSize.Letter, PrintAction, True)
 
