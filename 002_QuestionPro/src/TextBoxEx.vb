@@ -176,10 +176,10 @@ Public Class TextBoxEx
     End Property
 
     Private Sub Txt_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Txt.KeyPress
-        If e.KeyChar = ChrW(Keys.Enter) Then
+        If e.KeyChar = ChrW(Keys.Enter) AndAlso Not Txt.Multiline Then
 
-            ' Enter is consumed and the sub exits here, so it never reaches the filter or case
-            ' code below.
+            ' In a single line textbox Enter is consumed and the sub exits here, so it never
+            ' reaches the filter or case code below.
             e.Handled = True
             RaiseEvent ReturnPressed(Me)
             Exit Sub
@@ -187,9 +187,9 @@ Public Class TextBoxEx
 
         With e
             Select Case .KeyChar
-                ' Backspace and Ctrl+V (code 22) skip both the filter and the case conversion, so
-                ' they always reach the textbox.
-                Case ChrW(Keys.Back), ChrW(22)
+                ' Backspace, Ctrl+V (code 22), Ctrl+C (code 3), Ctrl+X (code 24) and a multiline
+                ' Enter skip both the filter and the case conversion, so they always reach the textbox.
+                Case ChrW(Keys.Back), ChrW(22), ChrW(3), ChrW(24), ChrW(Keys.Enter)
 
                 Case Else
 
