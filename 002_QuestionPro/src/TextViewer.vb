@@ -472,10 +472,10 @@ Friend Class TextViewer
                         Location.Wpos = CInt(Val(RefxLocateArray(1)))
                         Location.Wlen = CInt(Val(RefxLocateArray(2)))
                         Dim RefX2 As Integer
-                        ' In breakdown mode the scroll bar is given the verse's _Locator instead
-                        ' of the entry's Refx.
+                        ' The scroll bar is given the entry's Refx in both modes, because it is
+                        ' used as a verse index.
                         If ModSt.ForceBreakdownMode Then
-                            RefX2 = ModSt.TextData.Verses(Location.Refx)._Locator
+                            RefX2 = Location.Refx
                         Else
                             RefX2 = Location.Refx
                         End If
