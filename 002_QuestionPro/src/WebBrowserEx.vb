@@ -33,7 +33,7 @@ Public Class WebBrowserEx
             'showing message while loading a page
 
             'dont hide the message too fast
-            While CInt(Now.Subtract(NavigatingStarted).TotalSeconds) Mod 60 < 2
+            While CInt(Now.Subtract(NavigatingStarted).TotalSeconds) < 2
                 ' CInt rounds, so the wait ends about 1.5 seconds after Navigating; DoEvents keeps
                 ' the label drawn meanwhile.
                 Application.DoEvents()
