@@ -68,8 +68,8 @@ Partial Module ModQues
             SqlControl.Extension = ModCommon.ExtWithDot(NewExt)
             ' The control record is rewritten first, so the new file carries the new extension.
             ModSql.SQLiteDbControlSave(FileItem.FullName, SqlControl, False)
-            ' The old extension text is replaced wherever it occurs in the full path.
-            Dim NewFileName As String = FileItem.FullName.Replace(ModCommon.ExtWithDot(OldExt), ModCommon.ExtWithDot(NewExt))
+            ' The old extension text is replaced wherever it occurs in the file name.
+            Dim NewFileName As String = Path.Combine(FileItem.DirectoryName, FileItem.Name.Replace(ModCommon.ExtWithDot(OldExt), ModCommon.ExtWithDot(NewExt)))
             ' Copy with overwrite, then delete, acts as a rename and replaces any file already at
             ' the new name.
             FileItem.CopyTo(NewFileName, True)
@@ -137,7 +137,7 @@ Partial Module ModQues
          ModCommon.UpdateMessage(True, CStr(5), False)
          ' A negative Setx searches all sets.
          If Not Setx < 0 Then Sql = Sql & " AND QuesSet=" & Setx.ToString()
-         Dim Found() As ModQues.StructQuesQd = QuesFileToQd(File, Sql, ModCommon.EnumSortOrder.Key, False)
+         Dim Found() As ModQues.StructQuesQd = QuesFileToQd(File, Sql, SortOrder, False)
          If Found IsNot Nothing Then Qds = Found
          If Qds Is Nothing Then
             Beep()
@@ -318,6 +318,7 @@ Partial Module ModQues
             FontNumbers = New Font(FontTemp.Name, 10.0F)
             Tabs(2) = CInt(ModCommon.MeasureTextWidth(g, "999. ", FontNumbers) + 2)
             Tabs(3) = CInt(Tabs(2) + ModCommon.MeasureTextWidth(g, "A. ", FontNumbers) + 5)
+            FontNumbers.Dispose()
             Tabs(4) = Tabs(3) + 175
          Case ModCommon.EnumOrgcodex.PH
             Tabs(1) = CInt(ModCommon.MeasureTextWidth(g, "Question:", FontTemp) + FontTemp.Size * 2)
