@@ -109,7 +109,7 @@ Partial Module ModSt
                     Case EnumHiliteStyle.KeywordsSquareInverse
                         Dim Style As String = HtmlStyle("color", ColorToHexString(Color.White), "background-color", ColorToHexString(SettingsColors(0, KeywordOccursx_c).Color))
                         HiliteStyleOnx = HtmlTag("a", New String() {"style", Style})
-                    Case EnumHiliteStyle.Bold : HiliteStyleOnx = "<b><i>"
+                    Case EnumHiliteStyle.Bold : HiliteStyleOnx = "<b>"
                     Case EnumHiliteStyle.Italic : HiliteStyleOnx = "<i>"
                     ' Keyword bars and underline have no Html form, so they return an empty
                     ' string.
@@ -211,7 +211,7 @@ Partial Module ModSt
                         If ShowPrompt Then
                             ' The prompt is added only when requested and not empty.
                             Dim RefPrompt As String = MemoryGet(Refx).Prompt
-                            If RefPrompt <> "" Then HiliteRefx &= ", " & RefPrompt
+                            If RefPrompt <> "" Then HiliteRefx &= ", " & RefPrompt : Selstart += 2 + RefPrompt.Length
                         End If
 
                         If HiliteMode.RefSkipLine Then
