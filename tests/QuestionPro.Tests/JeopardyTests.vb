@@ -61,4 +61,44 @@ Public Class JeopardyTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TeamGameEndsWhenNoBonusIsAContextBonus()
+        Dim Names() As String = {"Segs BBT.ques", "Autobonus BBT.ques"}
+        For Each Name In Names
+            File.Copy(Path.Combine(StartedProgram.Data, Name), Path.Combine(PathDocs, Name))
+        Next
+        SQLiteCmd(Path.Combine(PathDocs, "Autobonus BBT.ques"), "DELETE FROM Ques WHERE QuesKind=" & CInt(ModQues.EnumQuesKindBBX.BoContext))
+        Try
+            QuesStart()
+            Dim Regulation As New ModQuesRegulationJeopardy.StructQuesRegulationJeopardy With {
+                .CompetitionType = ModQues.EnumQuesCompetitionType.PracticeTeam, .Setxs = New List(Of Integer) From {1, 2}, .SetQuesPer = 5,
+                .Range = New ModSt.StructRange With {.Type = ModSt.EnumRangeType.Chapters, .Chapters = "1;"}}
+            Dim Args() As Object = {Regulation, False, False, 0}
+            Using Form As New FrmSelectJeopardy
+                Dim Worker As New Threading.Thread(Sub() GetType(FrmSelectJeopardy).GetMethod("JeopardyFromSegs", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, Args)) With {.IsBackground = True}
+                Worker.Start()
+                Assert.True(Worker.Join(TimeSpan.FromSeconds(120)), "the bonus breaks were drawn again and again")
+            End Using
+            Assert.Equal(2, Args(3))
+        Finally
+            For Each Name In Names
+                File.Delete(Path.Combine(PathDocs, Name))
+            Next
+            QuesStart()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BoardHoldsEveryRowOfALongRound()
+        Dim Qds As New List(Of ModQues.StructQuesQd)
+        For Cat As Integer = 1 To 8
+            Qds.Add(New ModQues.StructQuesQd With {.Setx = 1, .Header = "Category " & Cat,
+                .Question = String.Join("▓", Enumerable.Repeat("Who stood up?" & vbLf & "--PETER [Acts 1:15]", 4))})
+        Next
+        Using Board As New FrmQuizJeopardy With {.PublicQds = Qds.ToArray}
+            Board.Show()
+            Assert.Equal(32, Board.PanCatboard.Controls.OfType(Of Button).Count(Function(B) B.Text <> ""))
+        End Using
+    End Sub
+
 End Class

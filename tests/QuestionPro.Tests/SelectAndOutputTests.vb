@@ -135,6 +135,20 @@ Public Class SelectAndOutputTests
         Assert.Contains("--A prophet [Acts 3:22]", Text)
     End Sub
 
+    <Fact>
+    Public Sub PrintGoesOnPastAQuestionTallerThanAPage()
+        Dim Qds = Sample()
+        Qds(0).Question = String.Join(" ", Enumerable.Repeat("Silver and gold have I none;", 400))
+        Using Output As New FrmQuesOutput With {.PublicQi = QuesFileToQi(Program.SampleCopy, True), .PublicQds = Qds}, Answers = DialogsAnswered()
+            Output.Show()
+            Output.LsvExOutput.Items.Cast(Of ListViewItem).Single(Function(I) CType(I.Tag, EnumQuesOutput) = EnumQuesOutput.Print).Checked = True
+            ' The print runs on this thread, so only another one can end a print that starts over forever.
+            Using Watch As New Threading.Timer(Sub(S) Environment.FailFast("Print started again from the first question, page after page"), Nothing, 120000, Threading.Timeout.Infinite)
+                Output.ButExProcess.PerformClick()
+            End Using
+        End Using
+    End Sub
+
     '--- My Stuff, from Select's Verse Filter
 
     <Fact>

@@ -131,4 +131,9 @@ Public Class SharedPartsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub InvalidNameKeepsItsLettersAndOnlyTheLastDot()
+        Assert.Equal("Acts 12 review.txt", FilenameRemoveInvalid("Acts 1.2 review.txt"))
+    End Sub
+
 End Class
