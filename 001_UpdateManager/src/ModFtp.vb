@@ -234,7 +234,7 @@ Public Module ModFtp
         End Select
       End If
     Catch ex As Exception
-
+      FtpResult = EnumFtpResult.InternetError
     End Try
 
     FtpFiles = FtpFilterFiles(DirFiles, Pattern)
@@ -541,15 +541,6 @@ Public Module ModFtp
 
         If Subject <> "" AndAlso SFtpFiles.Length > 0 Then UpdateProgress(True, Index + 1, SFtpFiles.Length, SFtpFiles(Index).LocalFi.Name)
 
-        Try
-          'Delete old file
-          If Not SFtpFiles(Index).LocalFi Is Nothing Then
-            SFtpFiles(Index).LocalFi.Delete()
-          End If
-        Catch ex As Exception
-
-        End Try
-
         Dim RequestUri As String
 
         If SFtpFiles(Index).ConnectTo = EnumFtpConnectTo.Custom Then
@@ -565,6 +556,12 @@ Public Module ModFtp
           Dim ResponseMessage As HttpResponseMessage = Client.SendAsync(RequestMessage).Result
           If ResponseMessage.StatusCode = HttpStatusCode.OK Then
             Dim Bytes As Byte() = ResponseMessage.Content.ReadAsByteArrayAsync().Result
+            'Delete old file, once the new one has come
+            Try
+              SFtpFiles(Index).LocalFi.Delete()
+            Catch ex As Exception
+
+            End Try
             File.WriteAllBytes(SFtpFiles(Index).LocalFi.FullName, Bytes)
             SFtpFiles(Index).Success = True
           End If
