@@ -42,8 +42,8 @@ Public Class FrmException
         End If
 
         'Load defaults if present
-        TxtExInfoName.Txt.Text = SettingsException(0, 0).Str
-        TxtExInfoEmail.Txt.Text = SettingsException(0, 1).Str
+        TxtExInfoName.Txt.Text = SettingsException(0, EnumSettingsException.Name).Str
+        TxtExInfoEmail.Txt.Text = SettingsException(0, EnumSettingsException.Email).Str
         LabExInfoProgram.LabText = ProgInfo.Id.ToString
         LabExInfoVersion.LabText = ProgInfo.Version
         LabExInfoOp.LabText = My.Computer.Info.OSFullName
@@ -171,8 +171,8 @@ Public Class FrmException
             Case Else
                 ' Saved before sending so the next report prefills these fields from
                 ' SettingsException.
-                SettingsException(0, 0).Str = TxtExInfoName.Txt.Text
-                SettingsException(0, 1).Str = TxtExInfoEmail.Txt.Text
+                SettingsException(0, EnumSettingsException.Name).Str = TxtExInfoName.Txt.Text
+                SettingsException(0, EnumSettingsException.Email).Str = TxtExInfoEmail.Txt.Text
                 SettingsSave(0, SettingsExceptionFile, SettingsException)
                 Dim EmailBody As List(Of String) = New List(Of String)
                 EmailBody.AddRange(ReportBase)

@@ -8,7 +8,7 @@ Public Class FrmAd
     Private Sub FrmAd_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         'close form
         'save that ad was viewed
-        SettingsGlobal(0, 11).Bool = True
+        SettingsGlobal(0, EnumSettingsGlobal.FirstRunAdShown).Bool = True
         SettingsSave(0, SettingsGlobalFile, SettingsGlobal)
     End Sub
 

@@ -146,7 +146,7 @@ Friend Class FrmQuesList
 
         ' A font size of 0 means "use the fonts setting". It is read once and kept for later
         ' displays.
-        If PublicFontSize = 0 Then PublicFontSize = ModSettings.SettingsFonts(0, 4).Font.Size
+        If PublicFontSize = 0 Then PublicFontSize = ModSettings.SettingsFonts(0, EnumSettingsFonts.Questions).Font.Size
 
         ModQuesList.QuesListDisplay(LsvExQ, PicBoxHiliteQ, PublicFontSize, PublicQi, PublicQds, Val(LsvExQ.SelectedItems(0).Tag),
                         PublicFormatSettings, PublicSetFlag)

@@ -178,31 +178,31 @@ Friend Class FrmQuesOutput
           Select Case SettingOn
             Case EnumSettingsQues.FormatCoverSheet
               Desc = "Print Cover Sheet"
-              .Checked = SettingsQues(0, 0).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatCoverSheet).Bool
             Case EnumSettingsQues.FormatShowAuthor
               Desc = "Show Author"
-              .Checked = SettingsQues(0, 1).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatShowAuthor).Bool
             Case EnumSettingsQues.FormatShowId
               Desc = "Show Id"
-              .Checked = SettingsQues(0, 2).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatShowId).Bool
             Case EnumSettingsQues.FormatShowAlternate
               Desc = "Show Alternate Answers"
-              .Checked = SettingsQues(0, 3).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatShowAlternate).Bool
             Case EnumSettingsQues.FormatShowAddInfo
               Desc = "Print additional info"
-              .Checked = SettingsQues(0, 4).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatShowAddInfo).Bool
             Case EnumSettingsQues.FormatShowVerse
               Desc = "Print answer verses"
-              .Checked = SettingsQues(0, 5).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatShowVerse).Bool
             Case EnumSettingsQues.FormatShowKeyword
               Desc = "Print keywords"
-              .Checked = SettingsQues(0, 6).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatShowKeyword).Bool
             Case EnumSettingsQues.FormatShowCategory
               Desc = "Print category"
-              .Checked = SettingsQues(0, 7).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatShowCategory).Bool
             Case EnumSettingsQues.FormatShowIcon
               Desc = "Print icons"
-              .Checked = SettingsQues(0, 8).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatShowIcon).Bool
             Case EnumSettingsQues.FormatSameLineHQA
               ' Only AG and BQF get a label for this option; for any other code the row text stays
               ' empty.
@@ -212,31 +212,31 @@ Friend Class FrmQuesOutput
                 Case EnumOrgcodex.BQF
                   Desc = "Q/A on same line"
               End Select
-              .Checked = SettingsQues(0, 9).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatSameLineHQA).Bool
             Case EnumSettingsQues.FormatSameLineAns
               Desc = "Answers on same line"
-              .Checked = SettingsQues(0, 10).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatSameLineAns).Bool
             Case EnumSettingsQues.FormatSkipLineBetweenQuesAns
               Desc = "Skip line between Q/A"
-              .Checked = SettingsQues(0, 11).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatSkipLineBetweenQuesAns).Bool
             Case EnumSettingsQues.FormatDividerBetweenQues
               Desc = "Skip line between Ques"
-              .Checked = SettingsQues(0, 12).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatDividerBetweenQues).Bool
             Case EnumSettingsQues.FormatPreJumpUnderline
               Desc = "Mark unique beginning"
-              .Checked = SettingsQues(0, 13).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatPreJumpUnderline).Bool
             Case EnumSettingsQues.FormatOnePage
               Desc = "Shrink sets to 1 page"
-              .Checked = SettingsQues(0, 14).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatOnePage).Bool
             Case EnumSettingsQues.FormatTwoPages
               Desc = "Shrink sets to 2 pages"
-              .Checked = SettingsQues(0, 15).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatTwoPages).Bool
             Case EnumSettingsQues.FormatShowRangeOfSet
               Desc = "Show Range of Set"
-              .Checked = SettingsQues(0, 16).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatShowRangeOfSet).Bool
             Case EnumSettingsQues.FormatBoldAll
               Desc = "Bold All Print"
-              .Checked = SettingsQues(0, 17).Bool
+              .Checked = SettingsQues(0, EnumSettingsQues.FormatBoldAll).Bool
           End Select
           .Text = Desc
           .Tag = SettingOn
@@ -250,7 +250,7 @@ Friend Class FrmQuesOutput
         UpdFormatIndent.Visible = True
         ' NumericUpDown throws if the stored value is outside its Minimum and Maximum, which are
         ' the control defaults here.
-        UpdFormatIndent.Value = SettingsQues(0, 18).Int
+        UpdFormatIndent.Value = SettingsQues(0, EnumSettingsQues.FormatIndent).Int
       Case EnumOrgcodex.BQF
         ' Overrides the visibility set earlier; BQF shows the batch reports only when sets have a
         ' fixed question count.
@@ -369,47 +369,47 @@ Friend Class FrmQuesOutput
     For Each LsvItem As ListViewItem In LsvExFormat.Items
       Select Case CType(Val(LsvItem.Tag), EnumSettingsQues)
         Case EnumSettingsQues.FormatCoverSheet
-          SettingsQues(0, 0).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatCoverSheet).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowAuthor
-          SettingsQues(0, 1).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatShowAuthor).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowId
-          SettingsQues(0, 2).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatShowId).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowAlternate
-          SettingsQues(0, 3).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatShowAlternate).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowAddInfo
-          SettingsQues(0, 4).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatShowAddInfo).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowVerse
-          SettingsQues(0, 5).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatShowVerse).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowKeyword
-          SettingsQues(0, 6).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatShowKeyword).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowCategory
-          SettingsQues(0, 7).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatShowCategory).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowIcon
-          SettingsQues(0, 8).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatShowIcon).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatSameLineHQA
-          SettingsQues(0, 9).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatSameLineHQA).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatSameLineAns
-          SettingsQues(0, 10).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatSameLineAns).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatSkipLineBetweenQuesAns
-          SettingsQues(0, 11).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatSkipLineBetweenQuesAns).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatDividerBetweenQues
-          SettingsQues(0, 12).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatDividerBetweenQues).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatPreJumpUnderline
-          SettingsQues(0, 13).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatPreJumpUnderline).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatOnePage
-          SettingsQues(0, 14).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatOnePage).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatTwoPages
-          SettingsQues(0, 15).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatTwoPages).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatShowRangeOfSet
-          SettingsQues(0, 16).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatShowRangeOfSet).Bool = LsvItem.Checked
         Case EnumSettingsQues.FormatBoldAll
-          SettingsQues(0, 17).Bool = LsvItem.Checked
+          SettingsQues(0, EnumSettingsQues.FormatBoldAll).Bool = LsvItem.Checked
       End Select
     Next
 
     ' Saved even when the indent control is hidden. It is read-only, so the value changes only in
     ' steps of 5 through the arrows.
-    SettingsQues(0, 18).Int = Convert.ToInt32(UpdFormatIndent.Value)
+    SettingsQues(0, EnumSettingsQues.FormatIndent).Int = Convert.ToInt32(UpdFormatIndent.Value)
 
     ' Settings are written before any output runs, so the choices persist even if the output is
     ' later cancelled.
@@ -418,28 +418,28 @@ Friend Class FrmQuesOutput
     With PublicFormatSettings
 
       .Fontx = EnumSettingsFonts.Printed
-      .FontSize = SettingsFonts(0, 5).Font.Size
+      .FontSize = SettingsFonts(0, EnumSettingsFonts.Printed).Font.Size
       .LeftMargin = 50
       .TopMargin = 40
 
-      .ShowAuthor = SettingsQues(0, 1).Bool
-      .ShowId = SettingsQues(0, 2).Bool
-      .ShowAlternate = SettingsQues(0, 3).Bool
-      .ShowVerse = SettingsQues(0, 5).Bool
-      .ShowKeyword = SettingsQues(0, 6).Bool
-      .ShowCategory = SettingsQues(0, 7).Bool
-      .ShowIcon = SettingsQues(0, 8).Bool
-      .SameLineHQA = SettingsQues(0, 9).Bool
-      .SameLineAns = SettingsQues(0, 10).Bool
-      .SkipLineBetweenQuesAns = SettingsQues(0, 11).Bool
-      .DividerBetweenQues = SettingsQues(0, 12).Bool
-      .PreJumpUnderline = SettingsQues(0, 13).Bool
+      .ShowAuthor = SettingsQues(0, EnumSettingsQues.FormatShowAuthor).Bool
+      .ShowId = SettingsQues(0, EnumSettingsQues.FormatShowId).Bool
+      .ShowAlternate = SettingsQues(0, EnumSettingsQues.FormatShowAlternate).Bool
+      .ShowVerse = SettingsQues(0, EnumSettingsQues.FormatShowVerse).Bool
+      .ShowKeyword = SettingsQues(0, EnumSettingsQues.FormatShowKeyword).Bool
+      .ShowCategory = SettingsQues(0, EnumSettingsQues.FormatShowCategory).Bool
+      .ShowIcon = SettingsQues(0, EnumSettingsQues.FormatShowIcon).Bool
+      .SameLineHQA = SettingsQues(0, EnumSettingsQues.FormatSameLineHQA).Bool
+      .SameLineAns = SettingsQues(0, EnumSettingsQues.FormatSameLineAns).Bool
+      .SkipLineBetweenQuesAns = SettingsQues(0, EnumSettingsQues.FormatSkipLineBetweenQuesAns).Bool
+      .DividerBetweenQues = SettingsQues(0, EnumSettingsQues.FormatDividerBetweenQues).Bool
+      .PreJumpUnderline = SettingsQues(0, EnumSettingsQues.FormatPreJumpUnderline).Bool
       ' ORed with the existing value, so a True already in PublicFormatSettings cannot be cleared
       ' by unchecking the box.
-      .OnePage = .OnePage Or SettingsQues(0, 14).Bool
-      .TwoPages = .TwoPages Or SettingsQues(0, 15).Bool
-      .ShowRangeOfSet = SettingsQues(0, 16).Bool
-      .BoldAll = SettingsQues(0, 17).Bool
+      .OnePage = .OnePage Or SettingsQues(0, EnumSettingsQues.FormatOnePage).Bool
+      .TwoPages = .TwoPages Or SettingsQues(0, EnumSettingsQues.FormatTwoPages).Bool
+      .ShowRangeOfSet = SettingsQues(0, EnumSettingsQues.FormatShowRangeOfSet).Bool
+      .BoldAll = SettingsQues(0, EnumSettingsQues.FormatBoldAll).Bool
 
       .Qi = PublicQi
 
@@ -447,7 +447,7 @@ Friend Class FrmQuesOutput
       .CoverSheet = False
       ' A cover sheet is produced only for Jeopardy sets with the setting on; the value is reset
       ' to False first.
-      If PublicQi.Segs = EnumQuesSegs.Jeopardy And SettingsQues(0, 0).Bool Then
+      If PublicQi.Segs = EnumQuesSegs.Jeopardy And SettingsQues(0, EnumSettingsQues.FormatCoverSheet).Bool Then
         .CoverSheet = True
       End If
     End With
@@ -494,13 +494,13 @@ Friend Class FrmQuesOutput
         Case EnumQuesOutput.Device
           With FrmQuesOutputDevice
             If .ShowDialog() = Windows.Forms.DialogResult.OK Then
-              Dim Season As String = SettingsGlobal(0, 7).Str
+              Dim Season As String = SettingsGlobal(0, EnumSettingsGlobal.AppLastCode).Str
               Dim File = .TxtExFile.Txt.Text.Trim
               ' Invalid characters are removed before the prefix is added, so the prefix itself is
               ' not cleaned.
               File = FilenameRemoveInvalid(File)
-              If SettingsGlobal(0, 8).Str <> "" Then
-                File = SettingsGlobal(0, 8).Str + "=" + File
+              If SettingsGlobal(0, EnumSettingsGlobal.AppLastCategory).Str <> "" Then
+                File = SettingsGlobal(0, EnumSettingsGlobal.AppLastCategory).Str + "=" + File
               End If
               Dim SeasonAndOrgcode As String = FtpStartsWithSeasonAndOrgcode()
               ' The resulting name is <SeasonAndOrgcode><Season>~<prefix=><name>~<email>.txt, and

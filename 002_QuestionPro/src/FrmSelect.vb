@@ -105,7 +105,7 @@ Friend Class FrmSelect
             .Save = True
             ' Setting 19 records whether XP5 was checked. It chooses which saved range is loaded,
             ' is restored to ChkXP5 below, and is saved again on Generate.
-            If (SettingsLocal(0, 19).Bool) Then
+            If (SettingsLocal(0, EnumSettingsLocal.SelectXP5checked).Bool) Then
                 .gp = RangeFromSettings(ModSt.EnumSettingsRangeFileType.XP5)
             Else
                 .gp = RangeFromSettings(ModSt.EnumSettingsRangeFileType.Main)
@@ -117,22 +117,22 @@ Friend Class FrmSelect
         '
         GbxOptions.Visible = OrgcodexNotIn(ModCommon.EnumOrgcodex.JBQ)
         ChkOptionsNewOnly.Visible = OrgcodexNotIn(ModCommon.EnumOrgcodex.JBQ, ModCommon.EnumOrgcodex.BQF)
-        ChkOptionsNewOnly.Checked = SettingsLocal(0, 2).Bool
+        ChkOptionsNewOnly.Checked = SettingsLocal(0, EnumSettingsLocal.SelectNewOnlyFlag).Bool
         ChkOptionsUniqueRefs.Visible = OrgcodexNotIn(ModCommon.EnumOrgcodex.JBQ)
-        ChkOptionsUniqueRefs.Checked = SettingsLocal(0, 3).Bool
+        ChkOptionsUniqueRefs.Checked = SettingsLocal(0, EnumSettingsLocal.SelectUniqueRefsFlag).Bool
         ChkOptionsAdjustPoints.Visible = OrgcodexIn(ModCommon.EnumOrgcodex.AG, ModCommon.EnumOrgcodex.PH)
-        ChkOptionsAdjustPoints.Checked = SettingsLocal(0, 4).Bool
+        ChkOptionsAdjustPoints.Checked = SettingsLocal(0, EnumSettingsLocal.SelectAdjustPointsFlag).Bool
         ChkOptionsBruteForce.Visible = OrgcodexIn(ModCommon.EnumOrgcodex.AG, ModCommon.EnumOrgcodex.AACS, ModCommon.EnumOrgcodex.CMA)
-        ChkOptionsBruteForce.Checked = SettingsLocal(0, 5).Bool
+        ChkOptionsBruteForce.Checked = SettingsLocal(0, EnumSettingsLocal.SelectBruteForceFlag).Bool
         ChkOptionsClub150forQFTVs.Visible = OrgcodexIn(ModCommon.EnumOrgcodex.CMA)
-        ChkOptionsClub150forQFTVs.Checked = SettingsLocal(0, 6).Bool
+        ChkOptionsClub150forQFTVs.Checked = SettingsLocal(0, EnumSettingsLocal.SelectClub150forQFTVsFlag).Bool
         ChkOptionsClub300forQFTVs.Visible = OrgcodexIn(ModCommon.EnumOrgcodex.CMA)
-        ChkOptionsClub300forQFTVs.Checked = SettingsLocal(0, 7).Bool
+        ChkOptionsClub300forQFTVs.Checked = SettingsLocal(0, EnumSettingsLocal.SelectClub300forQFTVsFlag).Bool
         '
         '   Init question range controls
         '
-        TxtExQuesMax.Txt.Text = SettingsLocal(0, 8).Int.ToString
-        ChkQuesRandom.Checked = SettingsLocal(0, 16).Bool
+        TxtExQuesMax.Txt.Text = SettingsLocal(0, EnumSettingsLocal.SelectQuesMax).Int.ToString
+        ChkQuesRandom.Checked = SettingsLocal(0, EnumSettingsLocal.SelectRandomFlag).Bool
         '
         '   Init set range controls
         '
@@ -160,7 +160,7 @@ Friend Class FrmSelect
                     CboExSetMax.Cbo.Items.Add(I.ToString)
                 Next
         End Select
-        CboSelectedIndexFromText(CboExSetMax.Cbo, SettingsLocal(0, 9).Int)
+        CboSelectedIndexFromText(CboExSetMax.Cbo, SettingsLocal(0, EnumSettingsLocal.SelectSetMax).Int)
         '
         '   Depending on organization, what are each id's quesper and available setper options?
         '   possible to specify both as the same value or different values
@@ -183,7 +183,7 @@ Friend Class FrmSelect
             Case Else
                 CboExSetQuesPer.Cbo.Items.Add(New ComboExItem("20", ModQuesRegulation.EnumRegulationSetType.Custom, "", ""))
         End Select
-        CboSelectedIndexFromText(CboExSetQuesPer.Cbo, SettingsLocal(0, 10).Str)
+        CboSelectedIndexFromText(CboExSetQuesPer.Cbo, SettingsLocal(0, EnumSettingsLocal.SelectSetDescription).Str)
         Select Case ModInfo.Orgcodex
             Case ModCommon.EnumOrgcodex.AG, ModCommon.EnumOrgcodex.CMA
                 ChkOptionsBruteForce.Text = "Allow repeats"
@@ -223,19 +223,19 @@ Friend Class FrmSelect
                 For I = 0 To 50 Step 5
                     CboExSetReviewMax.Cbo.Items.Add(I.ToString & "%")
                 Next
-                CboSelectedIndexFromText(CboExSetReviewMax.Cbo, SettingsLocal(0, 12).Int.ToString & "%")
+                CboSelectedIndexFromText(CboExSetReviewMax.Cbo, SettingsLocal(0, EnumSettingsLocal.SelectReviews).Int.ToString & "%")
             Case ModCommon.EnumOrgcodex.CMA
                 CboExSetReviewMax.Lab.Text = "Review %:"
                 Dim ReviewAr() As Integer = {0, 10, 25, 50}
                 For Each N2 As Integer In ReviewAr
                     CboExSetReviewMax.Cbo.Items.Add(N2.ToString)
                 Next
-                CboSelectedIndexFromText(CboExSetReviewMax.Cbo, SettingsLocal(0, 12).Int.ToString)
+                CboSelectedIndexFromText(CboExSetReviewMax.Cbo, SettingsLocal(0, EnumSettingsLocal.SelectReviews).Int.ToString)
             Case Else
                 For I = 0 To 10
                     CboExSetReviewMax.Cbo.Items.Add(I.ToString)
                 Next
-                CboSelectedIndexFromText(CboExSetReviewMax.Cbo, SettingsLocal(0, 12).Int.ToString)
+                CboSelectedIndexFromText(CboExSetReviewMax.Cbo, SettingsLocal(0, EnumSettingsLocal.SelectReviews).Int.ToString)
         End Select
         '
         '   Init set blank controls
@@ -245,7 +245,7 @@ Friend Class FrmSelect
                 For I = 0 To 3
                     CboExSetBlankMax.Cbo.Items.Add(I.ToString)
                 Next
-                CboSelectedIndexFromText(CboExSetBlankMax.Cbo, SettingsLocal(0, 11).Int.ToString)
+                CboSelectedIndexFromText(CboExSetBlankMax.Cbo, SettingsLocal(0, EnumSettingsLocal.SelectBlanks).Int.ToString)
                 CboExSetBlankMax.Visible = True
         End Select
         '
@@ -313,7 +313,7 @@ Friend Class FrmSelect
         '
         '   Init text range control
         '
-        RangeMain.ChkXP5.Checked = SettingsLocal(0, 19).Bool
+        RangeMain.ChkXP5.Checked = SettingsLocal(0, EnumSettingsLocal.SelectXP5checked).Bool
         ' While Loaded is still False, only the range display and the file check run here. The
         ' query itself waits for the end of Load.
         RangeMain_RangeChanged()
@@ -321,9 +321,9 @@ Friend Class FrmSelect
         ' Init divider checkboxes
         '
         ChkSetBBowlFlag.Visible = ModCommon.OrgcodexIn(ModCommon.EnumOrgcodex.PH)
-        ChkSetBBowlFlag.Checked = SettingsLocal(0, 17).Bool
+        ChkSetBBowlFlag.Checked = SettingsLocal(0, EnumSettingsLocal.SelectBBowlFlag).Bool
         ChkSetAddSubsFlag.Visible = ModCommon.OrgcodexIn(ModCommon.EnumOrgcodex.AG)
-        ChkSetAddSubsFlag.Checked = SettingsLocal(0, 18).Bool
+        ChkSetAddSubsFlag.Checked = SettingsLocal(0, EnumSettingsLocal.SelectAddSubsFlag).Bool
         ChkSetAppQues.Visible = ModCommon.OrgcodexIn(ModCommon.EnumOrgcodex.AG)
         '
         '   Init set distribution
@@ -359,7 +359,7 @@ Friend Class FrmSelect
                 Next
                 .Visible = True
             End With
-            CboExSetDistribution.SelectedIndexFromItemData(SettingsLocal(0, 15).Int)
+            CboExSetDistribution.SelectedIndexFromItemData(SettingsLocal(0, EnumSettingsLocal.SelectDistributionType).Int)
             ' Without the specific-chapter option, the grid is never shown, so the box shrinks to
             ' just the combo.
             If (Array.IndexOf(DistributionTypes, ModQues.EnumQuesRegulationDistributionType.SpecificChapter) = -1) Then GbxSetDistribution.Height = 42
@@ -518,7 +518,7 @@ Friend Class FrmSelect
         '
         '   What do you want to do?
         '
-        Select Case SettingsLocal(0, 1).Int
+        Select Case SettingsLocal(0, EnumSettingsLocal.SelectOuputMode).Int
             Case 0
                 RadSelectQues.Checked = True
             Case 2
@@ -742,12 +742,12 @@ Friend Class FrmSelect
         '   Update settings
         '
         UpdateSettings()
-        SettingsLocal(0, 19).Bool = RangeMain.ChkXP5.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectXP5checked).Bool = RangeMain.ChkXP5.Checked
         SettingsSave(0, SettingsLocalFile, SettingsLocal)
         '
         '   Make sure of sure for set pick
         '
-        If (SettingsLocal(0, 12).Int > 0) Then
+        If (SettingsLocal(0, EnumSettingsLocal.SelectReviews).Int > 0) Then
             Select Case ModCommon.ModInfo.Orgcodex
                 Case ModCommon.EnumOrgcodex.JBQ
                 Case Else
@@ -804,7 +804,7 @@ Friend Class FrmSelect
                 Dim Order As ModCommon.EnumSortOrder
                 ' When not random, JBQ keeps the database order and all other organizations sort
                 ' chronologically.
-                If (SettingsLocal(0, 16).Bool) Then
+                If (SettingsLocal(0, EnumSettingsLocal.SelectRandomFlag).Bool) Then
                     Order = ModCommon.EnumSortOrder.Random
                 Else
                     Select Case ModCommon.ModInfo.Orgcodex
@@ -814,7 +814,7 @@ Friend Class FrmSelect
                             Order = ModCommon.EnumSortOrder.Chrono
                     End Select
                 End If
-                Qds = OutputQuestions(SettingsLocal(0, 8).Int, Order, True, NFound)
+                Qds = OutputQuestions(SettingsLocal(0, EnumSettingsLocal.SelectQuesMax).Int, Order, True, NFound)
             Case ModQues.EnumQuesOutputMode.SetPractice, ModQues.EnumQuesOutputMode.SetRegulation
                 ' FilesCheckForErrors also builds GenerateFiles, AppQuesFilex and Xp5Filex. It
                 ' must run before QuesRegulation is filled below and before QuesRegulationGen
@@ -830,14 +830,14 @@ Friend Class FrmSelect
                 ' A set type with no fixed size falls back to the number held in the item's Tag.
                 ' The BQF items from 25 to 100 carry that number there.
                 If (NSetQuesPer = 0) Then NSetQuesPer = CInt(Val(CType(CboExSetQuesPer.Cbo.SelectedItem, ComboExItem).Tag))
-                NSet = SettingsLocal(0, 9).Int
+                NSet = SettingsLocal(0, EnumSettingsLocal.SelectSetMax).Int
                 Dim QuesBufferPer As Integer
                 QuesBufferPer = NSetQuesPer
                 Select Case ModCommon.ModInfo.Orgcodex
                     Case ModCommon.EnumOrgcodex.BBT, ModCommon.EnumOrgcodex.BBB
                         ' For BBT and BBB in division INT2 or INT3, the specific-chapter total
                         ' below is checked against 15 rather than the per-set count.
-                        If (ModCommon.DivisionFromString(ModSettings.SettingsGlobal(0, 0).Str) = EnumDivision.INT2 Or ModCommon.DivisionFromString(ModSettings.SettingsGlobal(0, 0).Str) = EnumDivision.INT3) Then QuesBufferPer = 15
+                        If (ModCommon.DivisionFromString(ModSettings.SettingsGlobal(0, EnumSettingsGlobal.Division).Str) = EnumDivision.INT2 Or ModCommon.DivisionFromString(ModSettings.SettingsGlobal(0, EnumSettingsGlobal.Division).Str) = EnumDivision.INT3) Then QuesBufferPer = 15
                 End Select
                 Dim SelectForSet(,) As Integer
                 Select Case ModCommon.ModInfo.Orgcodex
@@ -852,15 +852,15 @@ Friend Class FrmSelect
                                     ' For BQF, the review setting is a percentage of the per-set
                                     ' count. For example, 25% of 40 gives 10. CInt rounds halves
                                     ' to even, so 10% of 25 gives 2 and 25% of 30 gives 8.
-                                    NReviewMax = CInt((SettingsLocal(0, 12).Int / 100) * NSetQuesPer)
+                                    NReviewMax = CInt((SettingsLocal(0, EnumSettingsLocal.SelectReviews).Int / 100) * NSetQuesPer)
                                 Case Else
-                                    NReviewMax = SettingsLocal(0, 12).Int
+                                    NReviewMax = SettingsLocal(0, EnumSettingsLocal.SelectReviews).Int
                             End Select
                         End If
                         ' The array is indexed by set number and chapter index. Row 0 is unused,
                         ' because sets are numbered from 1.
-                        ReDim SelectForSet(SettingsLocal(0, 9).Int, TextData.Chapters.GetUpperBound(0))
-                        Select Case SettingsLocal(0, 15).Int
+                        ReDim SelectForSet(SettingsLocal(0, EnumSettingsLocal.SelectSetMax).Int, TextData.Chapters.GetUpperBound(0))
+                        Select Case SettingsLocal(0, EnumSettingsLocal.SelectDistributionType).Int
                             Case ModQues.EnumQuesRegulationDistributionType.SpecificChapter
                                 Dim Row As DataGridViewRow
                                 For Each Row In GrdSetDistribution.Rows
@@ -902,16 +902,16 @@ Friend Class FrmSelect
                     .SetDescrip = CType(CboExSetQuesPer.Cbo.SelectedItem, ComboExItem).Text
                     .SetQuesPer = NSetQuesPer
                     .SetQuesPerText = CboExSetQuesPer.Cbo.Text
-                    .BBowlFlag = SettingsLocal(0, 17).Bool
+                    .BBowlFlag = SettingsLocal(0, EnumSettingsLocal.SelectBBowlFlag).Bool
                     .AppQuesFlag = ChkSetAppQues.Checked
                     .XP5Flag = RangeMain.gp.XP5Flag
                     .XP5Filex = Xp5Filex
                     .AddSubsFlag = ChkSetAddSubsFlag.Checked
-                    .DistributionType = CType(SettingsLocal(0, 15).Int, ModQues.EnumQuesRegulationDistributionType)
+                    .DistributionType = CType(SettingsLocal(0, EnumSettingsLocal.SelectDistributionType).Int, ModQues.EnumQuesRegulationDistributionType)
                     .SpecificChapterxLimit = SelectForSet
                     .Range = SelectRangeMain
                     .RangeReview = SelectRangeReview
-                    .SelectBlanks = SettingsLocal(0, 11).Int
+                    .SelectBlanks = SettingsLocal(0, EnumSettingsLocal.SelectBlanks).Int
                     .SelectReviews = NReviewMax
                     Select Case ModCommon.ModInfo.Orgcodex
                         Case ModCommon.EnumOrgcodex.AGPRN, ModCommon.EnumOrgcodex.AACS, ModCommon.EnumOrgcodex.BQF, ModCommon.EnumOrgcodex.FM, ModCommon.EnumOrgcodex.NAZ
@@ -1018,7 +1018,7 @@ Friend Class FrmSelect
             End If
             Select Case ModCommon.ModInfo.Orgcodex
                 Case ModCommon.EnumOrgcodex.PH
-                    FormatSettings.BBowlFlag = SettingsLocal(0, 17).Bool
+                    FormatSettings.BBowlFlag = SettingsLocal(0, EnumSettingsLocal.SelectBBowlFlag).Bool
             End Select
             FormatSettings.Parameters = Parameters
             FormatSettings.SetInfo = SetInfos
@@ -1036,20 +1036,20 @@ Friend Class FrmSelect
             '
             With FrmQuesOutput
                 .PublicQuesRegulation = QuesRegulation
-                .PublicOutputMode = CType(SettingsLocal(0, 1).Int, ModQues.EnumQuesOutputMode)
+                .PublicOutputMode = CType(SettingsLocal(0, EnumSettingsLocal.SelectOuputMode).Int, ModQues.EnumQuesOutputMode)
                 .PublicFormatSettings = FormatSettings
                 .PublicFiles = PublicFiles
                 .PublicQi = Qi
                 .PublicQds = Qds
                 .PublicRange = RangeMain.gp
-                .PublicDistributionType = CType(SettingsLocal(0, 15).Int, ModQues.EnumQuesRegulationDistributionType)
+                .PublicDistributionType = CType(SettingsLocal(0, EnumSettingsLocal.SelectDistributionType).Int, ModQues.EnumQuesRegulationDistributionType)
                 .ShowDialog()
                 If (.PublicOutputted) Then
                     Select Case ModCommon.ModInfo.Orgcodex
                         Case ModCommon.EnumOrgcodex.JBQ
                             ' JBQ changes status only for plain question output, stored as mode 0.
                             ' All other organizations change status after any output.
-                            If (SettingsLocal(0, 1).Int = 0) Then QuesStatusChange(PublicFiles.ToArray, False, False, True, 0, Qds.Length - 1, Qds)
+                            If (SettingsLocal(0, EnumSettingsLocal.SelectOuputMode).Int = 0) Then QuesStatusChange(PublicFiles.ToArray, False, False, True, 0, Qds.Length - 1, Qds)
                         Case Else
                             QuesStatusChange(PublicFiles.ToArray, True, True, True, 0, Qds.Length - 1, Qds)
                     End Select
@@ -1141,7 +1141,7 @@ Friend Class FrmSelect
                     ' Only the low and high references of each picked question are recorded. For
                     ' example, a question on refs 5–7 blocks later questions that touch 5 or 7,
                     ' but a question on ref 6 alone is still accepted. JBQ skips this check.
-                    If (SettingsLocal(0, 3).Bool) Then
+                    If (SettingsLocal(0, EnumSettingsLocal.SelectUniqueRefsFlag).Bool) Then
                         If (RefxsUsed.Contains(Qd.RefxLow) Or RefxsUsed.Contains(Qd.RefxHigh)) Then OkayFlag = False
                     End If
             End Select
@@ -1303,11 +1303,11 @@ Friend Class FrmSelect
             QuesRegulation = Nothing
             QuesRegulationInit(True, True, QuesRegulation)
             With QuesRegulation
-                .UniqueRefsFlag = SettingsLocal(0, 3).Bool
-                .AdjustPointsFlag = SettingsLocal(0, 4).Bool
-                .BruteForceFlag = SettingsLocal(0, 5).Bool
-                .Club150forQFTVsFlag = SettingsLocal(0, 6).Bool
-                .Club300forQFTVsFlag = SettingsLocal(0, 7).Bool
+                .UniqueRefsFlag = SettingsLocal(0, EnumSettingsLocal.SelectUniqueRefsFlag).Bool
+                .AdjustPointsFlag = SettingsLocal(0, EnumSettingsLocal.SelectAdjustPointsFlag).Bool
+                .BruteForceFlag = SettingsLocal(0, EnumSettingsLocal.SelectBruteForceFlag).Bool
+                .Club150forQFTVsFlag = SettingsLocal(0, EnumSettingsLocal.SelectClub150forQFTVsFlag).Bool
+                .Club300forQFTVsFlag = SettingsLocal(0, EnumSettingsLocal.SelectClub300forQFTVsFlag).Bool
             End With
             SelectRangeReview = Nothing
             '
@@ -1352,7 +1352,7 @@ Friend Class FrmSelect
                     End If
                     ' Per-list counts use the range, the new-only option and the text filter, but
                     ' not the other lists' checked items.
-                    Where = QuesSql(SelectRangeMain, Nothing, False, SettingsLocal(0, 2).Bool, Sql3, False)
+                    Where = QuesSql(SelectRangeMain, Nothing, False, SettingsLocal(0, EnumSettingsLocal.SelectNewOnlyFlag).Bool, Sql3, False)
                     QuesSellistCounts(PublicFiles.ToArray, LsvExQues0, 0, Where)
                     QuesSellistCounts(PublicFiles.ToArray, LsvExQues1, 0, Where)
                     QuesSellistCounts(PublicFiles.ToArray, LsvExQues2, 0, Where)
@@ -1365,7 +1365,7 @@ Friend Class FrmSelect
                     '   Chapter distribution
                     '
                     Dim TypeDistribution As ModQues.EnumQuesRegulationDistributionType
-                    TypeDistribution = CType(SettingsLocal(0, 15).Int, ModQues.EnumQuesRegulationDistributionType)
+                    TypeDistribution = CType(SettingsLocal(0, EnumSettingsLocal.SelectDistributionType).Int, ModQues.EnumQuesRegulationDistributionType)
                     Select Case TypeDistribution
                         Case ModQues.EnumQuesRegulationDistributionType.SpecificChapter
                             ' For specific-chapter distribution, the main range is replaced by the
@@ -1410,7 +1410,7 @@ Friend Class FrmSelect
                     '
                     '   Set range to search among for review
                     '
-                    If (SettingsLocal(0, 12).Int > 0) Then
+                    If (SettingsLocal(0, EnumSettingsLocal.SelectReviews).Int > 0) Then
                         Select Case OutputMode
                             Case ModQues.EnumQuesOutputMode.SetRegulation, ModQues.EnumQuesOutputMode.SetPractice
                                 If (ShowReviewRangeFlag) Then
@@ -1468,8 +1468,8 @@ Friend Class FrmSelect
             ' SelectSqlAll includes the review range when ReviewFlag is set. SelectSqlMain never
             ' does. Generation and the totals dialog use SelectSqlAll, while the Available count
             ' uses the two separately.
-            SelectSqlAll = QuesSql(SelectRangeMain, SelectRangeReview, ReviewFlag, SettingsLocal(0, 2).Bool, Sql2, False)
-            SelectSqlMain = QuesSql(SelectRangeMain, Nothing, False, SettingsLocal(0, 2).Bool, Sql2, False)
+            SelectSqlAll = QuesSql(SelectRangeMain, SelectRangeReview, ReviewFlag, SettingsLocal(0, EnumSettingsLocal.SelectNewOnlyFlag).Bool, Sql2, False)
+            SelectSqlMain = QuesSql(SelectRangeMain, Nothing, False, SettingsLocal(0, EnumSettingsLocal.SelectNewOnlyFlag).Bool, Sql2, False)
             '
             '   Difficulty filter
             '
@@ -1492,9 +1492,9 @@ Friend Class FrmSelect
             If (OutputMode = ModQues.EnumQuesOutputMode.SetRegulation Or OutputMode = ModQues.EnumQuesOutputMode.SetPractice) Then
                 ' With XP5 checked, reviews come from the XP5 review range.
                 If (RangeMain.ChkXP5.Checked) Then
-                    SelectSqlReview = QuesSql(RangeReviewXP5.gp, Nothing, False, SettingsLocal(0, 2).Bool, Sql2, False)
+                    SelectSqlReview = QuesSql(RangeReviewXP5.gp, Nothing, False, SettingsLocal(0, EnumSettingsLocal.SelectNewOnlyFlag).Bool, Sql2, False)
                 Else
-                    SelectSqlReview = QuesSql(If(ReviewFlag, SelectRangeReview, RangeReview.gp), Nothing, False, SettingsLocal(0, 2).Bool, Sql2, False)
+                    SelectSqlReview = QuesSql(If(ReviewFlag, SelectRangeReview, RangeReview.gp), Nothing, False, SettingsLocal(0, EnumSettingsLocal.SelectNewOnlyFlag).Bool, Sql2, False)
                 End If
                 SelectSqlReview = ModSql.SqlAnd(SelectSqlReview, Sql1)
                 SelectSqlReview = ModSql.SqlAnd(SelectSqlReview, Sql0)
@@ -1616,30 +1616,30 @@ Friend Class FrmSelect
         '
         '   Update settings
         '
-        SettingsLocal(0, 1).Int = OutputMode
-        SettingsLocal(0, 2).Bool = ChkOptionsNewOnly.Checked
-        SettingsLocal(0, 3).Bool = ChkOptionsUniqueRefs.Checked
-        SettingsLocal(0, 4).Bool = ChkOptionsAdjustPoints.Checked
-        SettingsLocal(0, 5).Bool = ChkOptionsBruteForce.Checked
-        SettingsLocal(0, 6).Bool = ChkOptionsClub150forQFTVs.Checked
-        SettingsLocal(0, 7).Bool = ChkOptionsClub300forQFTVs.Checked
-        SettingsLocal(0, 8).Int = CInt(Val(TxtExQuesMax.Txt.Text))
-        SettingsLocal(0, 16).Bool = ChkQuesRandom.Checked
-        SettingsLocal(0, 9).Int = CInt(Val(CboExSetMax.Cbo.Text))
+        SettingsLocal(0, EnumSettingsLocal.SelectOuputMode).Int = OutputMode
+        SettingsLocal(0, EnumSettingsLocal.SelectNewOnlyFlag).Bool = ChkOptionsNewOnly.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectUniqueRefsFlag).Bool = ChkOptionsUniqueRefs.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectAdjustPointsFlag).Bool = ChkOptionsAdjustPoints.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectBruteForceFlag).Bool = ChkOptionsBruteForce.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectClub150forQFTVsFlag).Bool = ChkOptionsClub150forQFTVs.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectClub300forQFTVsFlag).Bool = ChkOptionsClub300forQFTVs.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectQuesMax).Int = CInt(Val(TxtExQuesMax.Txt.Text))
+        SettingsLocal(0, EnumSettingsLocal.SelectRandomFlag).Bool = ChkQuesRandom.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectSetMax).Int = CInt(Val(CboExSetMax.Cbo.Text))
         Dim CboEx As ComboExItem
         CboEx = DirectCast(CboExSetQuesPer.Cbo.SelectedItem, ComboExItem)
-        SettingsLocal(0, 10).Str = CboEx.Text
-        SettingsLocal(0, 11).Int = CInt(Val(CboExSetBlankMax.Cbo.Text))
+        SettingsLocal(0, EnumSettingsLocal.SelectSetDescription).Str = CboEx.Text
+        SettingsLocal(0, EnumSettingsLocal.SelectBlanks).Int = CInt(Val(CboExSetBlankMax.Cbo.Text))
         ' Val stops at the first non-numeric character, so the BQF text "25%" is stored as 25.
-        SettingsLocal(0, 12).Int = CInt(Val(CboExSetReviewMax.Cbo.Text))
-        SettingsLocal(0, 17).Bool = ChkSetBBowlFlag.Checked
-        SettingsLocal(0, 18).Bool = ChkSetAddSubsFlag.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectReviews).Int = CInt(Val(CboExSetReviewMax.Cbo.Text))
+        SettingsLocal(0, EnumSettingsLocal.SelectBBowlFlag).Bool = ChkSetBBowlFlag.Checked
+        SettingsLocal(0, EnumSettingsLocal.SelectAddSubsFlag).Bool = ChkSetAddSubsFlag.Checked
         ' When the distribution box is hidden, entry 15 keeps its previously stored value, which
         ' Generate and UpdateSelect still read.
         If (GbxSetDistribution.Visible) Then
             Dim CboEx2 As ComboExItem
             CboEx2 = DirectCast(CboExSetDistribution.Cbo.SelectedItem, ComboExItem)
-            SettingsLocal(0, 15).Int = CInt(CboEx2.ItemData)
+            SettingsLocal(0, EnumSettingsLocal.SelectDistributionType).Int = CInt(CboEx2.ItemData)
         End If
     End Sub
     Private Function SetHeading() As String

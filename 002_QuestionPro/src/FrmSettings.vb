@@ -577,7 +577,7 @@ RedoProc:
 
               'Store Selected Division
               '-----------------------
-              SettingsGlobal(0, 0).Str = CStr(LsvExDriver.CheckedItems(0).Tag)
+              SettingsGlobal(0, EnumSettingsGlobal.Division).Str = CStr(LsvExDriver.CheckedItems(0).Tag)
 
             Case Else
 
@@ -592,9 +592,9 @@ RedoProc:
 
         Case TabColors.Name 'Colors
 
-          SettingsGlobal(0, 1).Bool = ChkColorsBypassKeywordHiliting.Checked
-          SettingsGlobal(0, 2).Bool = ChkColorsPeoplePlaces.Checked
-          SettingsGlobal(0, 3).Bool = ChkColorsUnderlineTips.Checked
+          SettingsGlobal(0, EnumSettingsGlobal.BypassKeywordHilitingFlag).Bool = ChkColorsBypassKeywordHiliting.Checked
+          SettingsGlobal(0, EnumSettingsGlobal.PeoplePlacesFlag).Bool = ChkColorsPeoplePlaces.Checked
+          SettingsGlobal(0, EnumSettingsGlobal.UnderlineTipsFlag).Bool = ChkColorsUnderlineTips.Checked
 
           'Set Hilite Box
           '--------------
@@ -603,9 +603,9 @@ RedoProc:
             ' Box stores 8 and Inverse stores 4. If neither radio is checked, slot 4 keeps its
             ' previous value.
             Case RadColorsHiliteBox.Checked
-              SettingsGlobal(0, 4).Int = 8
+              SettingsGlobal(0, EnumSettingsGlobal.HiliteStyle).Int = 8
             Case RadColorsHiliteInv.Checked
-              SettingsGlobal(0, 4).Int = 4
+              SettingsGlobal(0, EnumSettingsGlobal.HiliteStyle).Int = 4
 
           End Select
 
@@ -633,7 +633,7 @@ RedoProc:
             '---------
             SettingsWavsPop(LsvExSoundGameTheme.CheckedItems(0).Text)
             ' LoadSound rechecks the theme by matching slot 13's text against the list.
-            SettingsGlobal(0, 12).Bool = RadSoundGameOn.Checked
+            SettingsGlobal(0, EnumSettingsGlobal.WavsFlag).Bool = RadSoundGameOn.Checked
 
             'Save Global Settings
             '--------------------
@@ -646,10 +646,10 @@ RedoProc:
           'Get Settings
           '------------
           If LsvExSpeech.CheckedItems.Count > 0 Then
-            SettingsGlobal(0, 22).Bool = RadSpeechOn.Checked
-            SettingsGlobal(0, 23).Int = CInt(LsvExSpeech.CheckedItems(0).Tag)
+            SettingsGlobal(0, EnumSettingsGlobal.SpeechFlag).Bool = RadSpeechOn.Checked
+            SettingsGlobal(0, EnumSettingsGlobal.SpeechVoice).Int = CInt(LsvExSpeech.CheckedItems(0).Tag)
             ' Slot 24 is the rate, kept within -10 to 10 by UpdSpeech's range.
-            SettingsGlobal(0, 24).Int = Convert.ToInt32(UpdSpeech.Value)
+            SettingsGlobal(0, EnumSettingsGlobal.SpeechRate).Int = Convert.ToInt32(UpdSpeech.Value)
             SettingsSave(0, SettingsGlobalFile, SettingsGlobal)
           End If
 
@@ -830,11 +830,11 @@ RedoProc:
       LsvSubitem(lvi, "ColDescrip", Color.ToString.Replace("_", " "), -1)
       lvi.Tag = CInt(Color).ToString
     Next
-    ChkColorsBypassKeywordHiliting.Checked = SettingsGlobal(0, 1).Bool
-    ChkColorsPeoplePlaces.Checked = SettingsGlobal(0, 2).Bool
-    ChkColorsUnderlineTips.Checked = SettingsGlobal(0, 3).Bool
-    RadColorsHiliteBox.Checked = SettingsGlobal(0, 4).Int = 8
-    RadColorsHiliteInv.Checked = SettingsGlobal(0, 4).Int = 4
+    ChkColorsBypassKeywordHiliting.Checked = SettingsGlobal(0, EnumSettingsGlobal.BypassKeywordHilitingFlag).Bool
+    ChkColorsPeoplePlaces.Checked = SettingsGlobal(0, EnumSettingsGlobal.PeoplePlacesFlag).Bool
+    ChkColorsUnderlineTips.Checked = SettingsGlobal(0, EnumSettingsGlobal.UnderlineTipsFlag).Bool
+    RadColorsHiliteBox.Checked = SettingsGlobal(0, EnumSettingsGlobal.HiliteStyle).Int = 8
+    RadColorsHiliteInv.Checked = SettingsGlobal(0, EnumSettingsGlobal.HiliteStyle).Int = 4
     LsvExColors.Initialized = True
     LsvExColors.Items(0).Checked = True
   End Sub
@@ -967,7 +967,7 @@ RedoProc:
 
     'Set General Options
     '-------------------
-    If SettingsGlobal(0, 12).Bool = True Then
+    If SettingsGlobal(0, EnumSettingsGlobal.WavsFlag).Bool = True Then
       RadSoundGameOn.Checked = True
     Else
       RadSoundGameOff.Checked = True
@@ -1009,7 +1009,7 @@ RedoProc:
     LsvExSoundGameTheme.HideSelection = True
     LsvExSoundGameTheme.Initialized = True
     ' The same prefix matching applies when checking the last saved theme.
-    Dim lvi As ListViewItem = LsvExSoundGameTheme.FindItemWithText(SettingsGlobal(0, 13).Str)
+    Dim lvi As ListViewItem = LsvExSoundGameTheme.FindItemWithText(SettingsGlobal(0, EnumSettingsGlobal.WavsTheme).Str)
     If lvi IsNot Nothing Then
       lvi.Checked = True
     End If
@@ -1076,7 +1076,7 @@ RedoProc:
       'Fill Lsv And Set Settings
       '-------------------------
       SpeechLoad(LsvExSpeech)
-      If SettingsGlobal(0, 22).Bool Then
+      If SettingsGlobal(0, EnumSettingsGlobal.SpeechFlag).Bool Then
         RadSpeechOn.Checked = True
       Else
         RadSpeechOff.Checked = True
@@ -1086,7 +1086,7 @@ RedoProc:
         ' outside its range, so slot 24 must hold -10 to 10.
         .Maximum = 10
         .Minimum = -10
-        .Value = SettingsGlobal(0, 24).Int
+        .Value = SettingsGlobal(0, EnumSettingsGlobal.SpeechRate).Int
       End With 'UpdSpeech
 
     Else 'Hide This Section

@@ -8,7 +8,7 @@ Public Module ModAd
 
         'show an ad maybe
 
-        If Not SettingsGlobal(0, 11).Bool Then
+        If Not SettingsGlobal(0, EnumSettingsGlobal.FirstRunAdShown).Bool Then
             'did not show
 
 

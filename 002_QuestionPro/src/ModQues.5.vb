@@ -147,7 +147,7 @@ Partial Module ModQues
         ' -
         Qd.XPartsQ = 1
         ' -
-        Dim Div As ModCommon.EnumDivision = ModCommon.DivisionFromString(ModSettings.SettingsGlobal(0, 0).Str)
+        Dim Div As ModCommon.EnumDivision = ModCommon.DivisionFromString(ModSettings.SettingsGlobal(0, EnumSettingsGlobal.Division).Str)
         ' -
         ' -
         Select Case True

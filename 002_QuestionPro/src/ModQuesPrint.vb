@@ -1093,7 +1093,7 @@ Module ModQuesPrint
     End Select
     ' PosY1 is the height of a 15 pt line. The underline sits at 2× that height and the body
     ' starts at 2.5×, e.g. 23 px gives the underline at 46 and the body at about 57.
-    Dim PosY1 As Integer = New Font(SettingsFonts(0, 0).Font.Name, 15).GetHeight(e.Graphics)
+    Dim PosY1 As Integer = New Font(SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, 15).GetHeight(e.Graphics)
     Dim PosY2 As Integer = PosY1 * 2
     Dim Pen As Pen = New Pen(Color.Black, 0.5)
     Dim Right As Single
@@ -1126,13 +1126,13 @@ Module ModQuesPrint
         End Select
         Dim Image1 As Bitmap = My.Resources.ResourceManager.GetObject(LogoGetFile("", ModInfo.Orgcodex, Division, True, True, "Questions", False)).Clone
         Dim rec As New Rectangle(e.MarginBounds.Left, e.MarginBounds.Top, 0, 0)
-        Dim recsize As Size = ImageDraw(e.Graphics, Image1, EnumAlign.Left, 1, 35, 0, True, SettingsColors(0, 19).Color, rec)
+        Dim recsize As Size = ImageDraw(e.Graphics, Image1, EnumAlign.Left, 1, 35, 0, True, SettingsColors(0, EnumSettingsColors.GrayQuestionsHeading).Color, rec)
         Image1.Dispose()
         LeftX1 += recsize.Width + 10
         Select Case ModInfo.Orgcodex
           Case EnumOrgcodex.BQF, EnumOrgcodex.CMA
             Dim FSize As Single = 8.5
-            Dim FontBox As Font = New Font(SettingsFonts(0, 5).Font.Name, FSize, FontStyle.Bold)
+            Dim FontBox As Font = New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, FSize, FontStyle.Bold)
             Dim Text1 As String = ModInfo.Orgcodex.ToString & " " & ProgTitle()
             Dim Text2 As String = "materials.example"
             Dim Wid1 As Single = MeasureTextWidth(e.Graphics, Text1, FontBox)
@@ -1145,7 +1145,7 @@ Module ModQuesPrint
             Dim Rec3 As New Rectangle(LeftX1, LeftY1, Wid3, FontBox.Height)
             Dim Rec4 As New Rectangle(LeftX1, LeftY1 + FontBox.Height, Wid3, FontBox.Height)
             e.Graphics.DrawString(Text1, FontBox, Brushes.Black, LeftX1, LeftY1, New StringFormat())
-            e.Graphics.DrawString(Text2, New Font(SettingsFonts(0, 5).Font.Name, FSize, FontStyle.Bold), Brushes.Black, LeftX1, LeftY1 + FontBox.Height, New StringFormat())
+            e.Graphics.DrawString(Text2, New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, FSize, FontStyle.Bold), Brushes.Black, LeftX1, LeftY1 + FontBox.Height, New StringFormat())
             e.Graphics.DrawRectangle(Pens.Black, Rec2)
             LeftX1 += Rec2.Width + 5
         End Select
@@ -1163,22 +1163,22 @@ Module ModQuesPrint
           End If
         End If
     End Select
-    e.Graphics.DrawString(Heading, New Font(SettingsFonts(0, 5).Font.Name, 12, FontStyle.Bold), Brushes.Black, LeftX1, LeftY1, New StringFormat())
+    e.Graphics.DrawString(Heading, New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 12, FontStyle.Bold), Brushes.Black, LeftX1, LeftY1, New StringFormat())
 
     'Copyright author set
     Select Case True
       Case AdminMode And ProgInfo.Id = EnumProgId.QuestionPro And ModInfo.Orgcodex = EnumOrgcodex.PH
         'Do nothing
       Case AdminMode And ProgInfo.Id = EnumProgId.QuestionWriter And FormatSettings.Copyright <> ""
-        e.Graphics.DrawString(FormatSettings.Copyright.Trim, New Font(SettingsFonts(0, 5).Font.Name, 7, FontStyle.Regular), Brushes.Black, LeftX1, LeftY2, New StringFormat())
+        e.Graphics.DrawString(FormatSettings.Copyright.Trim, New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 7, FontStyle.Regular), Brushes.Black, LeftX1, LeftY2, New StringFormat())
       Case Setx > 0 And FormatSettings.SetInfo IsNot Nothing AndAlso FormatSettings.SetInfo(Setx).Author <> ""
         Dim Text6 As String = String.Empty
         ' "by " is added only when the author text has no "©".
         If Not FormatSettings.SetInfo(Setx).Author.Contains("©") Then Text6 = "by "
         Text6 &= FormatSettings.SetInfo(Setx).Author
-        e.Graphics.DrawString(Text6, New Font(SettingsFonts(0, 5).Font.Name, 7, FontStyle.Regular), Brushes.Black, LeftX1, LeftY2, New StringFormat())
+        e.Graphics.DrawString(Text6, New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 7, FontStyle.Regular), Brushes.Black, LeftX1, LeftY2, New StringFormat())
       Case Setx > 0 And FormatSettings.Copyright <> ""
-        e.Graphics.DrawString("by " & FormatSettings.Copyright, New Font(SettingsFonts(0, 5).Font.Name, 7, FontStyle.Regular), Brushes.Black, LeftX1, LeftY2, New StringFormat())
+        e.Graphics.DrawString("by " & FormatSettings.Copyright, New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 7, FontStyle.Regular), Brushes.Black, LeftX1, LeftY2, New StringFormat())
       Case Else
         Dim Text0(1) As String
         ' Markup positions are relative to the print margins, so the margins are subtracted.
@@ -1195,7 +1195,7 @@ Module ModQuesPrint
     'Round/set
     If SetFlag And Setx > 0 Then
       Dim Text5 As String = OrgcodexVerbiage(EnumVerbiage.RoundSetQuiz) & " " & Setx.ToString
-      e.Graphics.DrawString(Text5, New Font(SettingsFonts(0, 5).Font.Name, 13, FontStyle.Bold), Brushes.Black, Right, RightY1, New StringFormat())
+      e.Graphics.DrawString(Text5, New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 13, FontStyle.Bold), Brushes.Black, Right, RightY1, New StringFormat())
     End If
 
     If JeopardyIndi Then
@@ -1205,7 +1205,7 @@ Module ModQuesPrint
       ' never for individual Jeopardy.
       If FormatSettings.OnePage = False Or SetFlag = False Or FormatSettings.Qi.Segs = EnumQuesSegs.Jeopardy Then
         'Page count
-        e.Graphics.DrawString("Page " & PageCount.ToString, New Font(SettingsFonts(0, 5).Font.Name, 13, FontStyle.Bold), Brushes.Black, Right, RightY2, New StringFormat())
+        e.Graphics.DrawString("Page " & PageCount.ToString, New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 13, FontStyle.Bold), Brushes.Black, Right, RightY2, New StringFormat())
       End If
     End If
 
@@ -1221,13 +1221,13 @@ Module ModQuesPrint
     'Available fonts
     '========================
     'Coverage (total)
-    Dim FontCoverage1 As New Font(SettingsFonts(0, 5).Font.Name, 12, FontStyle.Bold)
+    Dim FontCoverage1 As New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 12, FontStyle.Bold)
     Dim HeightCoverage1 As Single = FontCoverage1.GetHeight(e.Graphics)
     'Coverage (details by teamset)
-    Dim FontCoverageX As New Font(SettingsFonts(0, 5).Font.Name, 10, FontStyle.Bold)
+    Dim FontCoverageX As New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 10, FontStyle.Bold)
     Dim HeightCoverageX As Single = FontCoverageX.GetHeight(e.Graphics)
     'Page number
-    Dim FontPage As New Font(SettingsFonts(0, 5).Font.Name, 10, FontStyle.Bold)
+    Dim FontPage As New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 10, FontStyle.Bold)
     Dim HeightPage As Single = FontPage.GetHeight(e.Graphics)
     '========================
     Dim X As Integer = PrintMarginLeft
@@ -1254,7 +1254,7 @@ Module ModQuesPrint
     Y += HeightPage
 
     'Copyright notice
-    Dim FontCopyright As Font = New Font(SettingsFonts(0, 5).Font.Name, 8, FontStyle.Bold)
+    Dim FontCopyright As Font = New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 8, FontStyle.Bold)
     Dim H2 As Single = FontPage.GetHeight(e.Graphics)
     Dim Text0 As String = "├Y" & (Y - PrintMarginTop).ToString & "┤" & ModRtz.RtzFontx(EnumSettingsFonts.Printed, 8, 0, 0, 0) & QuesCopyrightNotice(e.Graphics, 0, WidthX)
     Dim Lines0() As String = RtzParse(e.Graphics, False, Text0, e.MarginBounds.Width, 0, 0, False, False)
@@ -1262,7 +1262,7 @@ Module ModQuesPrint
     Y += H2
 
     Dim LeftY As Integer = Y
-    Dim PosY1 As Integer = New Font(SettingsFonts(0, 5).Font.Name, 15).GetHeight(e.Graphics)
+    Dim PosY1 As Integer = New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 15).GetHeight(e.Graphics)
     Dim Right As Single = e.MarginBounds.Left + e.MarginBounds.Width - 90
     Dim RightY1 As Single = e.MarginBounds.Top + 2
     Dim RightY2 As Single = RightY1 + PosY1
@@ -1272,9 +1272,9 @@ Module ModQuesPrint
 
     'Round/set
     Dim Text5 As String = OrgcodexVerbiage(EnumVerbiage.RoundSetQuiz) & " " & Setx.ToString
-    e.Graphics.DrawString(Text5, New Font(SettingsFonts(0, 5).Font.Name, 13, FontStyle.Bold), Brushes.Black, Right, RightY1, New StringFormat())
+    e.Graphics.DrawString(Text5, New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 13, FontStyle.Bold), Brushes.Black, Right, RightY1, New StringFormat())
     'Page count
-    e.Graphics.DrawString("Page " & PageCount.ToString, New Font(SettingsFonts(0, 5).Font.Name, 13, FontStyle.Bold), Brushes.Black, Right, RightY2, New StringFormat())
+    e.Graphics.DrawString("Page " & PageCount.ToString, New Font(SettingsFonts(0, EnumSettingsFonts.Printed).Font.Name, 13, FontStyle.Bold), Brushes.Black, Right, RightY2, New StringFormat())
     Dim Pen As Pen = New Pen(Color.Black, 0.5)
     Pen = New System.Drawing.Pen(Color.Black, 3)
     e.Graphics.DrawLine(Pen, e.MarginBounds.Left, LeftY, e.MarginBounds.Left + e.MarginBounds.Width, LeftY)

@@ -183,7 +183,7 @@ Module ModRtz
    Public Sub PrintStart(ByVal PrintOut As Boolean, ByVal PaperSize As ModPrint.EnumPaperSize, ByVal TempFont As Font, ByVal VertGap As Integer, ByVal MarginLeft As Integer, ByVal MarginTop As Integer, ByVal Footer As Boolean)
       PrintEffects = Nothing
       PrintFont = TempFont
-      PrintColor = SettingsColors(0, 0).Color
+      PrintColor = SettingsColors(0, EnumSettingsColors.Used0).Color
       ' -1 means a fifth of the font size; 12 pt gives 2.
       If MarginLeft = -1 Then MarginLeft = CInt(TempFont.Size * 0.2)
       PrintMarginTop = MarginTop
@@ -942,8 +942,8 @@ Module ModRtz
    ''' with a white letter.
    ''' </summary>
    Private Sub PrintFormatBubbles(ByVal G As Graphics, ByVal YStart As Long, ByVal Col As Integer, ByVal Row As Integer, ByVal Nbr As String, ByVal Answers As String)
-      Dim FontBubbleDigit As Font = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, 7)
-      Dim FontBubbleLetters As Font = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, 6, FontStyle.Bold)
+      Dim FontBubbleDigit As Font = New Font(ModSettings.SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, 7)
+      Dim FontBubbleLetters As Font = New Font(ModSettings.SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, 6, FontStyle.Bold)
       YStart += ((Row - 1) * 19)
       Dim XStart As Integer = CType((Col - 1) * 175, Integer) + PrintMarginLeft
       Dim XOffset As Integer = CType(25 - MeasureTextWidth(G, Nbr, FontBubbleDigit), Integer)

@@ -25,10 +25,6 @@ Module ModSettings
 
   'Enums
   Public Enum EnumSettingsGlobal
-    ''' <summary>
-    ''' Division must stay the first member: SettingsGlobalSetMy reads it as SettingsGlobal(0, 0),
-    ''' so reordering this enum would build the personal file names from another setting.
-    ''' </summary>
     Division
     BypassKeywordHilitingFlag
     PeoplePlacesFlag
@@ -308,9 +304,9 @@ Module ModSettings
   ''' </summary>
   Public Sub SettingsGlobalSetMy()
     'My verse and my stuff files
-    MyVersesFile = PathAppDataSettings & "\" & "MyVerses" & (" " & FileDriver(SettingsGlobal(0, 0).Str, False)).TrimEnd & ExtWithDot(EnumExt.txt)
+    MyVersesFile = PathAppDataSettings & "\" & "MyVerses" & (" " & FileDriver(SettingsGlobal(0, EnumSettingsGlobal.Division).Str, False)).TrimEnd & ExtWithDot(EnumExt.txt)
     ' Same naming rule as the verses file, so both personal files follow the same division.
-    MyStuffFile = PathAppDataSettings & "\" & "MyStuff" & (" " & FileDriver(SettingsGlobal(0, 0).Str, False)).TrimEnd & ExtWithDot(EnumExt.datadb)
+    MyStuffFile = PathAppDataSettings & "\" & "MyStuff" & (" " & FileDriver(SettingsGlobal(0, EnumSettingsGlobal.Division).Str, False)).TrimEnd & ExtWithDot(EnumExt.datadb)
   End Sub
 
   ''' <summary>

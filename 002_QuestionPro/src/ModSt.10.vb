@@ -101,7 +101,7 @@ Partial Module ModSt
                 Case EnumHtagCode.Keyword
                     ttp.SetToolTip(Cnt, Text)
                     ForeColor = Color.White
-                    BackColor = SettingsColors(0, 2).Color
+                    BackColor = SettingsColors(0, EnumSettingsColors.Used2).Color
             End Select
 
             ttp.Active = True

@@ -345,7 +345,7 @@ Partial Module ModSt
         ' body and "}", so each insertion is a complete document with the same font, color and tab
         ' tables.
         Dim Codes As String = "{\rtf1\ansi\ansicpg1252\deff0\deflang1033" & RtfFontTable(False) & RtfColorTable()
-        Codes &= RtfTabTable(0, SettingsFonts(0, 2).Font.Size)
+        Codes &= RtfTabTable(0, SettingsFonts(0, EnumSettingsFonts.Scripture).Font.Size)
         Rtx.Rtf = Codes
 
         StudyTextRtxEx = Nothing
@@ -393,7 +393,7 @@ Partial Module ModSt
             Refxs = SectionxRefxs(TargetSectionx)
         End If
 
-        Dim Font As Font = SettingsFonts(0, 2).Font
+        Dim Font As Font = SettingsFonts(0, EnumSettingsFonts.Scripture).Font
         ' A chapter heading is twice the text size and a section heading 1.2 times it. For 12 pt
         ' text these are 24 and 14.4.
         Dim Fontxmed As Object = Font.Size * 2
@@ -402,7 +402,7 @@ Partial Module ModSt
         Rtx.ReadOnly = False
 
         Rtx.SelectionFont = FontSet(Font.Name, Font.Size, False, False, False)
-        Rtx.SelectionColor = SettingsColors(0, 0).Color
+        Rtx.SelectionColor = SettingsColors(0, EnumSettingsColors.Used0).Color
 
         Dim ChapterxOld As Integer = -1
 
@@ -427,7 +427,7 @@ Partial Module ModSt
                     End If
 
                     .SelectionFont = FontSet(Font.Name, Fontxmed, True, False, False)
-                    .SelectionColor = SettingsColors(0, 9).Color
+                    .SelectionColor = SettingsColors(0, EnumSettingsColors.TextHeadings).Color
                     .SelectionAlignment = HorizontalAlignment.Center
                     .SelectedText = ChapterxFormat(TextData.Verses(Refx).ChapterKey, 0, EnumRefStyle.Full)
 
@@ -465,7 +465,7 @@ Partial Module ModSt
                             End If
 
                             .SelectionFont = FontSet(Font.Name, Fontxmini, True, True, False)
-                            .SelectionColor = SettingsColors(0, 9).Color
+                            .SelectionColor = SettingsColors(0, EnumSettingsColors.TextHeadings).Color
                             .SelectionIndent = 0
                             .SelectionHangingIndent = 0
                             .SelectionAlignment = HorizontalAlignment.Left
@@ -536,7 +536,7 @@ Partial Module ModSt
                 If FirstParagraphFlag Then
 
                     Rtx.SelectionStart = Rtx.Text.Length
-                    Dim Bitmap As Bitmap = MemoryDotDrawImage(Nothing, Nothing, 20, 0, TextData.Verses(Refx)._Memory, TextData.Verses(Refx).Nbr, SettingsColors(0, 10).Color)
+                    Dim Bitmap As Bitmap = MemoryDotDrawImage(Nothing, Nothing, 20, 0, TextData.Verses(Refx)._Memory, TextData.Verses(Refx).Nbr, SettingsColors(0, EnumSettingsColors.TextVerse).Color)
                     Dim EmbedCodes As String = ModBitmapConverter.GetEmbedImageString(Bitmap)
                     Rtx.SelectedRtf = Codes & EmbedCodes & "}"
                     FirstParagraphFlag = False

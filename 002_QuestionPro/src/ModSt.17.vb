@@ -87,7 +87,7 @@ Partial Module ModSt
                 Next
                 .Tag = Divix.ToString
                 ' The row whose tag matches the stored driver is checked and scrolled into view.
-                .Checked = Divix.ToString = SettingsGlobal(0, 0).Str
+                .Checked = Divix.ToString = SettingsGlobal(0, EnumSettingsGlobal.Division).Str
                 If .Checked Then
                     .EnsureVisible()
                     .Focused = True
@@ -117,14 +117,14 @@ Partial Module ModSt
     '--- Get the driver. A driver is something like "UPCSR_Experienced". If you specify UseMajorDriver, 
     '    then the major division (e.g., Experienced) is returned. 
     Function DriverGet(UseMajorDriver As Boolean) As String
-        Dim Driver As String = SettingsGlobal(0, 0).Str
+        Dim Driver As String = SettingsGlobal(0, EnumSettingsGlobal.Division).Str
         With ModInfo
             Select Case .Orgcodex
                 Case EnumOrgcodex.UPCSR, EnumOrgcodex.UPCJR
                     If UseMajorDriver Then
                         ' The major driver maps Intermediate to Experienced and Beginner to
                         ' Junior. Any other setting is returned unchanged.
-                        Select Case DivisionFromString(SettingsGlobal(0, 0).Str)
+                        Select Case DivisionFromString(SettingsGlobal(0, EnumSettingsGlobal.Division).Str)
                             Case EnumDivision.UPCSR_Intermediate
                                 Driver = EnumDivision.UPCSR_Experienced.ToString
                             Case EnumDivision.UPCJR_Beginner
@@ -147,7 +147,7 @@ Partial Module ModSt
         Select Case ModInfo.Orgcodex
             ' For other organizations the driver is not stored, and the call has no effect.
             Case EnumOrgcodex.CMA, EnumOrgcodex.UPCSR, EnumOrgcodex.UPCJR
-                SettingsGlobal(0, 0).Str = Arg
+                SettingsGlobal(0, EnumSettingsGlobal.Division).Str = Arg
         End Select
     End Sub
 
@@ -189,12 +189,12 @@ Partial Module ModSt
                                 Sub1 = DivisionDescrip(EnumDivision.UPCSR_Experienced, False, False) + "/" + DivisionDescrip(EnumDivision.UPCSR_Intermediate, False, False)
                         End Select
                     Case Else
-                        Imagex = "Division" + SettingsGlobal(0, 0).Str
-                        Dim EnumDiv As EnumDivision = DivisionFromString(SettingsGlobal(0, 0).Str)
+                        Imagex = "Division" + SettingsGlobal(0, EnumSettingsGlobal.Division).Str
+                        Dim EnumDiv As EnumDivision = DivisionFromString(SettingsGlobal(0, EnumSettingsGlobal.Division).Str)
                         Sub1 = DivisionDescrip(EnumDiv, False, False)
                 End Select
             Case EnumOrgcodex.CMA
-                Imagex = "Division" + SettingsGlobal(0, 0).Str
+                Imagex = "Division" + SettingsGlobal(0, EnumSettingsGlobal.Division).Str
                 Sub1 = "Choose:"
         End Select
         Dim Sub2 As String = String.Empty

@@ -120,7 +120,7 @@ Partial Module ModSt
                     FilterIconKey = ColNameMemory & TempOrgcodex.ToString & "All"
                 Else
                     If ProgInfo.Id = EnumProgId.QuestionWriter Then
-                        Division = DivisionFromString(ModSettings.SettingsGlobal(0, 0).Str) + 1
+                        Division = DivisionFromString(ModSettings.SettingsGlobal(0, EnumSettingsGlobal.Division).Str) + 1
                         FilterIconKey = "DivisionWhite" & Division.ToString
                     Else
                         FilterIconKey = "BlankWhite"
@@ -645,7 +645,7 @@ Partial Module ModSt
 
         For Each MemoryType As EnumRangeFilter In {EnumRangeFilter.None, EnumRangeFilter.Memory, EnumRangeFilter.Club300}
             For Nbr = 1 To 80
-                Dim MyImage As Bitmap = MemoryDotDrawImage(Nothing, Nothing, 20, 10, MemoryType, Nbr, SettingsColors(0, 10).Color)
+                Dim MyImage As Bitmap = MemoryDotDrawImage(Nothing, Nothing, 20, 10, MemoryType, Nbr, SettingsColors(0, EnumSettingsColors.TextVerse).Color)
                 ' Concatenating the enum inserts its numeric value, not its name, into the key.
                 ImageListMemoryDots.Images.Add(ColNameMemory & MemoryType & "Nbr" & Nbr.ToString, MyImage)
             Next Nbr

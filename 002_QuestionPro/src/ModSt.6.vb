@@ -754,7 +754,7 @@ Partial Module ModSt
          Dim Image As Bitmap = Nothing
          Dim Grafx As Graphics = GraphicsInit(Pic.Width, Pic.Height, Color.White, Image)
 
-         ModRtz.PrintStart(False, EnumPaperSize.Letter, New Font(SettingsFonts(0, 1).Font.Name, 12), 1, -1, 0, False)
+         ModRtz.PrintStart(False, EnumPaperSize.Letter, New Font(SettingsFonts(0, EnumSettingsFonts.Text).Font.Name, 12), 1, -1, 0, False)
          Dim Cells As Integer = 35 'I can't figure out why textx=5000+cells is needed to be aligned with verse.
          If Not Bible = "" Then
             Dim ImageBible As Image = ImageListGetImage(FrmBitmaps.Iml32x16, "Bible" & Bible)

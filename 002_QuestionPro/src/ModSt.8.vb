@@ -357,7 +357,7 @@ zzSkip1:
                     For Each Entry1 As StructEntry In Entries
                         ' Each other occurrence is shown as its reference followed by up to 250
                         ' characters of context.
-                        Dim Context1 As String = ContextOfWord(Entry1.Locations(0), 250, True, True, Nothing, SettingsFonts(0, 3).Font.Name, 10)
+                        Dim Context1 As String = ContextOfWord(Entry1.Locations(0), 250, True, True, Nothing, SettingsFonts(0, EnumSettingsFonts.Search).Font.Name, 10)
                         ' RTF gets one Htag per occurrence, all covering the same word. Other
                         ' schemes join the occurrences into one line-separated string.
                         If HiliteMode.Scheme = EnumMarkupScheme.Rtf Then

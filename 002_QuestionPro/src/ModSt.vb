@@ -180,13 +180,13 @@ Partial Module ModSt
         ForceBreakdownMode = ForceBreakdownModeGet()
         ' CMA gets its default division when none is stored, so DivisionFromString below has a
         ' value to parse.
-        If SettingsGlobal(0, 0).Str = "" Then
+        If SettingsGlobal(0, EnumSettingsGlobal.Division).Str = "" Then
             Select Case ModInfo.Orgcodex
                 Case EnumOrgcodex.CMA
-                    SettingsGlobal(0, 0).Str = OrgcodexDefaultDivision.ToString
+                    SettingsGlobal(0, EnumSettingsGlobal.Division).Str = OrgcodexDefaultDivision.ToString
             End Select
         End If
-        Dim Division As EnumDivision = DivisionFromString(SettingsGlobal(0, 0).Str)
+        Dim Division As EnumDivision = DivisionFromString(SettingsGlobal(0, EnumSettingsGlobal.Division).Str)
         ' Reset on every call so that an earlier org or division cannot leave it set.
         ReclassifyKeywordsFlag = False
         Select Case ModInfo.Orgcodex
@@ -259,7 +259,7 @@ Partial Module ModSt
         End Select
 
         ' The division is read again here, after the database and range files have been loaded.
-        Dim Division2 As EnumDivision = DivisionFromString(SettingsGlobal(0, 0).Str)
+        Dim Division2 As EnumDivision = DivisionFromString(SettingsGlobal(0, EnumSettingsGlobal.Division).Str)
 
         ' All three limits start equal, and the org cases below raise individual ones.
         KeywordOccursHiliteLimit = TextStartKeywordOccursHiliteLimit(Division2)
@@ -519,7 +519,7 @@ Partial Module ModSt
         Select Case ModInfo.Orgcodex
             ' UPC titles show the division description in place of a Bible name.
             Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR
-                Dim DivIx As Integer = DivisionFromString(SettingsGlobal(0, 0).Str)
+                Dim DivIx As Integer = DivisionFromString(SettingsGlobal(0, EnumSettingsGlobal.Division).Str)
                 Bible = DivisionDescrip(DivIx, False, False).Trim
             Case Else
                 ' The enum is tested as a Boolean, so a zero-valued Biblex leaves the title
@@ -539,11 +539,11 @@ Partial Module ModSt
         Dim ReturnValue As String = Driver
         Select Case ModInfo.Orgcodex
             Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR
-                If Driver = "" Then ReturnValue = DivisionFromString(SettingsGlobal(0, 0).Str).ToString
+                If Driver = "" Then ReturnValue = DivisionFromString(SettingsGlobal(0, EnumSettingsGlobal.Division).Str).ToString
                 ' The major driver maps Intermediate to Experienced and Beginner to Junior, and it
                 ' overrides any Driver that was passed in.
                 If UseMajorDriver Then
-                    Select Case DivisionFromString(SettingsGlobal(0, 0).Str)
+                    Select Case DivisionFromString(SettingsGlobal(0, EnumSettingsGlobal.Division).Str)
                         Case EnumDivision.UPCSR_Intermediate
                             ReturnValue = EnumDivision.UPCSR_Experienced.ToString
                         Case EnumDivision.UPCJR_Beginner

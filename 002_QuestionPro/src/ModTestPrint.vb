@@ -34,7 +34,7 @@ Module ModTestPrint
         TestPrintSections = InSections
         TestPrintFlags = InFlags
 
-        PrintStart(True, EnumPaperSize.Letter, New Font(SettingsFonts(0, 0).Font.Name, SettingsFonts(0, 0).Font.Size), 1, 0, 0, False)
+        PrintStart(True, EnumPaperSize.Letter, New Font(SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, SettingsFonts(0, EnumSettingsFonts.Standard).Font.Size), 1, 0, 0, False)
 
         PdocLocal = New PrintDocument
         AddHandler PdocLocal.BeginPrint, AddressOf BeginPrint
@@ -444,7 +444,7 @@ Module ModTestPrint
         Dim PrintQuesCol As Integer   'Column number after which the second column is started (if on)
 
         'Set font
-        PrintFont = New Font(SettingsFonts(0, 0).Font.Name, 10)
+        PrintFont = New Font(SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, 10)
 
         'Calculate column widths for multi-column layout
         If TestTi.Secs(TestPrintSections(PrintSectionsx)).Columns Then
@@ -644,7 +644,7 @@ Module ModTestPrint
     Private Function TestPrintSectionMultipleChoice(ByVal e As PrintPageEventArgs, ByVal Tq() As StructTestTq, ByVal Ta() As StructTestTa, ByVal Continued As Boolean) As Boolean
         'Local routine
         Dim HvcText As String = RtzFontx(EnumSettingsFonts.Standard, 10, 0, 0, 0)
-        Dim HvcFont As New Font(SettingsFonts(0, 0).Font.Name, 8)
+        Dim HvcFont As New Font(SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, 8)
         Dim LineQues, LineAns, Margin As Single
         Dim QuesWidth As Integer
         Dim HeadlinePrinted As Boolean, EstimatedHeight As Single
@@ -683,7 +683,7 @@ Test_width:
                     ' Shrinks the answer font until the text measures under 120. Text that still
                     ' does not fit at size 1 reaches size 0, where the Font constructor throws.
                     Dim HvcWidth As Integer
-                    Using MeasureFont As New Font(SettingsFonts(0, 0).Font.Name, HvcFontsize)
+                    Using MeasureFont As New Font(SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, HvcFontsize)
                         HvcWidth = MeasureWidth(Ta(HvcAy).Text.Trim, MeasureFont)
                     End Using
                     If HvcWidth >= 120 Then
@@ -734,7 +734,7 @@ Test_width:
     ''' </summary>
     Private Function TestPrintSectionOneQuestion(ByVal e As PrintPageEventArgs, ByVal Tq() As StructTestTq, ByVal Ta() As StructTestTa, ByVal Continued As Boolean) As Boolean
         'Local routine
-        Dim HvcFont As New Font(SettingsFonts(0, 0).Font.Name, 8)
+        Dim HvcFont As New Font(SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, 8)
         Dim LineQues, LineAns, Margin As Single
         Dim QuesWidth As Integer
         Dim HeadlinePrinted As Boolean
@@ -784,7 +784,7 @@ Test_width:
                 Dim HvcFontsize As Integer = 8
 Test_width:
                 Dim HvcWidth As Integer
-                Using MeasureFont As New Font(SettingsFonts(0, 0).Font.Name, HvcFontsize)
+                Using MeasureFont As New Font(SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, HvcFontsize)
                     HvcWidth = MeasureWidth(Ta(HvcAy).Text.Trim, MeasureFont)
                 End Using
                 If HvcWidth >= 120 Then

@@ -628,9 +628,9 @@ Friend Class TextViewer
                 Case EnumTextViewerMode.Listid
                     HiliteMode.Style = ModRtz.EnumHiliteStyle.KeywordsColors
                 Case Else
-                    HiliteMode.Style = CType(ModSettings.SettingsGlobal(0, 4).Int, ModRtz.EnumHiliteStyle)
+                    HiliteMode.Style = CType(ModSettings.SettingsGlobal(0, EnumSettingsGlobal.HiliteStyle).Int, ModRtz.EnumHiliteStyle)
             End Select
-            HiliteMode.PeoplePlacesFlag = ModSettings.SettingsGlobal(0, 2).Bool
+            HiliteMode.PeoplePlacesFlag = ModSettings.SettingsGlobal(0, EnumSettingsGlobal.PeoplePlacesFlag).Bool
         End If
         HiliteMode.Refxs = ModSt.RefxsInit(Refx, 0)
 
@@ -650,7 +650,7 @@ Friend Class TextViewer
         Dim Fontsize As Single
         ' Zero means no size was given, so the global font setting is used.
         If Me.HoldFontsize = 0 Then
-            Fontsize = ModSettings.SettingsFonts(0, 1).Font.Size
+            Fontsize = ModSettings.SettingsFonts(0, EnumSettingsFonts.Text).Font.Size
         Else
             Fontsize = Me.HoldFontsize
         End If

@@ -312,7 +312,7 @@ Partial Module ModQues
             Tabs(1) = 20
             Tabs(2) = CInt(Tabs(1) + ModCommon.MeasureTextWidth(g, "--", FontTemp) + 5)
          Case ModCommon.EnumOrgcodex.AG
-            Tabs(1) = SettingsQues(0, 18).Int
+            Tabs(1) = SettingsQues(0, EnumSettingsQues.FormatIndent).Int
             Tabs(2) = CInt(Tabs(1) + ModCommon.MeasureTextWidth(g, "[Xxx 99:99]", FontTemp) + 5)
          Case ModCommon.EnumOrgcodex.JBQ
             FontNumbers = New Font(FontTemp.Name, 10.0F)

@@ -83,11 +83,11 @@ Partial Module ModSt
                     Case EnumHiliteStyle.Color2 : HiliteStyleOnx = "├cf2┤"
                     Case EnumHiliteStyle.KeywordsColors, EnumHiliteStyle.ConcordanceDot
                         ' The keyword color is emitted only while this global setting is off.
-                        If SettingsGlobal(0, 1).Bool = False Then
+                        If SettingsGlobal(0, EnumSettingsGlobal.BypassKeywordHilitingFlag).Bool = False Then
                             HiliteStyleOnx = "├cf" & RtzKeywordColorx(KeywordOccursx, True) & "┤"
                         End If
                     Case EnumHiliteStyle.KeywordsSquareInverse, EnumHiliteStyle.KeywordsRoundInverse
-                        If SettingsGlobal(0, 1).Bool = False Then
+                        If SettingsGlobal(0, EnumSettingsGlobal.BypassKeywordHilitingFlag).Bool = False Then
                             HiliteStyleOnx = "├cf" & 12 & "├Highlight" & KeywordOccursx.ToString & "┤"
                         End If
                     ' Listed so that it gives no markup instead of reaching the underline default.
@@ -102,8 +102,8 @@ Partial Module ModSt
                 End Select
             Case EnumMarkupScheme.Html
                 Select Case HiliteStyle
-                    Case EnumHiliteStyle.Color1 : HiliteStyleOnx = HtmlTag("font", New String() {"color", ColorToHexString(SettingsColors(0, 1).Color)})
-                    Case EnumHiliteStyle.Color2 : HiliteStyleOnx = HtmlTag("font", New String() {"color", ColorToHexString(SettingsColors(0, 2).Color)})
+                    Case EnumHiliteStyle.Color1 : HiliteStyleOnx = HtmlTag("font", New String() {"color", ColorToHexString(SettingsColors(0, EnumSettingsColors.Used1).Color)})
+                    Case EnumHiliteStyle.Color2 : HiliteStyleOnx = HtmlTag("font", New String() {"color", ColorToHexString(SettingsColors(0, EnumSettingsColors.Used2).Color)})
                     Case EnumHiliteStyle.KeywordsColors : HiliteStyleOnx = HtmlTag("font", New String() {"color", ColorToHexString(SettingsColors(0, KeywordOccursx_c).Color)})
                     Case EnumHiliteStyle.KeywordsRaw : HiliteStyleOnx = "<x" & KeywordOccursx.ToString & ">"
                     Case EnumHiliteStyle.KeywordsSquareInverse
@@ -151,7 +151,7 @@ Partial Module ModSt
             Case EnumRefStyle.None
             Case EnumRefStyle.VerseNbrImage
                 HiliteRefx &= "├ZTab" & TabXProp.ToString & "┤"
-                Dim ImageBitmap As Bitmap = MemoryDotDrawImage(Nothing, Nothing, 20, 0, TextData.Verses(Refx)._Memory, TextData.Verses(Refx).Nbr, SettingsColors(0, 10).Color)
+                Dim ImageBitmap As Bitmap = MemoryDotDrawImage(Nothing, Nothing, 20, 0, TextData.Verses(Refx)._Memory, TextData.Verses(Refx).Nbr, SettingsColors(0, EnumSettingsColors.TextVerse).Color)
                 Dim RtzImageString As String = GetEmbedImageString(ImageBitmap)
                 HiliteRefx &= RtzImageString
                 HiliteRefx &= "├ZTab" & TabXPropMiledexS.ToString & "┤"
@@ -497,7 +497,7 @@ Partial Module ModSt
                     'narrow field
 
                     Dim Offsetx As Integer
-                    Dim TextRefText As String = ContextOfWord(Entry.Locations(0), WidthMax, True, False, Offsetx, SettingsFonts(0, 3).Font.Name, Fontsize)
+                    Dim TextRefText As String = ContextOfWord(Entry.Locations(0), WidthMax, True, False, Offsetx, SettingsFonts(0, EnumSettingsFonts.Search).Font.Name, Fontsize)
                     HiliteMode.Offset = Offsetx
                     For ixx = 0 To Entry.Hilite.GetUpperBound(0)
                         ' Entry.Hilite is an array shared with the caller's entry, so these

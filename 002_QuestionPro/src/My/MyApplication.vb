@@ -22,7 +22,7 @@ Partial Class MyApplication
         SettingsLocalInit()
         SettingsRead(0, SettingsLocalFile, SettingsLocal)
         SettingsStart()
-        SettingsGlobal(0, 0).Str = DriverGet(True)
+        SettingsGlobal(0, EnumSettingsGlobal.Division).Str = DriverGet(True)
         SplashShow()
         UserCheck(My.Forms.FrmUser, False)
         TextStart()

@@ -139,7 +139,7 @@ Public Class FrmMain
         Call UpdateEnabled()
 
         'Check for updates
-        Call FtpVersionCheck(SettingsLocal(0, 0).Bool)
+        Call FtpVersionCheck(SettingsLocal(0, EnumSettingsLocal.VersionCheckFlag).Bool)
 
         'Update announcements
         Announcements1.UpdateAnnouncements("", "", "")
@@ -155,7 +155,7 @@ Public Class FrmMain
 
     Private Sub ButtonItemFileImport_Click(sender As System.Object, e As System.EventArgs) Handles ButtonItemFileImport.Click
         With FrmQuesImport
-            .PublicFileIn = SettingsLocal(0, 23).Str
+            .PublicFileIn = SettingsLocal(0, EnumSettingsLocal.PathFileIn).Str
             .PublicPathStartIn = PathDocs
             .PublicPathOut = PathDocs
             .ShowDialog()
@@ -461,7 +461,7 @@ Public Class FrmMain
     Private Sub ButtonItemQuesSearch_Click(sender As System.Object, e As System.EventArgs) Handles ButtonItemQuesSearch.Click
         If NoFileSelected() Then Exit Sub
         'get default search string
-        Dim SearchDefault As String = SettingsLocal(0, 22).Str
+        Dim SearchDefault As String = SettingsLocal(0, EnumSettingsLocal.FindText).Str
 
         With FrmQuesSearch
             .PublicSearchText = SearchDefault
@@ -473,7 +473,7 @@ Public Class FrmMain
             .ShowDialog()
 
             ' The search text is saved back after the dialog however it was closed.
-            SettingsLocal(0, 22).Str = .PublicSearchText
+            SettingsLocal(0, EnumSettingsLocal.FindText).Str = .PublicSearchText
             SettingsSave(0, SettingsLocalFile, SettingsLocal)
 
             .Dispose()
