@@ -200,7 +200,7 @@ Partial Public Module ModCommon
         Return Ret
     End Function
     ''' <summary>
-    ''' The corner diameter reuses IndexColWidthImage32, so each corner is a 40 px arc (radius 20),
+    ''' Each corner is a 40 px arc (radius 20),
     ''' traced clockwise from the top-left. The region is built from the current size and is not
     ''' updated if the form is resized later.
     ''' </summary>
@@ -208,15 +208,16 @@ Partial Public Module ModCommon
         Frm.FormBorderStyle = FormBorderStyle.None
         ' Here you create your rounded corners 
         Dim myGraphicsPath As New GraphicsPath()
+        Const Diameter As Integer = 40
         With myGraphicsPath
             .StartFigure()
-            .AddArc(New Rectangle(0, 0, IndexColWidthImage32, IndexColWidthImage32), 180, 90)
-            .AddLine(IndexColWidthImage32, 0, Frm.Width - IndexColWidthImage32, 0)
-            .AddArc(New Rectangle(Frm.Width - IndexColWidthImage32, 0, IndexColWidthImage32, IndexColWidthImage32), -90, 90)
-            .AddLine(Frm.Width, IndexColWidthImage32, Frm.Width, Frm.Height - IndexColWidthImage32)
-            .AddArc(New Rectangle(Frm.Width - IndexColWidthImage32, Frm.Height - IndexColWidthImage32, IndexColWidthImage32, IndexColWidthImage32), 0, 90)
-            .AddLine(Frm.Width - IndexColWidthImage32, Frm.Height, IndexColWidthImage32, Frm.Height)
-            .AddArc(New Rectangle(0, Frm.Height - IndexColWidthImage32, IndexColWidthImage32, IndexColWidthImage32), 90, 90)
+            .AddArc(New Rectangle(0, 0, Diameter, Diameter), 180, 90)
+            .AddLine(Diameter, 0, Frm.Width - Diameter, 0)
+            .AddArc(New Rectangle(Frm.Width - Diameter, 0, Diameter, Diameter), -90, 90)
+            .AddLine(Frm.Width, Diameter, Frm.Width, Frm.Height - Diameter)
+            .AddArc(New Rectangle(Frm.Width - Diameter, Frm.Height - Diameter, Diameter, Diameter), 0, 90)
+            .AddLine(Frm.Width - Diameter, Frm.Height, Diameter, Frm.Height)
+            .AddArc(New Rectangle(0, Frm.Height - Diameter, Diameter, Diameter), 90, 90)
             .CloseFigure()
         End With
         Frm.Region = New Region(myGraphicsPath)
@@ -426,7 +427,7 @@ Partial Public Module ModCommon
         If Lsv.Items.Count > 0 Then
             ' A nonzero HeaderStyle means a header is shown, counted as 20 px with 18 px per row.
             ' Example: 5 items with a header gives 110. An empty list keeps its height.
-            If Lsv.HeaderStyle Then LsvHeight = IndexColWidthCheckbox
+            If Lsv.HeaderStyle Then LsvHeight = 20
             LsvHeight += (Lsv.Items.Count * 18)
             Lsv.Height = LsvHeight
         End If

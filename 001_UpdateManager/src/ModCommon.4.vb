@@ -577,11 +577,11 @@ TryAgain:
 
         'VARIABLES
         Dim gp As New System.Drawing.Drawing2D.GraphicsPath
-        Dim diameter As Integer = ModCommon.IndexColWidthTextNum5
+        Dim diameter As Integer = 50
         Dim cornerDiameter As Integer = diameter
-        ' Rounds down to a multiple of IndexColWidthImageMid, e.g. 55 becomes 50; the current 50
+        ' Rounds down to a multiple of 10, e.g. 55 becomes 50; the current 50
         ' stays as it is.
-        If cornerDiameter Mod ModCommon.IndexColWidthImageMid <> 0 Then cornerDiameter = cornerDiameter - cornerDiameter Mod ModCommon.IndexColWidthImageMid
+        If cornerDiameter Mod 10 <> 0 Then cornerDiameter = cornerDiameter - cornerDiameter Mod 10
         Dim Recleft As New Rectangle(0, Obj.Height - cornerDiameter, cornerDiameter, cornerDiameter)
         Dim RecRight As New Rectangle(Obj.Width - cornerDiameter + 1, Obj.Height - cornerDiameter, cornerDiameter, cornerDiameter)
 
@@ -628,12 +628,12 @@ TryAgain:
     End Sub
 
     ''' <summary>
-    ''' Every corner uses a 20 pixel box, twice IndexColWidthImageMid, whatever the size of Rect.
+    ''' Every corner uses a 20 pixel box, twice the diameter, whatever the size of Rect.
     ''' </summary>
     Private Sub DrawRoundedRectangleCorners(Rect As Rectangle, ByRef Path As Drawing2D.GraphicsPath)
 
         'VARIABLES
-        Dim diameter As Integer = ModCommon.IndexColWidthImageMid
+        Dim diameter As Integer = 10
 
         'rounded right corners
         Path.AddArc(Rect.Left, Rect.Top, diameter * 2, diameter * 2, 180, 90)
@@ -721,7 +721,7 @@ TryAgain:
 
     Public Sub RectangleRoundedDraw(g As Graphics, Font As Font, Text As String, Rect As Rectangle, Arcsize As Integer, BackColor As Color, Forecolor As Color, BorderColor As Color, Border As Boolean)
         ' Nothing for an Integer is 0, so an arc size of 0 becomes 10.
-        If Arcsize = Nothing Then Arcsize = ModCommon.IndexColWidthImageMid
+        If Arcsize = Nothing Then Arcsize = 10
         RectangleRoundedFill(g, Font, Text, Rect, BackColor, Forecolor, Arcsize, Border)
         ' With no border the outline is passed BackColor, so it matches the fill.
         If Border Then BackColor = BorderColor

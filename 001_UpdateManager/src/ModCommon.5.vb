@@ -142,7 +142,7 @@ Partial Public Module ModCommon
             Dim color As Color = OrgcodexColor(orgcode)
 
             ' The bitmap is 30x16 and the badge 28x14 at (1,1), leaving a 1 px margin all round.
-            Dim btm As New Bitmap(IndexColWidthTextNum3, 16)
+            Dim btm As New Bitmap(30, 16)
             Using g As Graphics = Graphics.FromImage(btm)
             g.SmoothingMode = SmoothingMode.HighQuality
             g.TextRenderingHint = TextRenderingHint.ClearTypeGridFit

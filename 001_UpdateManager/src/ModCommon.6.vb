@@ -254,7 +254,7 @@ Partial Public Module ModCommon
                 Host = "mail.vendor.example"
                 AddressFrom = "noreply@vendor.example"
                 Password = "<SMTP_PASSWORD>"
-                Port = IndexColWidthTextNum2
+                Port = 25
             Case ModFtp.EnumFtpConnectTo.AlteViaOrgEmail
                 Host = "smtp.gmail.com"
                 AddressFrom = "software@league.example"
@@ -288,7 +288,7 @@ Partial Public Module ModCommon
                     .Attachments.Add(attch)
                 End If
             End With
-            MailClient = New SmtpClient(Host, IndexColWidthTextNum2)
+            MailClient = New SmtpClient(Host, 25)
             With MailClient
                 .EnableSsl = True
                 .UseDefaultCredentials = False
@@ -315,9 +315,9 @@ Partial Public Module ModCommon
     End Function
 
     Public Function GetUserName() As String
-        Dim TempUserName As String = New String(Chr(32), IndexColWidthTextNum5)
+        Dim TempUserName As String = New String(Chr(32), 50)
         Dim IndexEnd As Integer
-        Dim TempLength As Integer = IndexColWidthTextNum5
+        Dim TempLength As Integer = 50
         IndexEnd = Dll.GetUserName(TempUserName, TempLength)
         ' The name is cut at the first null character in the 50-character buffer. If no null is
         ' present, IndexOf returns -1 and Substring throws.
