@@ -190,9 +190,8 @@ Partial Public Module ModCommon
                 Port = 587   'SSL
         End Select
 
-        ' This is the label used in both result dialogs. It is the column name "Email" unless the
-        ' subject is asked for.
-        Dim EmailMessage As String = ColnameEmail
+        ' This is the label used in both result dialogs: "Email" unless the subject is asked for.
+        Dim EmailMessage As String = "Email"
         If UseSubjectForMessage Then EmailMessage = Subject
 
         UpdateCursor(True, Cursors.WaitCursor)
@@ -262,7 +261,7 @@ Partial Public Module ModCommon
                 Port = 587
         End Select
 
-        Dim EmailMessage As String = ColnameEmail
+        Dim EmailMessage As String = "Email"
         If UseSubjectForMessage Then EmailMessage = Subject
 
         UpdateCursor(True, Cursors.WaitCursor)

@@ -544,9 +544,9 @@ Module ModTestPrint
 
         'Compute how many lines can be printed, abort if not enough
         Dim HeightLineQues As Integer = PrintFont.GetHeight(e.Graphics)
-        ' Reserves room for the answer list and 55 units for the heading, the same amount as
-        ' HeaderHeight. The result is rounded down to whole lines.
-        Dim LinesMax As Integer = Int((e.MarginBounds.Height - PrintY - Lines_Height - 55) / HeightLineQues)
+        ' Reserves room for the answer list and HeaderHeight for the heading. The result is rounded
+        ' down to whole lines.
+        Dim LinesMax As Integer = Int((e.MarginBounds.Height - PrintY - Lines_Height - HeaderHeight) / HeightLineQues)
 
         ' When no line fits, neither the heading nor any lines print and PrintSectionQuesx stays
         ' put. The caller then treats the page as failed and resumes the section on the next page.
@@ -828,7 +828,7 @@ Test_width:
 
         'Local routine
         Dim HeightLine As Integer = PrintFont.GetHeight(e.Graphics)
-        Dim LinesMax As Single = (e.MarginBounds.Height - PrintY - 55) / HeightLine
+        Dim LinesMax As Single = (e.MarginBounds.Height - PrintY - HeaderHeight) / HeightLine
         LinesMax -= 1
         Dim QuesWidth As Integer = MeasureTextWidth(e.Graphics, "9-999. ", PrintFont)
         Dim QuestionCount As Integer
@@ -837,11 +837,11 @@ Test_width:
         Dim FirstSubsec As Integer = PrintSectionQuesx + 1
 
         'Walk subsection by subsection
-        For y As Integer = FirstSubsec To Tq.GetUpperBound(0) / FontsizeQuestion
+        For y As Integer = FirstSubsec To Tq.GetUpperBound(0) / 10
             'How many nonzero, nonblank questions per subsection?
             QuestionCount = 0
-            For x As Integer = 1 To FontsizeQuestion
-                If Tq((y - 1) * FontsizeQuestion + x).Text.Trim <> "" Then QuestionCount += 1
+            For x As Integer = 1 To 10
+                If Tq((y - 1) * 10 + x).Text.Trim <> "" Then QuestionCount += 1
             Next
 
             'Print blank subsections if needed
@@ -864,9 +864,9 @@ Test_width:
                 QuestionTextStack += vbLf
 
                 'Print questions
-                QuestionTextStack += RtzFontx(EnumSettingsFonts.Standard, 10, 0, 0, 0)
-                For x As Integer = 1 To FontsizeQuestion
-                    Dim HvcAy As Integer = (y - 1) * FontsizeQuestion + x
+                QuestionTextStack += RtzFontx(EnumSettingsFonts.Standard, FontsizeQuestion, 0, 0, 0)
+                For x As Integer = 1 To 10
+                    Dim HvcAy As Integer = (y - 1) * 10 + x
                     If Tq(HvcAy).Text.Trim <> "" Then
                         QuestionTextStack += RtzJustify(e.Graphics, HorizontalAlignment.Right, TestPrintNumber(TestTi.QuesMax, PrintQuesCount + PrintSectionQuesx + x) + ". ", 0, QuesWidth, "")
                         QuestionTextStack = QuestionTextStack + "├X" + QuesWidth.ToString + "┤" + Tq(HvcAy).Text.Trim + vbLf

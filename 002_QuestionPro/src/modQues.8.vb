@@ -329,7 +329,7 @@ Partial Module ModQues
             End If
          Case ModCommon.EnumOrgcodex.UPCJR, ModCommon.EnumOrgcodex.UPCSR
             Tabs(1) = CInt(ModCommon.MeasureTextWidth(g, "00. ", FontTemp) + 5)
-            Tabs(2) = Tabs(1) + QuesJeopardyBonusMax
+            Tabs(2) = Tabs(1) + 10
             Tabs(3) = CInt(Tabs(2) + ModCommon.MeasureTextWidth(g, "ANS. ", FontTemp) + FontTemp.Size * 2)
          Case ModCommon.EnumOrgcodex.AACS
             Tabs(1) = 25
