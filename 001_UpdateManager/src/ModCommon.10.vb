@@ -50,10 +50,10 @@ Partial Public Module ModCommon
 #End Region
 
 #Region "Parse"
-    Private Const ParsePunctuation As String = ".,;:!?""()[]{}-" & ChrW(8220) & ChrW(8221) & ChrW(8216) & ChrW(8217) & DashBig & DashMed & CharEllipsis & CharParagraph
+    Private Const ParsePunctuation As String = ".,;:!?""()[]{}-" & ChrW(8220) & ChrW(8221) & CharSingleSmartQuoteLeft & CharSingleSmartQuoteRight & DashBig & DashMed & CharEllipsis & CharParagraph
 
     Private Function ParseDelim(ByVal C As Char, ByVal UseSpaceAsOnlyDelimiter As Boolean) As Boolean
-        Return If(UseSpaceAsOnlyDelimiter, C = " "c, Char.IsWhiteSpace(C) OrElse C = ChrW(8212))
+        Return If(UseSpaceAsOnlyDelimiter, C = " "c, Char.IsWhiteSpace(C) OrElse C = DashBig)
     End Function
 
     ''' <summary>

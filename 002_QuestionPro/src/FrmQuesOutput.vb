@@ -515,7 +515,7 @@ Friend Class FrmQuesOutput
               Dim Msg = String.Empty
               UpdateCursor(True, Cursors.WaitCursor)
               Dim MsgIcon As MessageBoxIcon
-              If FtpUpload(1, Fi, "/app/question-pro_sync", Fi.Name, False, "Question file", "") Then
+              If FtpUpload(ModFtp.EnumFtpConnectTo.BrideRexCom, Fi, "/app/question-pro_sync", Fi.Name, False, "Question file", "") Then
                 Msg = "File posted successfully. You can now access it in this season's module in the Bible Quizer app" & _
                       " using this code:" + vbLf + vbLf + Season
                 MsgIcon = MessageBoxIcon.Information

@@ -142,8 +142,8 @@ Public Module ModListViewEx
                          ByVal e As Object)
 
         ' e is late-bound, so this serves both header and subitem draw events.
-        If ItemText.Contains(ChrW(1422)) AndAlso LsvEx.ImageLists IsNot Nothing Then
-            Dim Ary() As String = ItemText.Split(ChrW(1422))
+        If ItemText.Contains(CharListviewOwnerDraw) AndAlso LsvEx.ImageLists IsNot Nothing Then
+            Dim Ary() As String = ItemText.Split(CharListviewOwnerDraw(0))
             Dim ItemSide As String = Ary(0)
             Dim ItemKey As String = Ary(1)
             Dim Il As ImageList
