@@ -572,7 +572,7 @@ Partial Module ModCommon
   ''' </summary>
   Public Function SeasonSubFromSeasonAndSub(ByVal Arg As String) As String
     Dim ReturnThis As String = String.Empty
-    If Arg.ToString.Length > 4 Then
+    If Arg.Length > 4 Then
       ReturnThis = Arg.Substring(4)
     End If
     Return ReturnThis

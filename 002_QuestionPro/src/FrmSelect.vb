@@ -1265,11 +1265,10 @@ Friend Class FrmSelect
         '
         '   Select output mode
         '
-        Const Checked As Boolean = True
         ' Select Case True picks the first radio button whose Checked is True, testing in the
         ' order Questions, Official, Practice. If none is checked, OutputMode keeps its previous
         ' value.
-        Select Case Checked
+        Select Case True
             Case RadSelectQues.Checked
                 OutputMode = ModQues.EnumQuesOutputMode.Questions
             Case RadSelectSetOfficial.Checked

@@ -1773,10 +1773,7 @@ Module ModQuesRegulationJeopardy
          Next
       Next
 
-      Dim Qdsy As List(Of ModQues.StructQuesQd) = QuesRegulationJeopardyRenumber(Qds)
-      Dim Qds_ As ModQues.StructQuesQd() = Qdsy.ToArray()
-
-      Return Qds_
+      Return QuesRegulationJeopardyRenumber(Qds).ToArray()
    End Function
 
    Public Function QuesRegulationJeopardyRenumber(ByVal Qds As List(Of ModQues.StructQuesQd)) As List(Of ModQues.StructQuesQd)

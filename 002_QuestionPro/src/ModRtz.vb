@@ -854,7 +854,7 @@ Module ModRtz
             If RangeType = EnumRangeFilter.Proportional Then
                Dim FontSizeMod As Single = CSng(PrintFont.Size * 0.95)
                Dim Fontx As New Font(PrintFont.Name, FontSizeMod, FontStyle.Bold)
-               G.DrawString(Nbr, Fontx, New SolidBrush(ColorPrint), CType(x, Single), PrintY + PrintMarginTop + 2)
+               G.DrawString(Nbr, Fontx, New SolidBrush(ColorPrint), x, PrintY + PrintMarginTop + 2)
             Else
                MemoryDotDrawImage(G, New Point(CInt(x), CInt(PrintY + PrintMarginTop + 1)), Symbol, 0, RangeType, Nbr, SettingsColors(0, Forecolor).Color)
             End If
@@ -1189,7 +1189,7 @@ Module ModRtz
                   ' A token containing a tab gets no width.
                   If Words(WordLen).Text.IndexOf(vbTab) = -1 Then
                      'No tab means text
-                     Dim Text As String = CStr(Words(WordLen).Text.Replace(ChrW(160), " "))
+                     Dim Text As String = Words(WordLen).Text.Replace(ChrW(160), " ")
                      Select Case True
                         ' ╚1 takes no width. ╚0 is given the width of a fixed sample at three
                         ' quarters of the font size.
@@ -1316,7 +1316,7 @@ Module ModRtz
                   PointsSum = WordsParsed(Wordsx).Effects.Indent
                   ' Justification is applied to the finished line, after its ├RtzXOffset┤ prefix
                   ' is added. The last line is justified only when FillLastLineFlag is set.
-                  If FillFlag Then Lines(RowLast - 1) = RtzParseFill(Lines, LinesPointsPossible, LinesPointsActual, CInt(RowLast - 1))
+                  If FillFlag Then Lines(RowLast - 1) = RtzParseFill(Lines, LinesPointsPossible, LinesPointsActual, RowLast - 1)
                End If
                Lines(RowLast) &= WordsParsed(Wordsx).Text
                LinesWords(RowLast) += WordsParsed(Wordsx).Words
@@ -1324,7 +1324,7 @@ Module ModRtz
                PointsSum += WordsParsed(Wordsx).Points
             Next Wordsx
             LinesPointsPossible(RowLast) = LineWidth - LineLength
-            If FillLastLineFlag Then Lines(RowLast) = RtzParseFill(Lines, LinesPointsPossible, LinesPointsActual, CInt(RowLast))
+            If FillLastLineFlag Then Lines(RowLast) = RtzParseFill(Lines, LinesPointsPossible, LinesPointsActual, RowLast)
             If LineLength > 0 Then Lines(RowLast) = RtzXOffset & LineLength.ToString & "┤" & Lines(RowLast)
             PrintEffects.Tab = 0
          Next WordPartsRow
@@ -2062,7 +2062,7 @@ Module ModRtz
             Else
                Dim FontsizeAdjusted As Single = ModCommon.FontsizeGetAdjusted(g, SectionFont, Width, Height, CellPadding, Part)
                Dim Fontx As New Font(SectionFont.FontFamily, FontsizeAdjusted, SectionFont.Style)
-               Dim SizePart As SizeF = g.MeasureString(CStr(Part), Fontx)
+               Dim SizePart As SizeF = g.MeasureString(Part, Fontx)
                Dim Rectc As New RectangleF(Xx, Y, Width, Height)
                '
                g.DrawString(Part, Fontx, New SolidBrush(Foreback), Rectc, Format)

@@ -233,7 +233,7 @@ Partial Module ModSt
             ' lower value. Every other code must stay unique for this reverse lookup to
             ' round-trip.
             If ListidGetCode(E) = Code Then
-                L = CType(E, EnumListid)
+                L = E
                 Exit For
             End If
         Next
@@ -294,7 +294,7 @@ Partial Module ModSt
         ' Matching is by exact, case-sensitive member name. Anything unmatched returns None.
         For Each E As EnumListid In [Enum].GetValues(GetType(EnumListid))
             If Arg = E.ToString Then
-                Listid = CType(E, EnumListid)
+                Listid = E
                 Exit For
             End If
         Next

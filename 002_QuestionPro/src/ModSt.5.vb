@@ -740,18 +740,11 @@ Partial Module ModSt
     End Function
 
     Public Function SectionxTitleBBX(Sectionx As Integer, Multiple As Boolean) As String
-        Dim _limiter As String = String.Empty
-        If Not TextData.Sections(Sectionx).Limiter = "" Then _limiter = "of " & TextData.Sections(Sectionx).Limiter
-        Dim _GlomOf As String = _limiter & " "
-        Dim _s = _GlomOf.TrimStart & Quotes(TextData.Sections(Sectionx).Heading)
-
         Return Quotes(TextData.Sections(Sectionx).Heading)
     End Function
 
     Public Function SectionxVerbiageBBX(Sectionx As Integer, Multiple As Boolean) As String
-        Dim _section As String = SectionxTitleBBX(Sectionx, Multiple)
-        Dim _v As String = "Your " & If(Multiple, "answers", "answer") & " will come from the section, " & _section
-        Return _v
+        Return "Your " & If(Multiple, "answers", "answer") & " will come from the section, " & SectionxTitleBBX(Sectionx, Multiple)
     End Function
 
 End Module

@@ -82,12 +82,12 @@ Partial Module ModSt
     ''' These arrays are indexed by the cast value of each enum, so both enums must keep values
     ''' contiguous from 0. Adding a member resizes the arrays at startup without any other change.
     ''' </summary>
-    Public SettingsRangeFiles(CInt(System.Enum.GetNames(GetType(EnumSettingsRangeFileType)).Length) - 1) As String
+    Public SettingsRangeFiles(System.Enum.GetNames(GetType(EnumSettingsRangeFileType)).Length - 1) As String
     ''' <summary>
     ''' First index is the range file type and second is the setting. SettingsRangeInit fills
     ''' defaults here and SettingsRead then overwrites them from the file.
     ''' </summary>
-    Public SettingsRanges(CInt(System.Enum.GetNames(GetType(EnumSettingsRangeFileType)).Length) - 1, CInt(System.Enum.GetNames(GetType(EnumSettingsRange)).Length) - 1) As ModSettingsFile.StructSettings
+    Public SettingsRanges(System.Enum.GetNames(GetType(EnumSettingsRangeFileType)).Length - 1, System.Enum.GetNames(GetType(EnumSettingsRange)).Length - 1) As ModSettingsFile.StructSettings
     Public SettingsRangeXP5breakdownxs As List(Of Integer)
     Public SettingsRangeXP5refxs As List(Of Integer)
     Public SettingsRangeXP5chapterxs As List(Of Integer)
