@@ -1,50 +1,5 @@
 Partial Public Module ModCommon
-#Region "Settings indexes"
-    ''' <summary>Row of the settings tables; they have the one row 0.</summary>
-    Public Enum EnumOrgcode
-        Nas
-    End Enum
-    ''' <summary>Columns of SettingsFonts, as in ModSettings.EnumSettingsFonts (1 is Text).</summary>
-    Public Enum EnumFont
-        View = 1
-    End Enum
-    Public Enum EnumFonts
-        Html = 1
-    End Enum
-    ''' <summary>Columns of SettingsColors, as in ModSettings.EnumSettingsColors (9 is
-    ''' TextHeadings, 10 is TextVerse).</summary>
-    Public Enum EnumColor
-        User3 = 9
-        View = 10
-    End Enum
-    ''' <summary>The blank value of a verse's _Memory and _MemoryConsec (EnumRangeFilter.None).</summary>
-    Public Enum EnumMemory
-        Blank
-    End Enum
-    Public Enum EnumMemoryConsec
-        Blank
-    End Enum
-    ''' <summary>The Htag codes that mouse actions look for: PopUp the list tags
-    ''' (ModRtz.EnumHtagCode.List), ListTip the verse tags (EnumHtagCode.Verse).</summary>
-    Public Enum HtagState
-        PopUp = 1
-        ListTip = 3
-    End Enum
-
-    Public Structure StructFont
-        Public Font As Font
-        Public Shared Widening Operator CType(ByVal Setting As ModSettingsFile.StructSettings) As StructFont
-            Return New StructFont With {.Font = Setting.Font}
-        End Operator
-    End Structure
-
-    Public Structure StructColor
-        Public Color As Color
-        Public Shared Widening Operator CType(ByVal Setting As ModSettingsFile.StructSettings) As StructColor
-            Return New StructColor With {.Color = Setting.Color}
-        End Operator
-    End Structure
-
+#Region "Data files"
     ''' <summary>Base name of the program-folder data file holding the PutTogether table.</summary>
     Public Const FilePrquestionsProg As String = "Prquestions"
 #End Region

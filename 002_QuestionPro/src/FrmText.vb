@@ -32,7 +32,7 @@ Public Class FrmText
     With TextViewer1
       If PublicDisplayListid Then
         .Mode = TextViewer.EnumTextViewerMode.Listid
-        .Fontsize = SettingsFonts(0, EnumFonts.Html).Font.Size
+        .Fontsize = SettingsFonts(0, EnumSettingsFonts.Text).Font.Size
         If ForceBreakdownMode Then TextViewer1.CboChapter.Width = 200
       Else
         .Mode = TextViewer.EnumTextViewerMode.Slim

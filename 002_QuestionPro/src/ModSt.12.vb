@@ -656,8 +656,8 @@ Partial Module ModSt
         Dim Text As String = "├X" & Hilite.XStart.ToString & "┤"
         ' Memory markup is added only when either memory field is set. The image counts as one
         ' character, so Selstart moves by 1.
-        If TextData.Verses(Refx)._Memory <> EnumMemory.Blank Or
-           TextData.Verses(Refx)._MemoryConsec <> EnumMemoryConsec.Blank Then
+        If TextData.Verses(Refx)._Memory <> EnumRangeFilter.None Or
+           TextData.Verses(Refx)._MemoryConsec <> EnumRangeFilter.None Then
             If Hilite.ColorFlag Then Text &= "├cf" & 0 & "┤"
             Text &= RangeFilterImageRtzFromRefx(ModInfo.Orgcodex, Refx, Hilite.ColorFlag, MemorySize, Hilite.Scheme = EnumMarkupScheme.Rtf)
             Selstart += 1

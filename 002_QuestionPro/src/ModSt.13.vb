@@ -12,8 +12,8 @@ Partial Module ModSt
         Dim PreviousChapterx As Integer
         Dim IncludeHeadingsFlag As Boolean
 
-        Dim SpecFont As StructFont = SettingsFonts(EnumOrgcode.Nas, EnumFont.View)
-        Dim SpecColor As StructColor = SettingsColors(EnumOrgcode.Nas, EnumColor.View)
+        Dim SpecFont As ModSettingsFile.StructSettings = SettingsFonts(0, EnumSettingsFonts.Text)
+        Dim SpecColor As ModSettingsFile.StructSettings = SettingsColors(0, EnumSettingsColors.TextVerse)
 
         Dim Htags() As StructHtag = Nothing
 
@@ -58,7 +58,7 @@ Partial Module ModSt
                             .SelectedText = "" & vbLf
                         End If
                         .SelectionFont = FontSet(DefaultFont.Name, CSng(FontDouble), True, False, False)
-                        .SelectionColor = SettingsColors(EnumOrgcode.Nas, EnumColor.User3).Color
+                        .SelectionColor = SettingsColors(0, EnumSettingsColors.TextHeadings).Color
                         .SelectionAlignment = HorizontalAlignment.Center
                         .SelectedText = ChapterxFormat(TextData.Verses(Refx).ChapterKey, 0, EnumRefStyle.Full)
                         .SelectionFont = FontSet(DefaultFont.Name, DefaultFont.Size, False, False, False)
@@ -108,7 +108,7 @@ Partial Module ModSt
                             End If
                             If IncludeHeadingsFlag Then
                                 .SelectionFont = FontSet(DefaultFont.Name, CSng(FontHalf), True, True, False)
-                                .SelectionColor = SettingsColors(EnumOrgcode.Nas, EnumColor.User3).Color
+                                .SelectionColor = SettingsColors(0, EnumSettingsColors.TextHeadings).Color
                                 .SelectionAlignment = HorizontalAlignment.Left
                                 .SelectedText = vbTab & vbTab & TextData.Sections(TextData.Verses(Refx)._Sectionx).Heading & vbLf
                                 ' A line break in a half-size font leaves a small gap under the

@@ -23,7 +23,7 @@ Friend Class PictureBoxHilite
     End Sub
 
     Private Sub PicText_MouseDown(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles PicText.MouseDown
-        Dim Ilist() As Integer = HtagGraXy(Htags, HtagState.ListTip, e.X, e.Y)
+        Dim Ilist() As Integer = HtagGraXy(Htags, ModRtz.EnumHtagCode.Verse, e.X, e.Y)
         If Not Ilist Is Nothing Then
             Dim Ix As Integer = Htags(Ilist(0)).Location.Refx
             If Ix > 0 Then
@@ -38,7 +38,7 @@ Friend Class PictureBoxHilite
     End Sub
     Private Sub PicText_MouseMove(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles PicText.MouseMove
         If Not Htags Is Nothing Then
-            Dim Ilist() As Integer = HtagGraXy(Htags, HtagState.PopUp, e.X, e.Y)
+            Dim Ilist() As Integer = HtagGraXy(Htags, ModRtz.EnumHtagCode.List, e.X, e.Y)
             If Not Ilist Is Nothing Then
                 Dim StrPop As String = HtagPop(Htags, Ilist)
                 HtagShow(TtpHtag, PicText, EnumHtagCode.List, StrPop)
