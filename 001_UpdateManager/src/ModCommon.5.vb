@@ -56,15 +56,14 @@ Partial Public Module ModCommon
 
         With Path
             .StartFigure()
-            ' x1 holds a Y coordinate and x2 an X coordinate, despite their names.
-            Dim x1 As Integer = Rect.Y - borderWidth
-            Dim x2 As Integer = Rect.X - borderWidth
-            Dim x3 As Integer = Rect.Y + Rect.Height - ArcSize + borderWidth
-            Dim x4 As Integer = Rect.X + Rect.Width - ArcSize + borderWidth
-            .AddArc(New Rectangle(x2, x1, ArcSize, ArcSize), 180, 90)
-            .AddArc(New Rectangle(x4, x1, ArcSize, ArcSize), 270, 90)
-            .AddArc(New Rectangle(x4, x3, ArcSize, ArcSize), 0, 90)
-            .AddArc(New Rectangle(x2, x3, ArcSize, ArcSize), 90, 90)
+            Dim TopY As Integer = Rect.Y - borderWidth
+            Dim LeftX As Integer = Rect.X - borderWidth
+            Dim BottomArcY As Integer = Rect.Y + Rect.Height - ArcSize + borderWidth
+            Dim RightArcX As Integer = Rect.X + Rect.Width - ArcSize + borderWidth
+            .AddArc(New Rectangle(LeftX, TopY, ArcSize, ArcSize), 180, 90)
+            .AddArc(New Rectangle(RightArcX, TopY, ArcSize, ArcSize), 270, 90)
+            .AddArc(New Rectangle(RightArcX, BottomArcY, ArcSize, ArcSize), 0, 90)
+            .AddArc(New Rectangle(LeftX, BottomArcY, ArcSize, ArcSize), 90, 90)
             .CloseFigure()
         End With
     End Sub

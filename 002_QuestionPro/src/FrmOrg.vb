@@ -79,7 +79,7 @@ Friend Class FrmOrg
                 ' Folder names are read as season, space, orgcode, then optional extra words.
                 Dim strSplit() As String = diYear.Name.Split(" ")
                 Dim strSplit0 As String = strSplit(0)
-                Dim stasdase As String = strSplit(1)
+                Dim strOrgcode As String = strSplit(1)
                 Dim strTime As String = String.Empty
                 'FOR HR ONLY
                 If strSplit.Length > 2 Then
@@ -90,10 +90,10 @@ Friend Class FrmOrg
                 strTime = strTime.Trim
                 ' The slashes on both sides make this a whole-code match, so "AB" does not match
                 ' inside "/ABC/".
-                If ProgInfo.Orgcodes.Contains("/" & stasdase & "/") Then
+                If ProgInfo.Orgcodes.Contains("/" & strOrgcode & "/") Then
                     ' Saved as "season~orgcode" because the row loop and the cell tags both split
                     ' on "~".
-                    strYearFolders.Add(strSplit0 & "~" & stasdase)
+                    strYearFolders.Add(strSplit0 & "~" & strOrgcode)
                 End If
             End If
         Next

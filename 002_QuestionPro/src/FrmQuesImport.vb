@@ -1136,9 +1136,9 @@ Friend Class FrmQuesImport
         ' Only the first occurrence of each chapter's phrase is read.
         For i = 1 To TextData.Chapters.Length - 1 'Arg comes from the entire Q&A meaning it could have multiple chapters in the hints and trivia. Scan the whole Q&A looking for all sneaked in refs.
             Dim SearchText As String = TextData.Books(TextData.Chapters(i).BookKey).Full & " chapter " & TextData.Chapters(i).Nbr.ToString & ", verse"
-            Dim publicx As Integer = Arg.IndexOf(SearchText)
-            If publicx >= 0 Then
-                Dim ArgVerse As String = Arg.Substring(publicx + SearchText.Length)
+            Dim Posx As Integer = Arg.IndexOf(SearchText)
+            If Posx >= 0 Then
+                Dim ArgVerse As String = Arg.Substring(Posx + SearchText.Length)
                 ' Trimming "s" drops the plural of "verses".
                 ArgVerse = ArgVerse.TrimStart(New Char() {"s", " "})
                 If ArgVerse.Length > 12 Then ArgVerse = ArgVerse.Substring(0, 12) 'No verse can be larger than 12 characters. This will help greatly not pulling wrong verses.
@@ -1164,9 +1164,9 @@ Friend Class FrmQuesImport
             ' characters before the match, so only one- or two-digit verses are found. Example:
             ' "verse 16, of Book chapter 3" gives 16.
             SearchText = ", of " & TextData.Books(TextData.Chapters(i).BookKey).Full & " chapter " & TextData.Chapters(i).Nbr.ToString
-            publicx = Arg.IndexOf(SearchText)
-            If publicx >= 0 Then
-                Dim Versex As Integer = Val(Arg.Substring(publicx - 2))
+            Posx = Arg.IndexOf(SearchText)
+            If Posx >= 0 Then
+                Dim Versex As Integer = Val(Arg.Substring(Posx - 2))
                 Dim RefsText As String = TextData.Chapters(i).Mini & ":" & Versex.ToString
                 Buffer &= " " & Brackets(RefsText)
             End If

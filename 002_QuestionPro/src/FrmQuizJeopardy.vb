@@ -92,7 +92,7 @@ Friend Class FrmQuizJeopardy
 
         Dim Left As Integer
         Dim Top As Integer = LeftMargin
-        Dim TopMargin As Integer = 90
+        Dim RowHeight As Integer = 90
         Dim TopSpacing As Integer = 5
 
         ShowQds = Nothing
@@ -196,7 +196,7 @@ Friend Class FrmQuizJeopardy
                 .Top = Top
                 .Left = Left
                 .Width = CatWidth
-                .Height = TopMargin
+                .Height = RowHeight
                 .BorderStyle = BorderStyle.FixedSingle
                 .BackColor = CatboardCatColor
                 .ForeColor = Color.White
@@ -205,11 +205,11 @@ Friend Class FrmQuizJeopardy
 
             ' When a subheader exists, the 90-pixel band splits into 54 pixels for the header and
             ' 36 for the subheader.
-            Dim LabHeight As Integer = TopMargin
+            Dim LabHeight As Integer = RowHeight
             Dim CatListHeight As Integer = 0
             If ShowQds(CurrentBin)(0).JeopardySubheader <> "" Then
                 LabHeight *= 0.6
-                CatListHeight = TopMargin - LabHeight
+                CatListHeight = RowHeight - LabHeight
             End If
             Dim LabelHeader As Object = New Label
             With LabelHeader
@@ -248,7 +248,7 @@ Friend Class FrmQuizJeopardy
                     .Top = Top
                     .Left = Left
                     .Width = SquareWidth
-                    .Height = TopMargin
+                    .Height = RowHeight
                     .Font = New Font(.Font.Name, 40, FontStyle.Bold)
                     .ForeColor = Color.White
                     .TabStop = False
@@ -285,7 +285,7 @@ Friend Class FrmQuizJeopardy
                 PanCatboard.Controls.Add(ButPoints(CurrentBin, p))
                 Left += ButPoints(CurrentBin, p).Width + TopSpacing
             Next
-            Top += TopMargin + TopSpacing
+            Top += RowHeight + TopSpacing
         Next
 
         ' Resize the board to fit the last column and row that were placed.

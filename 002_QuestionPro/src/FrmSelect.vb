@@ -751,19 +751,19 @@ Friend Class FrmSelect
             Select Case ModCommon.ModInfo.Orgcodex
                 Case ModCommon.EnumOrgcodex.JBQ
                 Case Else
-                    Dim Counts() As Integer
-                    ' Despite its name, Counts holds the chapter indexes of the review range
-                    ' captured by the last UpdateSelect. Any chapter that is also in the main
-                    ' range blocks generation until one of the two changes.
-                    Counts = RangeChapterxs(SelectRangeReview)
-                    If (Counts IsNot Nothing) Then
+                    Dim ReviewChapterxs() As Integer
+                    ' ReviewChapterxs holds the chapter indexes of the review range captured by the
+                    ' last UpdateSelect. Any chapter that is also in the main range blocks
+                    ' generation until one of the two changes.
+                    ReviewChapterxs = RangeChapterxs(SelectRangeReview)
+                    If (ReviewChapterxs IsNot Nothing) Then
                         Dim Overlaps As List(Of String)
                         Overlaps = New List(Of String)
                         Dim Existing() As Integer
                         Existing = RangeChapterxs(RangeMain.gp)
-                        For Each Countx As Integer In Counts
-                            If (Array.IndexOf(Of Integer)(Existing, Countx) >= 0) Then
-                                Overlaps.Add(TextData.Chapters(Countx).Full)
+                        For Each ReviewChapterx As Integer In ReviewChapterxs
+                            If (Array.IndexOf(Of Integer)(Existing, ReviewChapterx) >= 0) Then
+                                Overlaps.Add(TextData.Chapters(ReviewChapterx).Full)
                             End If
                         Next
                         If (Overlaps.Count > 0) Then

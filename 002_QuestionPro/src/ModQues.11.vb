@@ -5,9 +5,9 @@ Imports System.IO
 Partial Module ModQues
     Public QuesFileOfficial As String
     Public QuesFileSegs As String
-    Public QuesWordSujbectBegs As List(Of String)
-    Public QuesWordSujbectEnds As List(Of String)
-    Public QuesWordSujbectMids As List(Of String)
+    Public QuesWordSubjectBegs As List(Of String)
+    Public QuesWordSubjectEnds As List(Of String)
+    Public QuesWordSubjectMids As List(Of String)
     Public QuesVersionCheckLab As Label
     Public QuesHomographs As List(Of StructEntry)
     Public QuesHomophones As List(Of StructEntry)
@@ -128,14 +128,14 @@ Partial Module ModQues
             Next
         Next
 
-        QuesWordSujbectBegs = QuesWordSubjectCreateSave(Begs, "Begs")
-        QuesWordSujbectEnds = QuesWordSubjectCreateSave(Ends, "Ends")
+        QuesWordSubjectBegs = QuesWordSubjectCreateSave(Begs, "Begs")
+        QuesWordSubjectEnds = QuesWordSubjectCreateSave(Ends, "Ends")
 
-        QuesWordSujbectMids = QuesWordSubjectCreateSave(Mids, "Mids")
+        QuesWordSubjectMids = QuesWordSubjectCreateSave(Mids, "Mids")
         ' Single letters A to Z are added after the count filter, so they are always in Mids
         ' whatever their counts.
         For i = Asc("A") To Asc("Z")
-            QuesWordSujbectMids.Add(Chr(i))
+            QuesWordSubjectMids.Add(Chr(i))
         Next
 
     End Sub

@@ -26,7 +26,7 @@ Partial Module ModQues
         QuesFileAutobonus = QuesFileFind("Autobonus")
         QuesFileAgXP5 = QuesFileFind("XP5")
         QuesVersionCheckFiles = New List(Of StructFtpFile)
-        If OrgcodexIn(EnumOrgcodex.BBT, EnumOrgcodex.BBB) And QuesWordSujbectBegs Is Nothing Then
+        If OrgcodexIn(EnumOrgcodex.BBT, EnumOrgcodex.BBB) And QuesWordSubjectBegs Is Nothing Then
             QuesHomographs = New List(Of StructEntry)
             For Each Wordx In TextData.Wordxs
                 If Wordx.HomographFlag Then QuesHomographs.Add(New StructEntry With {.Key = Wordx.Key, .WordxKey = Wordx.Key, .Text = Wordx.Word.ToUpper})

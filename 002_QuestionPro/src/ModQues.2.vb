@@ -26,15 +26,15 @@ Partial Module ModQues
             Dim Item As ListViewItem = LsvItemAdd(LsvEx, False, "")
             With Item
                 .Font = New Font(.Font.Name, .Font.Size, FontStyle.Bold)
-                For Each Rimc As ColumnHeader In LsvEx.Columns
-                    Select Case Rimc.Name
+                For Each LsxColumn As ColumnHeader In LsvEx.Columns
+                    Select Case LsxColumn.Name
                         Case ColNameSellistSelectable
                         Case "Sort"
                         ' An Index of -1 marks the ALL row apart from real categories, which start
                         ' at 0.
-                        Case "Index" : LsvSubitem(Item, Rimc.Name, (-1).ToString, -1)
+                        Case "Index" : LsvSubitem(Item, LsxColumn.Name, (-1).ToString, -1)
                         ' A Kind of -1 gets no kind image on the ALL row.
-                        Case ColNameSellistImage : If Kind <> -1 Then LsvSubitem(Item, Rimc.Name, "", QuesImageKind(Kind))
+                        Case ColNameSellistImage : If Kind <> -1 Then LsvSubitem(Item, LsxColumn.Name, "", QuesImageKind(Kind))
                         Case ColNameSellistImage2
                             Select Case ModCommon.ModInfo.Orgcodex
                                 Case EnumOrgcodex.BBX, EnumOrgcodex.AM
@@ -42,20 +42,20 @@ Partial Module ModQues
                                     ' ShowKindImageFlag the ALL row shows a blank here, and the
                                     ' category rows show the kind image.
                                     If ShowKindImageFlag Then
-                                        LsvSubitem(Item, Rimc.Name, "", QuesImageBlank(Kind))
+                                        LsvSubitem(Item, LsxColumn.Name, "", QuesImageBlank(Kind))
                                     Else
-                                        LsvSubitem(Item, Rimc.Name, "", QuesImageKind(Kind))
+                                        LsvSubitem(Item, LsxColumn.Name, "", QuesImageKind(Kind))
                                     End If
                             End Select
                         Case "Title"
                             Select Case ModCommon.ModInfo.Orgcodex
                                 Case EnumOrgcodex.BBX, EnumOrgcodex.AM
-                                    LsvSubitem(Item, Rimc.Name, QuesKindTitle(Kind).ToUpper, -1)
+                                    LsvSubitem(Item, LsxColumn.Name, QuesKindTitle(Kind).ToUpper, -1)
                                 Case Else
-                                    LsvSubitem(Item, Rimc.Name, "ALL", -1)
+                                    LsvSubitem(Item, LsxColumn.Name, "ALL", -1)
                             End Select
                     End Select
-                Next Rimc
+                Next LsxColumn
                 ' BBX and AM select all questions of the kind; PH also lets in category -1, and
                 ' other editions start at category 0.
                 Select Case ModInfo.Orgcodex
@@ -71,36 +71,36 @@ Partial Module ModQues
                 With Item
                     ' For example, kind 20 and category 2 give the name "Kind20_2".
                     .Name = ("Kind" & Kind.ToString & "_" & CategoryItem.ToString)
-                    For Each Rimc As ColumnHeader In LsvEx.Columns
-                        Select Case Rimc.Name
-                            Case ColNameSellistSelectable : .SubItems(Rimc.Index).Text = "1"
+                    For Each LsxColumn As ColumnHeader In LsvEx.Columns
+                        Select Case LsxColumn.Name
+                            Case ColNameSellistSelectable : .SubItems(LsxColumn.Index).Text = "1"
                             ' Kind 20 and category 2 give "20-02"; the two-digit padding keeps
                             ' text order equal to number order only for values 0 to 99.
-                            Case "Sort" : .SubItems(Rimc.Index).Text = String.Concat(CInt(Val(Kind)).ToString("00"), "-", CategoryItem.ToString("00")) '20-02
-                            Case "Index" : .SubItems(Rimc.Index).Text = CategoryItem.ToString '02
+                            Case "Sort" : .SubItems(LsxColumn.Index).Text = String.Concat(CInt(Val(Kind)).ToString("00"), "-", CategoryItem.ToString("00")) '20-02
+                            Case "Index" : .SubItems(LsxColumn.Index).Text = CategoryItem.ToString '02
                             Case ColNameSellistImage
                                 Select Case ModInfo.Orgcodex
                                     Case EnumOrgcodex.BBX, EnumOrgcodex.AM
                                         If ShowKindImageFlag Then
-                                            LsvSubitem(Item, Rimc.Index, "", QuesImageKind(Kind))
+                                            LsvSubitem(Item, LsxColumn.Index, "", QuesImageKind(Kind))
                                         ElseIf ShowCategoryImageFlag Then
-                                            LsvSubitem(Item, Rimc.Index, "", QuesImageCategory(Kind, CategoryItem))
+                                            LsvSubitem(Item, LsxColumn.Index, "", QuesImageCategory(Kind, CategoryItem))
                                         Else
-                                            LsvSubitem(Item, Rimc.Index, "", QuesImageBlank(Kind))
+                                            LsvSubitem(Item, LsxColumn.Index, "", QuesImageBlank(Kind))
                                         End If
                                     ' CMA rows get no image in this column.
                                     Case EnumOrgcodex.CMA
                                     Case Else
-                                        LsvSubitem(Item, Rimc.Index, "", QuesImageCategory(Kind, CategoryItem))
+                                        LsvSubitem(Item, LsxColumn.Index, "", QuesImageCategory(Kind, CategoryItem))
                                 End Select
                             Case ColNameSellistImage2
-                                LsvSubitem(Item, Rimc.Index, "", QuesImageCategory(Kind, CategoryItem))
-                            Case "Title" : .SubItems(Rimc.Index).Text = QuesCategoryTitle(ModInfo.Orgcodex, Kind, CategoryItem, True, False)
+                                LsvSubitem(Item, LsxColumn.Index, "", QuesImageCategory(Kind, CategoryItem))
+                            Case "Title" : .SubItems(LsxColumn.Index).Text = QuesCategoryTitle(ModInfo.Orgcodex, Kind, CategoryItem, True, False)
                             Case ColNameSellistRestricted
                                 Select Case Kind
                                     ' Only kinds 2, 3 and 6 are marked restricted.
                                     Case 2, 3, 6
-                                        LsvSubitem(Item, Rimc.Index, (-1).ToString, ColNameSellistRestricted)
+                                        LsvSubitem(Item, LsxColumn.Index, (-1).ToString, ColNameSellistRestricted)
                                 End Select
                         End Select
                     Next
@@ -149,12 +149,12 @@ Partial Module ModQues
                 For N As Integer = 0 To 2
                     Dim Item As ListViewItem = LsvItemAdd(LsvEx, False, "")
                     With Item
-                        For Each Rimc As ColumnHeader In LsvEx.Columns
-                            Select Case Rimc.Name
-                                Case "Index" : LsvSubitem(Item, Rimc.Index, N.ToString, -1)
+                        For Each LsxColumn As ColumnHeader In LsvEx.Columns
+                            Select Case LsxColumn.Name
+                                Case "Index" : LsvSubitem(Item, LsxColumn.Index, N.ToString, -1)
                                 ' The image key is "Level" plus the level, for example "Level2".
-                                Case ColNameSellistImage : LsvSubitem(Item, Rimc.Index, "", ColNameQuesLevel & N.ToString)
-                                Case "Title" : .SubItems(Rimc.Index).Text = N.ToString
+                                Case ColNameSellistImage : LsvSubitem(Item, LsxColumn.Index, "", ColNameQuesLevel & N.ToString)
+                                Case "Title" : .SubItems(LsxColumn.Index).Text = N.ToString
                             End Select
                         Next
                         .Tag = ("QuesLevel=" & N.ToString)
@@ -194,11 +194,11 @@ Partial Module ModQues
                 For N As Integer = 0 To Count
                     Dim Item As ListViewItem = LsvItemAdd(LsvEx, False, "")
                     With Item
-                        For Each Rimc As ColumnHeader In LsvEx.Columns
-                            Select Case Rimc.Name
-                                Case "Index" : LsvSubitem(Item, Rimc.Name, N.ToString, -1)
-                                Case ColNameSellistImage : LsvSubitem(Item, Rimc.Name, "", ColNameQuesRating & BBXstr & N.ToString)
-                                Case "Title" : .SubItems(Rimc.Name).Text = "rating " & N.ToString
+                        For Each LsxColumn As ColumnHeader In LsvEx.Columns
+                            Select Case LsxColumn.Name
+                                Case "Index" : LsvSubitem(Item, LsxColumn.Name, N.ToString, -1)
+                                Case ColNameSellistImage : LsvSubitem(Item, LsxColumn.Name, "", ColNameQuesRating & BBXstr & N.ToString)
+                                Case "Title" : .SubItems(LsxColumn.Name).Text = "rating " & N.ToString
                             End Select
                         Next
                         .Tag = ("QuesRating=" & N.ToString)
@@ -234,11 +234,11 @@ Partial Module ModQues
                 For N As Integer = 0 To 2
                     Dim Item As ListViewItem = LsvItemAdd(LsvEx, False, "")
                     With Item
-                        For Each Rimc As ColumnHeader In LsvEx.Columns
-                            Select Case Rimc.Name
-                                Case "Index" : LsvSubitem(Item, Rimc.Index, N.ToString, -1)
-                                Case ColNameSellistImage : LsvSubitem(Item, Rimc.Index, "", ColNameQuesDifficulty & BBXstr & N.ToString)
-                                Case "Title" : .SubItems(Rimc.Index).Text = N.ToString
+                        For Each LsxColumn As ColumnHeader In LsvEx.Columns
+                            Select Case LsxColumn.Name
+                                Case "Index" : LsvSubitem(Item, LsxColumn.Index, N.ToString, -1)
+                                Case ColNameSellistImage : LsvSubitem(Item, LsxColumn.Index, "", ColNameQuesDifficulty & BBXstr & N.ToString)
+                                Case "Title" : .SubItems(LsxColumn.Index).Text = N.ToString
                             End Select
                         Next
                         .Tag = ("QuesSpeed=" & N.ToString)
@@ -262,13 +262,13 @@ Partial Module ModQues
         For Each BlockItem As ModSt.StructBlock In ModSt.TextData.Blocks
             Dim Item As ListViewItem = LsvItemAdd(LsvEx, False, "")
             With Item
-                For Each Rimc As ColumnHeader In LsvEx.Columns
-                    Select Case Rimc.Name
-                        Case "Index" : Item.SubItems(Rimc.Index).Text = BlockItem.Blockx
+                For Each LsxColumn As ColumnHeader In LsvEx.Columns
+                    Select Case LsxColumn.Name
+                        Case "Index" : Item.SubItems(LsxColumn.Index).Text = BlockItem.Blockx
                         ' The image key is the edition name plus the block, for example
                         ' "BBXBlock3" for BBX and block 3.
-                        Case ColNameSellistImage : LsvSubitem(Item, Rimc.Index, "", ModInfo.Orgcodex.ToString & "Block" & BlockItem.Blockx.ToString)
-                        Case "Title" : .SubItems(Rimc.Index).Text = "Block" & BlockItem.Blockx.ToString
+                        Case ColNameSellistImage : LsvSubitem(Item, LsxColumn.Index, "", ModInfo.Orgcodex.ToString & "Block" & BlockItem.Blockx.ToString)
+                        Case "Title" : .SubItems(LsxColumn.Index).Text = "Block" & BlockItem.Blockx.ToString
                     End Select
                 Next
                 ' Block rows filter on the QuesRating column.
@@ -292,13 +292,13 @@ Partial Module ModQues
         For Each RangeFilter As ModSt.EnumRangeFilter In RangeFilters
             Dim Item As ListViewItem = LsvItemAdd(LsvEx, False, "")
             With Item
-                For Each Rimc As ColumnHeader In LsvEx.Columns
-                    Select Case Rimc.Name
+                For Each LsxColumn As ColumnHeader In LsvEx.Columns
+                    Select Case LsxColumn.Name
                         ' Passing None as the last argument means no range filter is taken as the
                         ' current selection for the image.
-                        Case ColNameSellistImage : LsvSubitem(Item, Rimc.Index, "", ModSt.RangeFilterImageIndex(ModCommon.ModInfo.Orgcodex, RangeFilter, ModSt.EnumRangeFilter.None))
-                        Case "Title" : .SubItems(Rimc.Index).Text = ModSt.RangeFilterSelectDescrip(ModCommon.ModInfo.Orgcodex, RangeFilter)
-                        Case "Index" : .SubItems(Rimc.Index).Text = RangeFilter
+                        Case ColNameSellistImage : LsvSubitem(Item, LsxColumn.Index, "", ModSt.RangeFilterImageIndex(ModCommon.ModInfo.Orgcodex, RangeFilter, ModSt.EnumRangeFilter.None))
+                        Case "Title" : .SubItems(LsxColumn.Index).Text = ModSt.RangeFilterSelectDescrip(ModCommon.ModInfo.Orgcodex, RangeFilter)
+                        Case "Index" : .SubItems(LsxColumn.Index).Text = RangeFilter
                     End Select
                 Next
                 ' The tag is "L" followed by the range filter.

@@ -1659,9 +1659,9 @@ Module ModQuesAutobo
             Dim Refxs() As Integer = RangeRefxs(RegulationJeopardy.Range, False)
 
             If TextData.Verses(Refxs(0)).ChapterKey = TextData.Verses(Refxs(Refxs.Length - 1)).ChapterKey Then
-              Subject = QuesWordSubjectGet(ModQues.QuesWordSujbectBegs, {1})
+              Subject = QuesWordSubjectGet(ModQues.QuesWordSubjectBegs, {1})
             Else
-              Subject = QuesWordSubjectGet(ModQues.QuesWordSujbectBegs, {1, 1, 2, 2})
+              Subject = QuesWordSubjectGet(ModQues.QuesWordSubjectBegs, {1, 1, 2, 2})
             End If
           Case EnumQuesCategoryBBX.Abc
             Dim Letters As String = String.Empty

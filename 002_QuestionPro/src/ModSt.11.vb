@@ -238,12 +238,12 @@ Partial Module ModSt
         If Entrys IsNot Nothing Then
             Dim EntryOld As String = String.Empty
             Dim WposOld As Integer
-            Dim ListoidOld As EnumListid
+            Dim ListidOld As EnumListid
             For I = 0 To Entrys.Length - 1
                 UpdateProgress(True, I, Entrys.Length - 1, "")
                 ' Only consecutive entries with the same text, first word position and list kind
                 ' are merged, so Entrys must arrive with such repeats next to each other.
-                If Entrys(I).Text <> EntryOld Or Entrys(I).Locations(0).Wpos <> WposOld Or Entrys(I).Listid <> ListoidOld Then
+                If Entrys(I).Text <> EntryOld Or Entrys(I).Locations(0).Wpos <> WposOld Or Entrys(I).Listid <> ListidOld Then
                     Lsx = LsvItemAdd(LsvEx, False, "")
                     With Lsx
                         LsvSubitem(Lsx, "Image", "", ListidImageKey(Entrys(I).Listid))
@@ -289,7 +289,7 @@ Partial Module ModSt
 
                     End With
 
-                    ListoidOld = Entrys(I).Listid
+                    ListidOld = Entrys(I).Listid
                     WposOld = Entrys(I).Locations(0).Wpos
                     EntryOld = Entrys(I).Text
                 End If
