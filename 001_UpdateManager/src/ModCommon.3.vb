@@ -539,10 +539,8 @@ Partial Public Module ModCommon
         Dim MD5Obj As New MD5CryptoServiceProvider
         Dim Hash1 As String
         Dim Hash2 As String
-        Dim ConvertASCIIToBytes As New ASCIIEncoding
         Dim ConvertedBytes1() As Byte
         Dim ConvertedBytes2() As Byte
-        Dim Reader As StreamReader
         Dim Stream As FileStream
         '
         '
@@ -563,12 +561,10 @@ Partial Public Module ModCommon
             '2. Compute Hash 
             '
             Stream = New FileStream(FileFullPath1, FileMode.Open, FileAccess.Read)
-            Reader = New System.IO.StreamReader(Stream)
 
             ConvertedBytes1 = New BinaryReader(Stream).ReadBytes(CInt(Stream.Length))
             Hash1 = BitConverter.ToString(MD5Obj.ComputeHash(ConvertedBytes1))
 
-            Reader.Close()
             Stream.Close()
             '
             '1. Read the File2 and convert it to byte array
@@ -576,7 +572,6 @@ Partial Public Module ModCommon
             '3. Compare Hash1 and Hash2 
             '
             Stream = New FileStream(FileFullPath2, FileMode.Open, FileAccess.Read)
-            Reader = New StreamReader(Stream)
 
             ConvertedBytes2 = New BinaryReader(Stream).ReadBytes(CInt(Stream.Length))
             Hash2 = BitConverter.ToString(MD5Obj.ComputeHash(ConvertedBytes2))
@@ -584,7 +579,6 @@ Partial Public Module ModCommon
             ' Each file's bytes are hashed with MD5, and the two hashes are compared as strings.
             FilesCompare = (Hash1 = Hash2)
 
-            Reader.Close()
             Stream.Close()
 
             ConvertedBytes1 = Nothing

@@ -1090,7 +1090,6 @@ Friend Class FrmQuesImport
                     Qd.Question = RtzFormatStrip(Qd.Question)
                     Qd.Answer = RtzFormatStrip(Qd.Answer)
             End Select
-            Qd.Author = CurrentAuthor 'Must be add after TR code above
             Item = LsvItemAdd(LsvExQ, False, "")
             ModQues.QuesIndexData(Item, Qd, Qi, True)
             ' The count is padded to four digits so text sorting follows insertion order, e.g. 7
