@@ -12,20 +12,39 @@ Public Class JeopardyTests
         Me.Program = Program
     End Sub
 
-    <Fact>
-    Public Sub TeamGameComesFromTheShippedSegs()
-        ' The README's start copies the question files to the documents folder, where QuesStart
-        ' finds them; they leave it again afterwards, so the other tests see the sample alone.
+    ' The README's start copies the question files to the documents folder, where QuesStart finds
+    ' them; they leave it again afterwards, so the other tests see the sample alone. Prepare may
+    ' change the copies before QuesStart reads them.
+    Private Shared Sub WithShippedSegs(Body As Action, Optional Prepare As Action = Nothing)
         Dim Names() As String = {"Segs BBT.ques", "Autobonus BBT.ques"}
         For Each Name In Names
             File.Copy(Path.Combine(StartedProgram.Data, Name), Path.Combine(PathDocs, Name))
         Next
         Try
+            If Prepare IsNot Nothing Then Prepare()
             QuesStart()
-            Dim Regulation As New ModQuesRegulationJeopardy.StructQuesRegulationJeopardy With {
-                .CompetitionType = ModQues.EnumQuesCompetitionType.PracticeTeam, .Setxs = New List(Of Integer) From {1, 2}, .SetQuesPer = 5,
-                .Range = New ModSt.StructRange With {.Type = ModSt.EnumRangeType.Chapters, .Chapters = "1;"}}
-            Dim Args() As Object = {Regulation, False, False, 0}
+            Body()
+        Finally
+            For Each Name In Names
+                File.Delete(Path.Combine(PathDocs, Name))
+            Next
+            QuesStart()
+        End Try
+    End Sub
+
+    ' JeopardyFromSegs's arguments for two practice team games over chapter 1; the last one
+    ' returns the number of games made.
+    Private Shared Function TeamGameArgs() As Object()
+        Dim Regulation As New ModQuesRegulationJeopardy.StructQuesRegulationJeopardy With {
+            .CompetitionType = ModQues.EnumQuesCompetitionType.PracticeTeam, .Setxs = New List(Of Integer) From {1, 2}, .SetQuesPer = 5,
+            .Range = New ModSt.StructRange With {.Type = ModSt.EnumRangeType.Chapters, .Chapters = "1;"}}
+        Return {Regulation, False, False, 0}
+    End Function
+
+    <Fact>
+    Public Sub TeamGameComesFromTheShippedSegs()
+        WithShippedSegs(Sub()
+            Dim Args() As Object = TeamGameArgs()
             Dim Qds As List(Of ModQues.StructQuesQd)
             Using Form As New FrmSelectJeopardy
                 Qds = GetType(FrmSelectJeopardy).GetMethod("JeopardyFromSegs", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, Args)
@@ -53,39 +72,20 @@ Public Class JeopardyTests
             ' The segs and bonuses used are counted in the files.
             Assert.InRange(SQLiteScalar(QuesFileSegs, "SELECT COUNT(*) FROM Segs WHERE SegsUsedCount>0"), 40, 200)
             Assert.InRange(SQLiteScalar(QuesFileAutobonus, "SELECT COUNT(*) FROM Ques WHERE QuesUsedCount>0"), 2, 20)
-        Finally
-            For Each Name In Names
-                File.Delete(Path.Combine(PathDocs, Name))
-            Next
-            QuesStart()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub TeamGameEndsWhenNoBonusIsAContextBonus()
-        Dim Names() As String = {"Segs BBT.ques", "Autobonus BBT.ques"}
-        For Each Name In Names
-            File.Copy(Path.Combine(StartedProgram.Data, Name), Path.Combine(PathDocs, Name))
-        Next
-        SQLiteCmd(Path.Combine(PathDocs, "Autobonus BBT.ques"), "DELETE FROM Ques WHERE QuesKind=" & CInt(ModQues.EnumQuesKindBBX.BoContext))
-        Try
-            QuesStart()
-            Dim Regulation As New ModQuesRegulationJeopardy.StructQuesRegulationJeopardy With {
-                .CompetitionType = ModQues.EnumQuesCompetitionType.PracticeTeam, .Setxs = New List(Of Integer) From {1, 2}, .SetQuesPer = 5,
-                .Range = New ModSt.StructRange With {.Type = ModSt.EnumRangeType.Chapters, .Chapters = "1;"}}
-            Dim Args() As Object = {Regulation, False, False, 0}
+        WithShippedSegs(Sub()
+            Dim Args() As Object = TeamGameArgs()
             Using Form As New FrmSelectJeopardy
                 Dim Worker As New Threading.Thread(Sub() GetType(FrmSelectJeopardy).GetMethod("JeopardyFromSegs", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, Args)) With {.IsBackground = True}
                 Worker.Start()
                 Assert.True(Worker.Join(TimeSpan.FromSeconds(120)), "the bonus breaks were drawn again and again")
             End Using
             Assert.Equal(2, Args(3))
-        Finally
-            For Each Name In Names
-                File.Delete(Path.Combine(PathDocs, Name))
-            Next
-            QuesStart()
-        End Try
+        End Sub, Sub() SQLiteCmd(Path.Combine(PathDocs, "Autobonus BBT.ques"), "DELETE FROM Ques WHERE QuesKind=" & CInt(ModQues.EnumQuesKindBBX.BoContext)))
     End Sub
 
     <Fact>
