@@ -571,9 +571,9 @@ RedoProc:
           'Select Division Type
           '--------------------
           Select Case ModInfo.Orgcodex
-            ' Only these divisions store the checked row's Tag in slot 0. Other codes still save
-            ' and restart below.
-            Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR, EnumOrgcodex.FM, EnumOrgcodex.CMA
+            ' The division lists and NAZ's driver list store the checked row's Tag in the Division
+            ' slot. Other codes still save and restart below.
+            Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR, EnumOrgcodex.FM, EnumOrgcodex.CMA, EnumOrgcodex.NAZ
 
               'Store Selected Division
               '-----------------------

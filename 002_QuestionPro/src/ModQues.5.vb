@@ -312,6 +312,7 @@ Partial Module ModQues
             Case Else
                 ' -
                 Qd.Kind = EnumQuesKindBBX.Jeopardy
+                BBX_Kind = EnumQuesKindBBX.Jeopardy
                 ' -
         End Select
         ' -

@@ -856,7 +856,7 @@ Partial Module ModSt
             ' changed.
             ReDim HiliteModeCopy.Refxs(0)
             HiliteModeCopy.Refxs(0) = HiliteMode.Refxs(I)
-            HiliteVerse &= HiliteFormat(Verse, HiliteModeCopy, HilitesHere, HtagFlag, Nothing, 0, 1, Fontsize, "")
+            HiliteVerse &= HiliteFormat(Verse, HiliteModeCopy, HilitesHere, HtagFlag, Htags, 0, 1, Fontsize, "")
             RefxLast = HiliteMode.Refxs(I)
          End If
       Next
