@@ -15,7 +15,6 @@ Imports System.Drawing.Printing
 
 Partial Public Module ModCommon
     Private Counter As Integer
-    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
     Public Function ProgTitle() As String
         Dim TempProgTitle As String = String.Empty
@@ -358,7 +357,7 @@ Partial Public Module ModCommon
         pic = CType(Img, Bitmap)
         pichicon = pic.GetHicon()
         Dim TempIcon As System.Drawing.Icon = CType(System.Drawing.Icon.FromHandle(pichicon).Clone(), System.Drawing.Icon)
-        If Type.GetType("Mono.Runtime") Is Nothing Then DestroyIcon(pichicon)
+        If Type.GetType("Mono.Runtime") Is Nothing Then Dll.DestroyIcon(pichicon)
         Return TempIcon
     End Function
 

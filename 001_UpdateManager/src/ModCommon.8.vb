@@ -614,6 +614,7 @@ Partial Public Module ModCommon
   Public Class Dll
     Public Declare Function LockWindowUpdate Lib "user32" (ByVal Hwndlock As Integer) As Integer
     Public Declare Function GetUserName Lib "advapi32.dll" Alias "GetUserNameA" (ByVal lpBuffer As String, ByRef nSize As Integer) As Integer
+    Public Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
     Private Declare Auto Function SHGetFileInfo Lib "shell32.dll" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As Integer, ByVal uFlags As Integer) As IntPtr
 
     Private Structure SHFILEINFO
